@@ -1,0 +1,41 @@
+using System.Windows.Forms;
+
+namespace ZalbeRex
+{
+	public class BaseForm : System.Windows.Forms.Form
+	{
+		/// <summary>
+		/// Defaults to 0 until assigned.
+		/// </summary>
+		private int formID;
+		private System.Windows.Forms.Control controlFocus = null;
+		/// <summary>
+		/// Only stores the control. Nothing here moves focus to it.
+		/// </summary>
+		public System.Windows.Forms.Control ActiveFocusControl
+		{
+			get{return controlFocus;}
+			set{controlFocus = value;}
+		}
+
+		
+
+		public int FormID 
+		{
+			get
+			{ 
+				return formID;
+			}
+			set
+			{
+				formID = value;
+			}
+		}
+
+		public BaseForm()
+		{
+		}
+
+		
+	}
+}

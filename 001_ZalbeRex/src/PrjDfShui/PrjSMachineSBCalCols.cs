@@ -1,0 +1,25 @@
+#region
+
+
+#endregion
+
+namespace ZalbeRex.PrjDfShui
+{
+    /// <summary>
+    /// Column positions in the machine data table. In the grid, each index is offset by the fixed
+    /// columns.
+    /// </summary>
+    public class PrjSMachineSBCalCols
+    {
+        public static int ColID = 0;
+        public static int ColMaterialCode = 1;
+        public static int ColMachineCode = 2;
+        public static int Colname = 3;
+        public static int Colunit = 4;
+        public static int ColNumberGG = 5;
+        public static int Colprice = 6;
+        public static int Colnumber = 7;
+        public static int Colpricetotol = 8;
+        public static int Colsort = 9;
+    }
+}

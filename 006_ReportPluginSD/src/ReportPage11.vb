@@ -1,0 +1,46 @@
+Imports ZalbeRex.DataAccess.PrjReport.ReportClass, ZalbeRex.DataAccess, ZalbeRex.Business
+Imports VbLibrary.DataLayer
+
+''' <summary>
+''' Blank insert page 11 of twenty; pages differ only in the number in name and template file, so
+''' change both together.
+''' </summary>
+Public Class ReportPage11
+    Inherits ZalbeRex.DataAccess.PrjReport.ReportClass.ReportBase
+
+    Sub New(ByVal theModule As ZalbeRex.PrjModule)
+        MyBase.New(theModule)
+    End Sub
+
+    Protected Overrides ReadOnly Property ReportName() As String
+        Get
+            Return String.Format("5.11、扉页（插页）11")
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property ReportSortName() As String
+        Get
+            Return "5、扉页（插页）"
+        End Get
+    End Property
+
+    Protected Overrides ReadOnly Property TempletFileName() As String
+        Get
+            Return "扉页（插页）11.cll"
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Writes no cells and returns True for any sheet range.
+    ''' </summary>
+    Public Overrides Function WriteWorkSheet(ByVal cell As AxCELL50Lib.AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
+        Return True
+    End Function
+
+    Public Overrides ReadOnly Property NeedSetFormat() As Boolean
+        Get
+            Return False
+        End Get
+    End Property
+
+End Class

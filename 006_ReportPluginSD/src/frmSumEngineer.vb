@@ -1,0 +1,19 @@
+Partial Public Class frmSumEngineer
+
+    Public Sub New()
+        MyBase.New()
+
+        '该调用是 Windows 窗体设计器所必需的。
+        InitializeComponent()
+    End Sub
+
+    Public blnPrintSon As Boolean
+    Public Sub loadSet(ByVal isprint As Boolean)
+        Me.ckbObtain.Checked = isprint
+    End Sub
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
+        ' Only OK copies the box; closing otherwise leaves blnPrintSon unchanged.
+        Me.blnPrintSon = Me.ckbObtain.Checked
+        Me.Close()
+    End Sub
+End Class
