@@ -140,7 +140,8 @@ namespace UI
             "PageProperty",
             "PageSum",
             "PageReport",
-            "help00.ico"
+            "help00.ico",
+            "综合流量"
         };
 
         static public UIResource Resource = new UI.UIResource();

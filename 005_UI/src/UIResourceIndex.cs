@@ -112,5 +112,6 @@ namespace UI
         /// index point past the end of the image list.
         /// </summary>
         public static int help00 = 86;
+        public static int 综合流量 = 87;
     }
 }

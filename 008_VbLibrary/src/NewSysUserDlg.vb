@@ -1,6 +1,5 @@
 Imports VbLibrary.DataLayer
 Imports System.ComponentModel
-Imports C1.Win.C1FlexGrid
 
 
 Public Class NewSysUserDlg

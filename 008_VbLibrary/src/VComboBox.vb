@@ -1,4 +1,3 @@
-Imports C1.Win.C1Input
 
 ''' <summary>
 ''' Combo box that copies its text to and from a DataRow field and also serves as a FlexGrid cell

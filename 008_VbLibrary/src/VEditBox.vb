@@ -1,4 +1,3 @@
-Imports C1.Win.C1Input
 
 ''' <summary>
 ''' Text box that filters, formats and checks input by XDataType and copies it to and from a DataRow

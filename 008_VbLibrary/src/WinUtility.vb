@@ -2,7 +2,6 @@ Option Explicit On
 
 Imports C1.Win.C1FlexGrid
 Imports C1.Win.C1Command
-Imports SqlUtility
 Imports System.Drawing
 
 Public Class WinUtility

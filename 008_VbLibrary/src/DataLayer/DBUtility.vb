@@ -187,7 +187,7 @@ Namespace DataLayer
             If k Is Nothing Then
                 Return False
             End If
-            value = k.GetValue(key).ToString
+            value = Convert.ToString(k.GetValue(key))
             Return (value IsNot Nothing AndAlso value.Length > 0)
 
         End Function

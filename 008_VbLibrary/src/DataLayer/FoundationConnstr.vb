@@ -12,6 +12,9 @@ Public NotInheritable Class FoundationConnstr
         NoFoundation '数据库无软件基本库
         LoginError '登录账号权限错
         OtherError '其他错误
+        None = Ok 'DlgLogin's names for the same results
+        [Error] = LoginError
+        ErrorPlat = OtherError
     End Enum
     Private Sub New()
     End Sub
