@@ -379,6 +379,19 @@ namespace C1.Win.C1FlexGrid
         internal ColumnCollection(C1FlexGridBase grid) : base(grid, 75) { }
         internal override Column Create() => new Column(Grid);
 
+        internal override void SetFixed(int value)
+        {
+            if (Grid.IsBound)
+            {
+                // Bound: the fixed (row-header) columns sit left of the data columns, which stay.
+                while (_fixed < value) { List.Insert(0, Create()); _fixed++; }
+                while (_fixed > value) { List.RemoveAt(0); _fixed--; }
+                Renumber(0);
+                return;
+            }
+            base.SetFixed(value);
+        }
+
         public Column this[string name]
         {
             get

@@ -5,6 +5,7 @@ Imports Microsoft.Win32
 
 ' X04: the updater backs up an installed copy under Version<old>\, writes the files it carries and
 ' records the new version in the registry.
+<Collection("WinForms")>
 Public Class UpdaterTests
 
     Private Const SubKey As String = "SOFTWARE\WaterGSTalreliaDJ"
