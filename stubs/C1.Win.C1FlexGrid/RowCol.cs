@@ -87,6 +87,9 @@ namespace C1.Win.C1FlexGrid
 
         internal Row(C1FlexGridBase grid) : base(grid) { }
 
+        /// <summary>Moves this row to the given index.</summary>
+        public void Move(int to) => Grid.Rows.Move(_index, to);
+
         public override object this[int col]
         {
             get => Grid[_index, col];
