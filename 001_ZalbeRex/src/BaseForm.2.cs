@@ -2,7 +2,7 @@ using System.Windows.Forms;
 
 namespace ZalbeRex
 {
-	public class BaseForm : System.Windows.Forms.Form
+	public partial class BaseForm : System.Windows.Forms.Form
 	{
 		/// <summary>
 		/// Defaults to 0 until assigned.
@@ -32,9 +32,12 @@ namespace ZalbeRex
 			}
 		}
 
+		// The constructor of this class stands in BaseForm.cs (the fuller copy).
+#if BASEFORM_2_CTOR
 		public BaseForm()
 		{
 		}
+#endif
 
 		
 	}

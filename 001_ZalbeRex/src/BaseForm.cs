@@ -11,7 +11,7 @@ namespace ZalbeRex
 	/// 此类几乎在所有的窗体中都从此类继承下来。
 	/// 用以进行共同的处理。
 	/// </summary>
-	public class BaseForm : Form
+	public partial class BaseForm : Form
 	{
 		/// <summary>
 		/// Holds one FormAndSetting per open form; added on Load, removed on Closed.

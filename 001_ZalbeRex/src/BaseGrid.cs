@@ -14,12 +14,10 @@ using System.Threading;
 using System.Windows.Forms;
 using ZalbeRex.Dialog.Special;
 using ZalbeRex.Function;
-using ZalbeRex.Property;
 using ZalbeRex.Static;
 using C1.Win.C1FlexGrid;
 using C1.Win.C1FlexGrid.Util.BaseControls;
 using C1.Win.C1Command;
-using CommonCSharp;
 using VbLibrary;
 using CellRange = C1.Win.C1FlexGrid.CellRange;
 using Column = C1.Win.C1FlexGrid.Column;
@@ -546,7 +544,7 @@ namespace ZalbeRex
         #region 数据交互
 
         //1  从数据源到用户界面
-        public IList UpdateData(bool read, object par, object action)
+        public IList UpdateData(bool read = true, object par = null, object action = null)
         {
             string oldFilter = "";
             try
@@ -745,7 +743,7 @@ namespace ZalbeRex
         #endregion
 
         //绑定数据
-        public virtual void BindData(DataTable table)
+        public virtual void BindData(DataTable table = null)
         {
             Redraw = false;
             try

@@ -99,7 +99,7 @@ namespace ZalbeRex
         /// <summary>
         /// Bind data
         /// </summary>
-        public override void BindData(DataTable _table)
+        public override void BindData(DataTable _table = null)
         {
             this.Rows.RemoveRange(this.Rows.Fixed, this.Rows.Count - this.Rows.Fixed);
             // Redraw stays off from here until the end of the method, so the grid is not repainted

@@ -3,8 +3,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.Data.OleDb;
 
-using Common;
-using MyToolBar;
 using UI;
 using VersionControl;
 

@@ -3,11 +3,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 
-using Crownwood.Magic.Docking;
 
-using C1.Win.C1FlexGrid;
-using C1.Win.C1Command;
-using C1.Win.C1Input;
 
 using Application=System.Windows.Forms.Application;
 using Button=System.Windows.Forms.Button;

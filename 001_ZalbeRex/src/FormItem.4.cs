@@ -8,7 +8,6 @@ using VbLibrary.Define;
 using VbLibrary.DataLayer;
 using UI;
 using UI.Dialog.ProjectManage;
-using UI.Models;
 using ZalbeRex.PageControls;
 using ZalbeRex.PageControls.BasePrice;
 using ZalbeRex.PageControls.EngineePrice;
@@ -18,7 +17,6 @@ using ZalbeRex.PageControls.Report;
 using ZalbeRex.PrjMaterialCal;
 using ZalbeRex.Enum;
 using ZalbeRex.Dialog;
-using CommonCSharp;
 using VersionControl;
 namespace ZalbeRex
 {
@@ -389,7 +387,7 @@ namespace ZalbeRex
             {
                 string str = "软件";
                 if (intRockeyConstR < 201606) str = "加密锁";
-                MessageBox.Show(string.Format(Resource.Items["WAR_NoUpdate_Rockey"], 201606, intRockeyConstR, str), "提示");
+                MessageBox.Show(string.Format(VbLibrary.Resource.Items["WAR_NoUpdate_Rockey"], 201606, intRockeyConstR, str), "提示");
                 return;
             }
             //校验单价半费率和材料台班是否错误

@@ -4,7 +4,6 @@ using System.Diagnostics;
 using System.Windows.Forms;
 using UI;
 using ZalbeRex.Function;
-using C1.Win.C1FlexGrid;
 using ZalbeRex.Dialog;
 using VbLibrary;
 using VbLibrary.DataLayer;

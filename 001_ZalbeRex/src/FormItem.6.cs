@@ -4,21 +4,13 @@ using System.IO;
 using System.Windows.Forms;
 using System.Data;
 using VbLibrary;
-using VbLibrary.Control;
 using VbLibrary.DataLayer;
-using NetDbUtility;
-using Crownwood.Magic.Controls;
-using Crownwood.Magic.Docking;
 using ZalbeRex.PageControls;
-using ZalbeRex.Label;
-using NetDbUtility.Common;
 using ZalbeRex.Enum;
 using ZalbeRex.PageControls.StepGYS;
 using ZalbeRex.PageControls.Report;
 using ZalbeRex.PageControls.FetchFee;
-using ZalbeRex.PageControls.MachineCal;
 using ZalbeRex.PageControls.DFSCal;
-using ZalbeRex.PageControls.StoneCalculate;
 #endregion
 
 namespace ZalbeRex {

@@ -1,7 +1,6 @@
 using System;
 using System.ComponentModel;
 using System.Windows.Forms;
-using C1.Win.C1FlexGrid;
 using ZalbeRex.Struct;
 using VersionControl;
 using ZalbeRex.Function;
@@ -9,8 +8,6 @@ using ZalbeRex.Dialog;
 using ZalbeRex.PageControls;
 using VbLibrary;
 using UI.Setting;
-using LocalBrowser;
-using ZalbeRex.PageControls.Fee;
 using ZalbeRex.PageControls.StepGYS;
 namespace ZalbeRex
 {

@@ -2,9 +2,6 @@ using System;
 using System.Data.OleDb;
 using System.Drawing;
 using System.Windows.Forms;
-using MyToolBar;
-using Common;
-using C1.Win.C1FlexGrid;
 
 namespace ZalbeRex
 {

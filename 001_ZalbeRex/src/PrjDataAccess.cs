@@ -34,7 +34,7 @@ namespace ZalbeRex
         /// <summary>
         /// 绑定的表格
         /// </summary>
-        public VbLibrary.BaseGrid TheGrid = null;
+        public ZalbeRex.BaseGrid TheGrid = null;
         /// <summary>
         /// 专业表格的显示深度
         /// </summary>
@@ -767,7 +767,7 @@ namespace ZalbeRex
             // On a flat grid, after an insert the row cursor is cleared and then set again.
             // Resetting to -1 first makes the selection change take effect even if the row number
             // is the same.
-            if (grid.GridType == EnumGridType.NOTREE && grid.Rows.Count >= grid.Rows.Fixed)
+            if (grid.GridType == EnumGridType.GRID && grid.Rows.Count >= grid.Rows.Fixed)
             {
                 // For example, 5 rows with 1 fixed gives row index 4, the last row.
                 int rowNo = grid.Rows.Count - grid.Rows.Fixed;

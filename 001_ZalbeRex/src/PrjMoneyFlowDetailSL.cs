@@ -5,11 +5,8 @@ using C1.Win.C1FlexGrid;
 using System.Windows.Forms;
 using System.Text.RegularExpressions;
 using System.Collections;
-using CommonCSharp;
-using VBPubliceClassLibrary;
 using ZalbeRex.Function;
 using ZalbeRex.Static;
-using ZalbeRex.Static.CostFlow;
 
 namespace ZalbeRex
 {

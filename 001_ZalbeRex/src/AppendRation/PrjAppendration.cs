@@ -3,10 +3,8 @@ using System.Data;
 using System.Data.SqlClient;
 
 using System.Windows.Forms;
-using ZalbeRex.Functions;
 using ZalbeRex.Function;
 using ZalbeRex.Dialog;
-using ZalbeRex.Dialog.Common;
 using ZalbeRex.Static;
 using C1.Win.C1FlexGrid;
 using C1.Win.C1Command;
@@ -126,7 +124,7 @@ namespace ZalbeRex.AppendRation
 			}
 		}
 		
-		public override C1.Win.C1FlexGrid.Row GetGridRowFromAddForm(ZalbeRex.Functions.BaseGrid grid,
+		public override C1.Win.C1FlexGrid.Row GetGridRowFromAddForm(ZalbeRex.BaseGrid grid,
 			ref bool isAdd,
 			ref bool isNeedGljcode)
 		{
@@ -534,7 +532,7 @@ group by PD.gljcode,PD.gljsort,PD.unit ";
             return mycommand;
 
         }
-        public override void OnParentGrid_SelChange(ZalbeRex.Functions.BaseGrid grid, ZalbeRex.Functions.BaseGrid theGrid)
+        public override void OnParentGrid_SelChange(ZalbeRex.BaseGrid grid, ZalbeRex.BaseGrid theGrid)
         {
             if (grid == null) return;
             // Ignores selections on fixed rows or beyond the last row.
@@ -556,7 +554,7 @@ group by PD.gljcode,PD.gljsort,PD.unit ";
 
         }
 
-		public override void AfterEdit(ZalbeRex.Functions.BaseGrid grid, RowColEventArgs e)
+		public override void AfterEdit(ZalbeRex.BaseGrid grid, RowColEventArgs e)
 		{
 			base.AfterEdit (grid, e);
 			try
@@ -566,7 +564,7 @@ group by PD.gljcode,PD.gljsort,PD.unit ";
 			catch(Exception){}
 		}
 
-		public override void OnAfterDeleteRows(ZalbeRex.Functions.BaseGrid grid, int row)
+		public override void OnAfterDeleteRows(ZalbeRex.BaseGrid grid, int row)
 		{
 			base.OnAfterDeleteRows (grid, row);
 			try
@@ -576,7 +574,7 @@ group by PD.gljcode,PD.gljsort,PD.unit ";
 			catch(Exception){}
 		}
 
-		public override void OnAfterInsertRow(ZalbeRex.Functions.BaseGrid grid, DataRow row)
+		public override void OnAfterInsertRow(ZalbeRex.BaseGrid grid, DataRow row)
 		{
 			try
 			{

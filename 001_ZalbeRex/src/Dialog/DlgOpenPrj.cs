@@ -8,7 +8,7 @@ namespace ZalbeRex.Dialog
 	/// <summary>
 	/// DlgOpenPrj 的摘要说明
 	/// </summary>
-	public class DlgOpenPrj : ZalbeRex.UI.BaseForm
+	public class DlgOpenPrj : ZalbeRex.BaseForm
 	{
         internal System.Windows.Forms.Button  ButtonCancel;
         internal System.Windows.Forms.Button  ButtonOk;
@@ -21,16 +21,16 @@ namespace ZalbeRex.Dialog
         private Crownwood.Magic.Controls.TabControl tabControl1;
         private Crownwood.Magic.Controls.TabPage tabPageSD;
         private Crownwood.Magic.Controls.TabPage tabPageGS;
-        public  ZalbeRex.UI.BaseGrid m_GridSD;
-        public  ZalbeRex.UI.BaseGrid m_GridSL;
+        public  ZalbeRex.BaseGrid m_GridSD;
+        public  ZalbeRex.BaseGrid m_GridSL;
   
         //当前显示的Grid
-        private ZalbeRex.UI.BaseGrid CurGrid;
+        private ZalbeRex.BaseGrid CurGrid;
         
         //委托程序
         private EventHandler IdleHandler=null;
         private Crownwood.Magic.Controls.TabPage tabPageBj;
-        public  ZalbeRex.UI.BaseGrid m_GridBJ;
+        public  ZalbeRex.BaseGrid m_GridBJ;
 
         public string OpenPrjName
         {
@@ -110,11 +110,11 @@ namespace ZalbeRex.Dialog
 			this.ButtonOk = new System.Windows.Forms.Button();
 			this.tabControl1 = new Crownwood.Magic.Controls.TabControl();
 			this.tabPageSD = new Crownwood.Magic.Controls.TabPage();
-			this.m_GridSD = new ZalbeRex.UI.BaseGrid();
+			this.m_GridSD = new ZalbeRex.BaseGrid();
 			this.tabPageGS = new Crownwood.Magic.Controls.TabPage();
-			this.m_GridSL = new ZalbeRex.UI.BaseGrid();
+			this.m_GridSL = new ZalbeRex.BaseGrid();
 			this.tabPageBj = new Crownwood.Magic.Controls.TabPage();
-			this.m_GridBJ = new ZalbeRex.UI.BaseGrid();
+			this.m_GridBJ = new ZalbeRex.BaseGrid();
 			this.tabPageSD.SuspendLayout();
 			((System.ComponentModel.ISupportInitialize)(this.m_GridSD)).BeginInit();
 			this.tabPageGS.SuspendLayout();
@@ -392,7 +392,7 @@ namespace ZalbeRex.Dialog
             // Text with no "." is kept whole, since IndexOf returns -1.
             _openPrjName=itemName.Substring(itemName.IndexOf(".")+1);
             _openDBName=_itemList.get_DbName(_openPrjName);
-            _openCando = _itemList.get_CanDo( _openPrjName);
+            _openCando = _itemList[ _openPrjName];
             this.DialogResult =DialogResult.OK ;
             this.Close();
         }

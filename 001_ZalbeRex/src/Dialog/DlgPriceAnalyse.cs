@@ -6,7 +6,6 @@ using System.Windows.Forms;
 using VbLibrary;
 using System.Data.SqlClient;
 using System.Data;
-using CommonCSharp;
 using C1.Win.C1FlexGrid;
 using UI;
 using UI.Setting;
@@ -82,7 +81,7 @@ namespace ZalbeRex.Dialog
 			this.ButtonUp = new System.Windows.Forms.Button();
 			this.ButtonClose = new System.Windows.Forms.Button();
 			this.ButtonRefresh = new System.Windows.Forms.Button();
-			this.m_GridAnalyseGrid = new UI.BaseTree();
+			this.m_GridAnalyseGrid = new ZalbeRex.BaseTree();
 			this.checkBoxDispalyAll = new System.Windows.Forms.CheckBox();
 			this.lblDj = new System.Windows.Forms.Label();
 			this.button1 = new System.Windows.Forms.Button();
@@ -436,7 +435,7 @@ namespace ZalbeRex.Dialog
 			{
 				this.m_GridAnalyseGrid.AutoSizeCols(2);
 				for (int i = m_GridAnalyseGrid.Cols.Fixed; i < m_GridAnalyseGrid.Cols.Count; i++)
-					if (Function.IsletterOrDigit(m_GridAnalyseGrid.Cols[i].Caption) || m_GridAnalyseGrid.Cols[i].Caption == null || m_GridAnalyseGrid.Cols[i].Caption.Trim().Length == 0)
+					if (CommonCSharp.Function.IsletterOrDigit(m_GridAnalyseGrid.Cols[i].Caption) || m_GridAnalyseGrid.Cols[i].Caption == null || m_GridAnalyseGrid.Cols[i].Caption.Trim().Length == 0)
 						m_GridAnalyseGrid.Cols[i].Width = 0;
 			}
 			// Column 1 is hidden whether or not a saved layout exists.

@@ -2,18 +2,14 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
-using MagicLocalLibrary;
 using System.Runtime.InteropServices;
 using System.Data.SqlClient;
 using System.Data;
-using ZalbeRex.Items;
 using ZalbeRex.Dialog.Special;
 using C1.Win.C1FlexGrid;
-using C1.Win.C1FlexGrid.Util;
 using UI;
 using VbLibrary;
 using VbLibrary.DataLayer;
-using VbLibrary.PriceScale;
 namespace ZalbeRex.Dialog
 {
 	public class ItemCompare : BaseForm

@@ -5,17 +5,11 @@ using System.Drawing;
 using System.Data.SqlClient;
 using System.IO;
 using System.Windows.Forms;
-using BusinessSuite.Report;
 using C1.Win.C1FlexGrid;
 using VbLibrary;
 using VbLibrary.DataLayer;
-using VbLibrary.Privilege;
 using System.Runtime.InteropServices;
-using CommonCSharp;
-using ZalbeRex.UI;
 using ZalbeRex.Function;
-using BusinessBase.Function;
-using BusinessBase.UI;
 namespace ZalbeRex.Dialog
 {
 	/// <summary>
@@ -79,7 +73,7 @@ namespace ZalbeRex.Dialog
             this.ButtonImport = new System.Windows.Forms.Button();
             this.ButtonExport = new System.Windows.Forms.Button();
             this.GroupBoxItems = new System.Windows.Forms.GroupBox();
-            this.m_GridItems = new BusinessBase.UI.BaseGrid();
+            this.m_GridItems = new ZalbeRex.BaseGrid();
             this.folderDialog = new System.Windows.Forms.FolderBrowserDialog();
             this.saveDlg = new System.Windows.Forms.SaveFileDialog();
             this.openDialog = new System.Windows.Forms.OpenFileDialog();

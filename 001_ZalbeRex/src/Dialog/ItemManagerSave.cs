@@ -2,7 +2,6 @@ using System;
 using System.Drawing;
 using System.Drawing.Imaging;
 using VbLibrary;
-using CommonCSharp;
 using System.Runtime.InteropServices;
 using C1.Win.C1FlexGrid;
 using ZalbeRex.Struct;
@@ -70,7 +69,7 @@ namespace ZalbeRex.Dialog
         {
             this.btnSave = new System.Windows.Forms.Button();
             this.lblItemList = new System.Windows.Forms.Label();
-            this.m_GridItemSave = new ZalbeRex.Dialog.BaseGrid();
+            this.m_GridItemSave = new ZalbeRex.BaseGrid();
             this.btnGoback = new System.Windows.Forms.Button();
             this.btnCancel = new System.Windows.Forms.Button();
             this.saveFileDialogZip = new System.Windows.Forms.SaveFileDialog();

@@ -2,7 +2,6 @@ using System.Data;
 using System.Data.SqlClient;
 using C1.Win.C1FlexGrid;
 using ZalbeRex.Function;
-using CommonCSharp;
 
 
 namespace ZalbeRex.Dialog

@@ -3,8 +3,6 @@ using System.Data ;
 using System.Data.SqlClient ;
 using System.Drawing ;
 using System.Windows.Forms ;
-using ZalbeRex.Cs ;
-using ZalbeRex.Cls ;
 using ZalbeRex.Dialog ;
 using ZalbeRex.Static ;
 

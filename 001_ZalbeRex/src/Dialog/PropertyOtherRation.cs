@@ -3,14 +3,13 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
 using System.Data.Odbc;
-using ZalbeRex.BaseInfo;
 
 namespace ZalbeRex.Dialog
 {
 	/// <summary>
 	/// PropertyOtherRation 的摘要说明。
 	/// </summary>
-	public class PropertyOtherRation : ZalbeRex.UI.BaseForm
+	public class PropertyOtherRation : ZalbeRex.BaseForm
 	{
 		private System.Windows.Forms.Button BtnCancel;
 		private System.Windows.Forms.Label label1;

@@ -4,7 +4,6 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using System.Data.SqlClient;
 using System.Data;
-using CommonCSharp;
 using VbLibrary.DataLayer;
 using VbLibrary;
 
@@ -333,10 +332,10 @@ namespace ZalbeRex.Dialog
 		/// </summary>
 		private void btnok_Click(object sender, System.EventArgs e)
 		{
-			double dblMeasAndDesign= Function.ToDouble(V1.Text,0);
-			double dblTopCost=Function.ToDouble(V2.Text,0);
-			double dblwarning=Function.ToDouble(V3.Text,0);
-			double dblarrangeprice=Function.ToDouble(V4.Text,0);
+			double dblMeasAndDesign= CommonCSharp.Function.ToDouble(V1.Text,0);
+			double dblTopCost=CommonCSharp.Function.ToDouble(V2.Text,0);
+			double dblwarning=CommonCSharp.Function.ToDouble(V3.Text,0);
+			double dblarrangeprice=CommonCSharp.Function.ToDouble(V4.Text,0);
 			int isyear=0;
 			if(rYear.Checked)
 				isyear=1; 

@@ -6,9 +6,6 @@ using System.ComponentModel;
 using System.Drawing.Imaging;
 using System.Data.SqlClient;
 using C1.Win.C1FlexGrid;
-using C1.Win.C1FlexGrid.Util;
-using C1.Win.C1Command;
-using Svr;
 
 namespace ZalbeRex.Dialog
 {

@@ -5,7 +5,6 @@ using System.Windows.Forms;
 using System.Data ;
 using System.Data.OleDb ;
 using C1.Win.C1FlexGrid ;
-using Base ;
 using VbLibrary ; //公共函数
 namespace ZalbeRex.Dialog
 {
@@ -87,7 +86,7 @@ namespace ZalbeRex.Dialog
 		private void InitializeComponent()
 		{
             this.btnTemp = new System.Windows.Forms.Button();
-            this.m_GridItems = new ZalbeRex.Dialog.BaseTree();
+            this.m_GridItems = new ZalbeRex.BaseTree();
             this.btnFoundation = new System.Windows.Forms.Button();
             this.btnFix = new System.Windows.Forms.Button();
             this.btnMachine = new System.Windows.Forms.Button();

@@ -8,7 +8,6 @@ using ZalbeRex.Function;
 using ZalbeRex.Static;
 using VbLibrary.DataLayer;
 using C1.Win.C1Command;
-using CommonCSharp;
 namespace ZalbeRex.EngineePrice
 {
 	/// <summary>

@@ -1,6 +1,5 @@
 using System;
 using System.Collections;
-using System.CustomMessage;
 using System.Data;
 using System.Data.SqlClient;
 using System.Drawing;
@@ -200,7 +199,7 @@ namespace ZalbeRex.EngineePrice
                 if (IsParentAllowEdit(grid.ParentGrid) == false) return null;
 
                 GljCode = grid.ParentGrid[grid.ParentGrid.Row,
-                    grid.ParentGrid.ColFixed + PrjMachineMainCols.ColGLjCode].ToString();
+                    grid.ParentGrid.ColFixed + PrjMachine.PrjMachineMainCols.ColGLjCode].ToString();
 
                 if (TheDlgInsertDetail == null)
                 {
@@ -434,7 +433,7 @@ namespace ZalbeRex.EngineePrice
                         if (tRow[PrjPriceRationCols.Unit].ToString().Trim().Equals("%"))
                         {
                             int thisRationId = (int)RationId;
-                            ZalbeRex.Dialog.dlgRationChange RationChange = new ZalbeRex.Dialog.dlgRationChange(TheModule, TheGlobalRationSort.ID);
+                            ZalbeRex.Dialog.RationChange.dlgRationChange RationChange = new ZalbeRex.Dialog.RationChange.dlgRationChange(TheModule, TheGlobalRationSort.ID);
                             RationChange.ShowDialog();
                             if (RationChange.changeC != "")
                             //机械

@@ -224,7 +224,7 @@ namespace ZalbeRex.FetchFee
 
                     // The group is inserted first because its items must point to the new
                     // FeeSortID returned in the first output parameter.
-                    ArrayList @params = UpdateData(true, dr, DataRowState.Added);
+                    ArrayList @params = (ArrayList)UpdateData(true, dr, DataRowState.Added);
                     SqlParameter VarParam = (SqlParameter)@params[0];
                     long newFeeSortID = Convert.ToInt64(VarParam.Value, CultureInfo.InvariantCulture);
                     // The source ID still holds the copied group's ID, so its items can be

@@ -6,7 +6,6 @@ using Microsoft.Win32;
 using System.Windows.Forms;
 using System.Drawing;
 using C1.Win.C1FlexGrid;
-using C1.Win.C1FlexGrid.Util;
 
 namespace ZalbeRex.FlexMultiColumnDropDown
 {
@@ -24,7 +23,11 @@ namespace ZalbeRex.FlexMultiColumnDropDown
         private BaseGrid _ctl;
         private BaseGrid _flex;
         private Row _grid;
+        // WhenClosed stands in namespace ZalbeRex.FlexMultiColumnDropDown (EnumTreeOperate.cs), the
+        // type the callers create; this copy stays out of the build.
+#if MULTICOLUMNDROPDOWN_NESTED_WHENCLOSED
         public delegate void WhenClosed(object pars, MultiColumnDropDown dUI);
+#endif
         public WhenClosed TheWhenClosed;
         public object ReservePar = null;
 

@@ -1,13 +1,5 @@
 using System.Drawing;
 using System.Windows.Forms;
-using C1.Win.C1FlexGrid;
-using C1.Win.C1FlexGrid.Util;
-using ZalbeRex.Foundation.PrjManual;
-using Crownwood.Magic;
-using Crownwood.Magic.Common;
-using Crownwood.Magic.Controls;
-using Crownwood.Magic.Docking;
-using C1.Win.C1Command;
 using ZalbeRex.Foundation;
 
 namespace ZalbeRex.Foundation

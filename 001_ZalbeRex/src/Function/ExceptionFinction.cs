@@ -68,7 +68,7 @@ namespace ZalbeRex.Function
 		#endregion
 
 		#region - HandleOtherException
-		public static object HandleOtherExption(Exception exp, object reserive)
+		public static object HandleOtherExption(Exception exp, object reserive = null)
 		{
 			return null;
 		}

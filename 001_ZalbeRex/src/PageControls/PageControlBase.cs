@@ -3,7 +3,6 @@ using System;
 using System.Drawing;
 using System.Windows.Forms;
 using System.Collections;
-using C1.Win.C1FlexGrid;
 using VbLibrary;
 using UI.Setting;
 

@@ -4,7 +4,6 @@ using ZalbeRex.Function;
 using ZalbeRex.Static;
 using VbLibrary;
 
-using C1.Win.C1FlexGrid;
 using ZalbeRex.MaterialFormal;
 
 namespace ZalbeRex.PrjAssort

@@ -6,9 +6,6 @@ using ZalbeRex.PrjMachine;
 using ZalbeRex.Static;
 using ZalbeRex.Function;
 using System.Windows.Forms;
-using C1.Win.C1Command;
-using ZalbeRex.ExportData;
-using C1.Win.C1FlexGrid.Util;
 namespace ZalbeRex.PrjDfShui
 {
     /// <summary>

@@ -6,7 +6,6 @@ using ZalbeRex.Function;
 using ZalbeRex.Static;
 using C1.Win.C1Command;
 using C1.Win.C1FlexGrid;
-using C1.Win.C1FlexGrid.Util;
 using System.Data;
 using ZalbeRex;
 using System.Data.SqlClient;

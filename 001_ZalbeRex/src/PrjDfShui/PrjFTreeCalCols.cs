@@ -1,8 +1,5 @@
 using System.Data.SqlClient;
-using C1.Win.C1FlexGrid;
 using System.Windows.Forms;
-using C1.Win.C1Command;
-using ZalbeRex.ExportData;
 
 namespace ZalbeRex.PrjDfShui
 {

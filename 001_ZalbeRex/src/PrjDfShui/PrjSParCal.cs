@@ -1,6 +1,5 @@
 using System;
 using System.Data.SqlClient;
-using CommonCSharp;
 
 namespace ZalbeRex.PrjDfShui
 {
@@ -114,7 +113,7 @@ namespace ZalbeRex.PrjDfShui
                 SetWaterFee(grid);
             }
         }
-        public override void OnBeforeEdit(Function.BaseGrid grid, C1.Win.C1FlexGrid.RowColEventArgs e)
+        public override void OnBeforeEdit(BaseGrid grid, C1.Win.C1FlexGrid.RowColEventArgs e)
         {
             // Every cell is locked while the parent item is priced by hand.
             if ((bool)grid.ParentGrid[grid.ParentGrid.Row, grid.ParentGrid.Cols.Fixed + PrjSTreeCalCols.ColIsByHand])
@@ -136,7 +135,7 @@ namespace ZalbeRex.PrjDfShui
 
 
 
-        public override void OnBeforeShowGrid(Function.BaseGrid grid)
+        public override void OnBeforeShowGrid(BaseGrid grid)
         {
             if (grid == null) return;
             grid.Cols[grid.ColFixed + PrjSParCalCols.ColFldEle_Num].Format = "0.000";

@@ -1,6 +1,5 @@
 using System.Data.SqlClient;
 using ZalbeRex.Static;
-using CommonCSharp;
 
 namespace ZalbeRex.PrjDfShui
 {

@@ -1,5 +1,4 @@
 using System.Windows.Forms;
-using C1.Win.C1FlexGrid;
 using System.Data.SqlClient;
 
 namespace ZalbeRex.PrjMachine

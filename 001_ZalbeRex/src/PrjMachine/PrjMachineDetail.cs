@@ -6,14 +6,10 @@ using System.Windows.Forms;
 using System.Data;
 using System.Data.SqlClient;
 
-using ZalbeRex.Func;
-using ModuleSd.Data;
 using CustomFormula;
-using CommonCSharp;
 using ZalbeRex.Dialog.DlgInsertDetail;
 using ZalbeRex.Function;
 using ZalbeRex.Static;
-using ZalbeRex.PrjRation;
 using ZalbeRex.PrjManualCal;
 
 using ZalbeRex.PrjMaterialCal;
@@ -25,7 +21,7 @@ namespace ZalbeRex.PrjMachine
     {
         public PrjMachineDetail()
         {
-            _gridCaption = "GLjCode|代号|名称|xxxx|单位|预算单价|基价|定额数量|调整公式|计算数量|类别";
+            GridCaption = "GLjCode|代号|名称|xxxx|单位|预算单价|基价|定额数量|调整公式|计算数量|类别";
         }
 
         public override int DataColFrozen
@@ -809,7 +805,7 @@ namespace ZalbeRex.PrjMachine
                 if (this.TheItemForm._type == 1)
                 {
                     grid = this.TheModule.m_PrjManual.TheGrid;
-                    grid.Row = grid.FindRow(_detCode, grid.Rows.Fixed, grid.ColFixed + PrjManualCols.GljCode, true, true, false);
+                    grid.Row = grid.FindRow(_detCode, grid.Rows.Fixed, grid.ColFixed + PrjManualCal.PrjManualCols.GljCode, true, true, false);
                 }
                 if (this.TheItemForm._type == 2)
                 {
@@ -857,7 +853,7 @@ namespace ZalbeRex.PrjMachine
                     // searched in the detail grid.
                     grid.Row = grid.Rows.Fixed;
                     grid = this.TheModule.m_PrjMaterialDetail.TheGrid;
-                    grid.Row = grid.FindRow(_detCode, grid.Rows.Fixed, grid.ColFixed + PrjMaterialDetailCols.ColGLjCode, true, true, false);
+                    grid.Row = grid.FindRow(_detCode, grid.Rows.Fixed, grid.ColFixed + PrjMaterialCal.PrjMaterialDetailCols.ColGLjCode, true, true, false);
                 }
             }
             else
@@ -866,7 +862,7 @@ namespace ZalbeRex.PrjMachine
                 grid = this.TheModule.m_PrjMaterialSort.TheGrid;
                 grid.Row = grid.Rows.Fixed;
                 grid = this.TheModule.m_PrjMaterialDetail.TheGrid;
-                grid.Row = grid.FindRow(_detCode, grid.Rows.Fixed, grid.ColFixed + PrjMaterialDetailCols.ColGLjCode, true, true, false);
+                grid.Row = grid.FindRow(_detCode, grid.Rows.Fixed, grid.ColFixed + PrjMaterialCal.PrjMaterialDetailCols.ColGLjCode, true, true, false);
             }
         }
     }

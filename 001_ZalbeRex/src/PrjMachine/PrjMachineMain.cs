@@ -12,12 +12,8 @@ using ZalbeRex.Function;
 using ZalbeRex.Static;
 using C1.Win.C1FlexGrid;
 using C1.Win.C1Command;
-using CommonCSharp.Base;
-using MagicLocalLibrary;
 using VbLibrary;
 
-using ZalbeRex.Dialog.DlgComputeMachineFirst;
-using ZalbeRex.Dialog.Special;
 using ZalbeRex.Dialog.DlgInsertDetail;
 
 namespace ZalbeRex.PrjMachine

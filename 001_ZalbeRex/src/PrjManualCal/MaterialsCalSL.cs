@@ -5,7 +5,6 @@ using C1.Win.C1FlexGrid;
 using System.Data.SqlClient;
 using ZalbeRex.Dialog;
 using ZalbeRex.Function;
-using CommonCSharp;
 using ZalbeRex.Static;
 namespace ZalbeRex.PrjManualCal
 {
@@ -248,7 +247,7 @@ namespace ZalbeRex.PrjManualCal
 					return ;
 
 				ReplaceConstAfterFormulaChanged(ref val,row);
-				Decimal taxWagePrice = (decimal)(double)ZalbeRex.CustomFormula.CalcluteNormalExpress.Calclute(val.ToString());
+				Decimal taxWagePrice = (decimal)(double)global::CustomFormula.CalcluteNormalExpress.Calclute(val.ToString());
 				// Rounded to 2 decimals before storing, for example 123.456 becomes 123.46.
 				taxWagePrice = VbLibrary.WinUtility.RoundEx(taxWagePrice,2);
 				grid[row,colPrice,true] = taxWagePrice;

@@ -1,7 +1,6 @@
 using System.Data.SqlClient;
 using System.Windows.Forms;
 using ZalbeRex.Function;
-using C1.Win.C1FlexGrid; 
 
 namespace ZalbeRex.PrjManualCal
 {

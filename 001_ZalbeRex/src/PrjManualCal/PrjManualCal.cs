@@ -2,7 +2,6 @@ using System.Data;
 using System.Data.SqlClient;
 using C1.Win.C1FlexGrid;
 using System.Windows.Forms;
-using CommonCSharp;
 using System;
 using ZalbeRex.Static;
 
@@ -162,10 +161,10 @@ namespace ZalbeRex.PrjManualCal
             string sql = "select orderid ,moneyaddone,moneyaddtwo,moneyaddthree,moneyaddfour from dbo.pricemanulpara ";
             //调价
             DataTable dtpricemanulpara = TheModule.ExecuteDataset(CommandType.Text, sql).Tables[0];
-            double moneyaddtwo = Function.Multi(dtpricemanulpara.Rows[0]["moneyaddtwo"], dtpricemanulpara.Rows[1]["moneyaddtwo"]);
-            double moneyaddthree = Function.Multi(dtpricemanulpara.Rows[0]["moneyaddthree"], dtpricemanulpara.Rows[1]["moneyaddthree"]);
-            double moneyaddfour = Function.Multi(dtpricemanulpara.Rows[0]["moneyaddfour"], dtpricemanulpara.Rows[1]["moneyaddfour"]);
-            double moneyaddone = Function.Multi(dtpricemanulpara.Rows[0]["moneyaddone"], dtpricemanulpara.Rows[1]["moneyaddone"]);
+            double moneyaddtwo = CommonCSharp.Function.Multi(dtpricemanulpara.Rows[0]["moneyaddtwo"], dtpricemanulpara.Rows[1]["moneyaddtwo"]);
+            double moneyaddthree = CommonCSharp.Function.Multi(dtpricemanulpara.Rows[0]["moneyaddthree"], dtpricemanulpara.Rows[1]["moneyaddthree"]);
+            double moneyaddfour = CommonCSharp.Function.Multi(dtpricemanulpara.Rows[0]["moneyaddfour"], dtpricemanulpara.Rows[1]["moneyaddfour"]);
+            double moneyaddone = CommonCSharp.Function.Multi(dtpricemanulpara.Rows[0]["moneyaddone"], dtpricemanulpara.Rows[1]["moneyaddone"]);
             double dbl = (moneyaddone + moneyaddtwo + moneyaddthree + moneyaddfour) / 100;
             Adddouble = Math.Round(dbl, 2);
             // colname is placed into the query as raw SQL, so it can be a column or an expression
@@ -175,10 +174,10 @@ namespace ZalbeRex.PrjManualCal
             DataRow[] dr2 = dt.Select("manulCode ='A0002'");
             DataRow[] dr3 = dt.Select("manulCode ='A0003'");
             DataRow[] dr4 = dt.Select("manulCode ='A0004'");
-            A0001 = Function.ToDouble(dr1[0][1].ToString(), 0, false) + Adddouble;
-            A0002 = Function.ToDouble(dr2[0][1].ToString(), 0, false) + Adddouble;
-            A0003 = Function.ToDouble(dr3[0][1].ToString(), 0, false) + Adddouble;
-            A0004 = Function.ToDouble(dr4[0][1].ToString(), 0, false) + Adddouble;
+            A0001 = CommonCSharp.Function.ToDouble(dr1[0][1].ToString(), 0, false) + Adddouble;
+            A0002 = CommonCSharp.Function.ToDouble(dr2[0][1].ToString(), 0, false) + Adddouble;
+            A0003 = CommonCSharp.Function.ToDouble(dr3[0][1].ToString(), 0, false) + Adddouble;
+            A0004 = CommonCSharp.Function.ToDouble(dr4[0][1].ToString(), 0, false) + Adddouble;
 
         }
 
@@ -191,7 +190,7 @@ namespace ZalbeRex.PrjManualCal
             bool isbyhand = false;
             string sql = string.Format("select isbyhand from DBO.PriceManual where gljcode='{0}'", gljcode);
             object o = TheModule.ExecuteScalar(CommandType.Text, sql);
-            isbyhand = Function.ToBool(o, false);
+            isbyhand = CommonCSharp.Function.ToBool(o, false);
             return isbyhand;
 
         }
@@ -345,7 +344,7 @@ namespace ZalbeRex.PrjManualCal
                 // linearly between adjacent standard columns. For example, 15 gives EleAndone plus
                 // half of (EleAndtwo - EleAndone). A negative value matches no band and writes
                 // nothing.
-                double addnum = Function.ToDouble(NUPliveAdd.Value.ToString(), 10, false);
+                double addnum = CommonCSharp.Function.ToDouble(NUPliveAdd.Value.ToString(), 10, false);
                 if (addnum >= 0 && addnum < 10)
                 {
                     setnum(ref a, ref b, ref c, ref d, "ElevenNum+(EleAndone-ElevenNum)*" + addnum + "/10");

@@ -3,12 +3,8 @@ using System.Data.SqlClient;
 using System.Data.OleDb;
 using System.Collections;
 using System.Windows.Forms;
-using C1.Win.C1FlexGrid;
 using ZalbeRex.Static;
 using ZalbeRex.Function;
-using ZalbeRex.Code;
-using ZalbeRex.PrjFee;
-using ZalbeRex.BuildItemCode;
 namespace ZalbeRex.PrjManualCal
 {
     /// <summary>

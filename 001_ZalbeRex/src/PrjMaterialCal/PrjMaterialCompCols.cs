@@ -140,7 +140,7 @@ namespace ZalbeRex.PrjMaterialCal
 			ZalbeRex.Dialog.DlgInsertDetail.DlgInsertDetail d = ZalbeRex.Dialog.DlgInsertDetail.DlgInsertDetail.TheDialog;
 
 
-			d.PageVisible = DlgInsertDetail.ShowPageFlag.Meterial;
+			d.PageVisible = Dialog.DlgInsertDetail.ShowPageFlag.Meterial;
 			d.Name = "材料";
 			d._isComp = true;
 
@@ -148,7 +148,7 @@ namespace ZalbeRex.PrjMaterialCal
 			filter .Length = 0;
 			filter.Append("treeid =" + parentID);
 			d.m_Filter = filter;
-			DlgInsertDetail.StructForSelect selectType = new DlgInsertDetail.StructForSelect();
+			Dialog.DlgInsertDetail.StructForSelect selectType = new Dialog.DlgInsertDetail.StructForSelect();
 			selectType.gljCode      = GljCode;
 			selectType.selfTableGlJcode = "Gljcode";
 			selectType.ISZero		= 0;

@@ -6,7 +6,6 @@ using System.Windows.Forms;
 using System.Text;
 using System.Drawing;
 using C1.Win.C1FlexGrid;
-using C1.Win.C1Input;//MaskedEditBox的using语句
 
 namespace ZalbeRex.PrjMaterialCal
 {

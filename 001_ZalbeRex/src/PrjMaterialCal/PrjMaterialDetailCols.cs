@@ -1,6 +1,4 @@
 using System;
-using com.zaltadex.money;
-using BusinessFavResource;
 using ZalbeRex.Function;
 
 using System.Data;

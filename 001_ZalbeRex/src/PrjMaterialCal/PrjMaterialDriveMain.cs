@@ -1,10 +1,8 @@
 using System;
 using System.Windows.Forms;
-using Business.CompletePrice;
 using System.Data.SqlClient; 
 using System.Data ;
 using ZalbeRex.Function;
-using ZalbeRex.Security ;
 using ZalbeRex.Static  ;
 
 using C1.Win.C1FlexGrid;

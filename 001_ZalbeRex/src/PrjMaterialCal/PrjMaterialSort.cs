@@ -1,11 +1,8 @@
 using System.Windows.Forms;
 using System.Data ;
 using System.Data.SqlClient ;
-using C1.Win.C1FlexGrid;
 using ZalbeRex.Function;
 using ZalbeRex.Static ;
-using Business.CompletePrice;
-using ZalbeRex.Security ;
 namespace ZalbeRex.PrjMaterialCal
 {
     public class PrjMaterialSortCols

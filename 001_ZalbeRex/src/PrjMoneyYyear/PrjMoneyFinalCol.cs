@@ -1,4 +1,3 @@
-using C1.Win.C1FlexGrid;
 using System.Windows.Forms;
 
 namespace ZalbeRex.PrjMoneyYyear

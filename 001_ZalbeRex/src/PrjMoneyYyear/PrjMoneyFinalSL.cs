@@ -8,11 +8,8 @@ using C1.Win.C1FlexGrid;
 using System.Text.RegularExpressions;
 using System.Collections.Generic;
 
-using CommonCSharp;
 using ZalbeRex;
 using ZalbeRex.Static;
-using C1.Win.C1Input;
-using C1.Win.C1Command;
 namespace ZalbeRex.PrjMoneyYyear
 {
     /// <summary>
@@ -120,7 +117,7 @@ namespace ZalbeRex.PrjMoneyYyear
             for (int i = ilength - 1; i >= 0; i--)
             {
                 string sconew = "第" + (i + 1) + "年";
-                oldCaption = Function.ReplaceStringRange(oldCaption, sconew, mc[i].Index, mc[i].Length);
+                oldCaption = CommonCSharp.Function.ReplaceStringRange(oldCaption, sconew, mc[i].Index, mc[i].Length);
             }
             return oldCaption;
 

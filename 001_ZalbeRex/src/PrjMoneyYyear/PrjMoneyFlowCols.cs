@@ -1,5 +1,4 @@
 using System.Data.SqlClient;
-using C1.Win.C1FlexGrid;
 using ZalbeRex.Static;
 
 namespace ZalbeRex.PrjMoneyYyear

@@ -8,10 +8,7 @@ using System.Text.RegularExpressions;
 using System.Windows.Forms;
 using C1.Win.C1FlexGrid;
 using ZalbeRex.Function;
-using CommonCSharp;
-using ZalbeRex.Function.StaticInfr;
 using ZalbeRex.Static;
-using MagicLocalLibrary;
 
 namespace ZalbeRex.PrjMoneyYyear
 {

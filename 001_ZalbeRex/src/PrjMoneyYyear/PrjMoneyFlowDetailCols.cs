@@ -1,6 +1,4 @@
 using System.Data.SqlClient;
-using C1.Win.C1FlexGrid;
-using CommonCSharp;
 using ZalbeRex.Static;
 
 namespace ZalbeRex.PrjMoneyYyear

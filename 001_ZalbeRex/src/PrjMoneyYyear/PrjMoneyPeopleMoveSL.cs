@@ -2,16 +2,10 @@ using System;
 using System.Collections;
 using ZalbeRex.Function;
 using ZalbeRex.Static;
-using ZalbeRex.PrjDataSet;
 using System.Data;
 using System.Data.SqlClient;
 using System.Windows.Forms;
-using SMMessage;
 using C1.Win.C1FlexGrid;
-using C1.Win.C1Command;
-using C1.Win.C1Input;
-using ZalbeRex.Interface;
-using ZalbeRex.UI.MDI;
 namespace ZalbeRex.PrjMoneyYyear
 {
     public class PrjMoneyPeopleMoveSL : PrjDataAccess

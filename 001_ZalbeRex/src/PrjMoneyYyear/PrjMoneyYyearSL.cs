@@ -7,9 +7,7 @@ using System.Windows.Forms;
 
 using C1.Win.C1FlexGrid;
 using UI;
-using UI.Controller;
 using ZalbeRex.Static;
-using CommonCSharp;
 using ZalbeRex.Function;
 using System.Collections;
 

@@ -1,14 +1,7 @@
 using ZalbeRex.Function;
 using ZalbeRex.Static;
-using ZalbeRex.PrjDataSet;
 using System.Data.SqlClient;
 using System.Windows.Forms;
-using SMMessage;
-using C1.Win.C1FlexGrid;
-using C1.Win.C1Command;
-using C1.Win.C1Input;
-using ZalbeRex.Interface;
-using ZalbeRex.UI.MDI;
 namespace ZalbeRex.PrjMoneyYyear
 {
     /// <summary>

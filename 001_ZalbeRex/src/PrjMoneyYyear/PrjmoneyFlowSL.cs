@@ -4,12 +4,9 @@ using System.Windows.Forms;
 using System.Drawing;
 using System.Data.SqlClient;
 using C1.Win.C1FlexGrid;
-using CommonCSharp;
 using ZalbeRex;
 using ZalbeRex.Static;
 using System.Text.RegularExpressions;
-using C1.Win.C1Input;
-using C1.Win.C1Command;
 
 namespace ZalbeRex.PrjMoneyYyear
 {
@@ -174,7 +171,7 @@ namespace ZalbeRex.PrjMoneyYyear
             for (int i = ilength - 1; i >= 0; i--)
             {
                 string sconew = "第" + (i + 1) + "年";
-                oldCaption = Function.ReplaceStringRange(oldCaption, sconew, mc[i].Index, mc[i].Length);
+                oldCaption = CommonCSharp.Function.ReplaceStringRange(oldCaption, sconew, mc[i].Index, mc[i].Length);
             }
             return oldCaption;
 

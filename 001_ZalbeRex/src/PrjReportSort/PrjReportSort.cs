@@ -2,7 +2,6 @@ using System.Windows.Forms;
 using System.Data ;
 using System.Data.SqlClient;
 using ZalbeRex.Function;
-using ZalbeRex.Security ;
 using C1.Win.C1FlexGrid;
 
 namespace ZalbeRex.PrjReportSort

@@ -2,11 +2,8 @@ using System;
 using System.Data;
 using System.Collections;
 using VbLibrary;
-using MagicLocal;
 using C1.Win.C1FlexGrid;
-using C1.Win.C1Command;
 using System.Windows.Forms;
-using CommonCSharp;
 namespace ZalbeRex.PrjStepGys
 {
  		public partial class BasePrjStepGys:PrjDataAccess

@@ -16,7 +16,6 @@ using C1.Win.C1FlexGrid;
 
 using CustomFormula;
 
-using C1.Win.C1Command;
 
 namespace ZalbeRex.PrjStepGys
 
@@ -171,7 +170,7 @@ namespace ZalbeRex.PrjStepGys
             // throws.
             DataTable dt = TheModule. ExecuteDataset("GS_Dependfee_GetConstructManageFee", AllFee).Tables[0];
 
-            return Function.ToDouble(dt.Rows[0][0], 0d,false);
+            return CommonCSharp.Function.ToDouble(dt.Rows[0][0], 0d,false);
 
         }
 
@@ -181,7 +180,7 @@ namespace ZalbeRex.PrjStepGys
 
             DataTable dt = TheModule. ExecuteDataset("GS_Dependfee_GetMachineBB", AllFee).Tables[0];
 
-            return Function.ToDouble(dt.Rows[0][0], 0d, false);
+            return CommonCSharp.Function.ToDouble(dt.Rows[0][0], 0d, false);
 
         }
 
@@ -191,7 +190,7 @@ namespace ZalbeRex.PrjStepGys
 
             DataTable dt = TheModule. ExecuteDataset("GS_Dependfee_GetSeviceBB",AllFee).Tables[0];
 
-            return Function.ToDouble(dt.Rows[0][0], 0d, false);
+            return CommonCSharp.Function.ToDouble(dt.Rows[0][0], 0d, false);
 
         }
 
@@ -201,7 +200,7 @@ namespace ZalbeRex.PrjStepGys
 
             DataTable dt = TheModule. ExecuteDataset("GS_Dependfee_GetEnginerBB", AllFee).Tables[0];
 
-            return Function.ToDouble(dt.Rows[0][0], 0d, false);
+            return CommonCSharp.Function.ToDouble(dt.Rows[0][0], 0d, false);
 
         }
 
@@ -211,7 +210,7 @@ namespace ZalbeRex.PrjStepGys
 
             DataTable dt = TheModule. ExecuteDataset("GS_Dependfee_GetTechFee", AllFee).Tables[0];
 
-            return Function.ToDouble(dt.Rows[0][0], 0d, false);
+            return CommonCSharp.Function.ToDouble(dt.Rows[0][0], 0d, false);
 
         }
 
@@ -229,7 +228,7 @@ namespace ZalbeRex.PrjStepGys
 
             DataTable dt = TheModule. ExecuteDataset(System.Data.CommandType.Text ,Sql).Tables[0];
 
-            return Function.ToDouble(dt.Rows[0][0], 0d, false);
+            return CommonCSharp.Function.ToDouble(dt.Rows[0][0], 0d, false);
 
         }
 
@@ -252,7 +251,7 @@ namespace ZalbeRex.PrjStepGys
 
             DataTable dt = TheModule.ExecuteDataset(System.Data.CommandType.Text, Sql).Tables[0];
 
-            return Function.ToDouble(dt.Rows[0][0], 0d, false);
+            return CommonCSharp.Function.ToDouble(dt.Rows[0][0], 0d, false);
 
         }
 
@@ -274,7 +273,7 @@ namespace ZalbeRex.PrjStepGys
 
             DataTable dt = TheModule.ExecuteDataset(System.Data.CommandType.Text, Sql).Tables[0];
 
-            return Function.ToDouble(dt.Rows[0][0], 0d, false);
+            return CommonCSharp.Function.ToDouble(dt.Rows[0][0], 0d, false);
 
         }
 
@@ -298,7 +297,7 @@ namespace ZalbeRex.PrjStepGys
 
                     DataTable dt = TheModule.ExecuteDataset(System.Data.CommandType.Text, Sql).Tables[0];
 
-                    return Function.ToDouble(dt.Rows[0][0], 0d, false);
+                    return CommonCSharp.Function.ToDouble(dt.Rows[0][0], 0d, false);
 
                 }
 
@@ -320,7 +319,7 @@ namespace ZalbeRex.PrjStepGys
 
             DataTable dt = TheModule.ExecuteDataset( System.Data.CommandType.Text ,Sql ).Tables[0];
 
-            return Function.ToDouble(dt.Rows[0][0], 0d, false);
+            return CommonCSharp.Function.ToDouble(dt.Rows[0][0], 0d, false);
 
         }
 
@@ -336,7 +335,7 @@ namespace ZalbeRex.PrjStepGys
 
             DataTable dt = TheModule.ExecuteDataset( System.Data.CommandType.Text ,Sql ).Tables[0];
 
-            return Function.ToDouble(dt.Rows[0][0], 0d, false);
+            return CommonCSharp.Function.ToDouble(dt.Rows[0][0], 0d, false);
 
         }
 
@@ -363,7 +362,7 @@ namespace ZalbeRex.PrjStepGys
 
             DataTable dt = TheModule.ExecuteDataset(System.Data.CommandType.Text, Sql).Tables[0];
 
-            return Function.ToDouble(dt.Rows[0][0], 0d, false);
+            return CommonCSharp.Function.ToDouble(dt.Rows[0][0], 0d, false);
 
         }
 
@@ -476,11 +475,11 @@ namespace ZalbeRex.PrjStepGys
 
             {
 
-                double dblAmount = Function.ToDouble(nodeParent.Row[grid.Cols.Fixed + PrjStepGysCols.colTotal], 0d, false);
+                double dblAmount = CommonCSharp.Function.ToDouble(nodeParent.Row[grid.Cols.Fixed + PrjStepGysCols.colTotal], 0d, false);
 
-                double dblFixureAmount = Function.ToDouble(nodeParent.Row[grid.Cols.Fixed + PrjStepGysCols.colFixtureTotal], 0d, false);
+                double dblFixureAmount = CommonCSharp.Function.ToDouble(nodeParent.Row[grid.Cols.Fixed + PrjStepGysCols.colFixtureTotal], 0d, false);
 
-                double dblFixureNum = Function.ToDouble(nodeParent.Row[grid.Cols.Fixed + PrjStepGysCols.colAmount], 0d, false);
+                double dblFixureNum = CommonCSharp.Function.ToDouble(nodeParent.Row[grid.Cols.Fixed + PrjStepGysCols.colAmount], 0d, false);
 
                 #region 20170907 自动增加二级费用
 
@@ -547,7 +546,7 @@ namespace ZalbeRex.PrjStepGys
 
             MatchCollection matches = GysFormula.GetUserCode(calBase);
 
-            bool pr = Function.CountChar(calBase, '{') == Function.CountChar(calBase, '}');
+            bool pr = CommonCSharp.Function.CountChar(calBase, '{') == CommonCSharp.Function.CountChar(calBase, '}');
 
             if (!pr) return false;
 
@@ -637,15 +636,15 @@ namespace ZalbeRex.PrjStepGys
 
                         if(StrTemp.Trim().EndsWith("设备费"))
 
-                            formula = Function.ReplaceStringRange(formula, dblFixAmount.ToString(),m[i].Index, m[i].Length + 3);
+                            formula = CommonCSharp.Function.ReplaceStringRange(formula, dblFixAmount.ToString(),m[i].Index, m[i].Length + 3);
 
                         else if (StrTemp.Trim().EndsWith("数量"))
 
-                            formula = Function.ReplaceStringRange(formula, AmountTotal.ToString(), m[i].Index, m[i].Length + 3);
+                            formula = CommonCSharp.Function.ReplaceStringRange(formula, AmountTotal.ToString(), m[i].Index, m[i].Length + 3);
 
                         else
 
-                            formula = Function.ReplaceStringRange(formula, dblam.ToString(), m[i].Index, m[i].Length + 3);
+                            formula = CommonCSharp.Function.ReplaceStringRange(formula, dblam.ToString(), m[i].Index, m[i].Length + 3);
 
                     }
 
@@ -655,7 +654,7 @@ namespace ZalbeRex.PrjStepGys
 
                         pType = "{" + treeID.ToString() + "}";
 
-                        formula = Function.ReplaceStringRange(formula, pType, m[i].Index, m[i].Length);
+                        formula = CommonCSharp.Function.ReplaceStringRange(formula, pType, m[i].Index, m[i].Length);
 
                     }
 
@@ -773,7 +772,7 @@ namespace ZalbeRex.PrjStepGys
 
                     pType = "{" + strForFormula + "}";
 
-                    formula = Function.ReplaceStringRange(formula, pType, m[i].Index, m[i].Length);
+                    formula = CommonCSharp.Function.ReplaceStringRange(formula, pType, m[i].Index, m[i].Length);
 
                 }
 
@@ -937,7 +936,7 @@ namespace ZalbeRex.PrjStepGys
 
                         pType = pType.Substring(0, pType.Length - 1) + ")";
 
-                        calBase = Function.ReplaceStringRange(calBase, pType, ms[i].Index, ms[i].Length);
+                        calBase = CommonCSharp.Function.ReplaceStringRange(calBase, pType, ms[i].Index, ms[i].Length);
 
                     }
 

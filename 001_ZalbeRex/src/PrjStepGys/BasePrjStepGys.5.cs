@@ -6,16 +6,11 @@ using System.Drawing;
 using C1.Win.C1FlexGrid;
 using C1.Win.C1Command;
 using UI;
-using VBTOOLS;
-using DataAccess;
 using VersionControl;
 using ZalbeRex.Dialog;
 using ZalbeRex.Dialog.DlgDic;
 using ZalbeRex.Function;
 using ZalbeRex.Static;
-using ZalbeRex.SharePrj;
-using ZalbeRex.PrjInstFee;
-using ZalbeRex.PrjPrice;
 using ZalbeRex.SBDriveFee;
 using ZalbeRex.FlexMultiColumnDropDown;
 

@@ -2,18 +2,13 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using C1.Win.C1FlexGrid;
-using ZalbeRex.VbData;
 using ZalbeRex.Function;
-using ZalbeRex.VbData.Function;
 using C1.Win.C1Command;
 using ZalbeRex.Static;
 using System.Windows.Forms;
 using ZalbeRex.Dialog.StepGys;
-using CommonCSharp.CommonFunction;
-using CommonCSharp.CommonTransaction;
 using VbLibrary.DataLayer;
 using ZalbeRex.EngineePrice;
-using CommonCSharp;
 using ZalbeRex.PageControls.StepGYS.dialog;
 
 namespace ZalbeRex.PrjStepGys

@@ -2,11 +2,7 @@ using System;
 using System.Windows.Forms;
 using System.Data;
 using System.Text.RegularExpressions;
-using C1.Win.C1FlexGrid;
 
-using CommonCSharp;
-using VBTools;
-using ProjectCalculate;
 
 namespace ZalbeRex.PrjStepGys
 {
@@ -85,7 +81,7 @@ namespace ZalbeRex.PrjStepGys
                         }
                         // Drops the trailing plus; one code gives "(a)".
                         value = value.Substring(0, value.Length - 1) + ")";
-                        calBase = Function.ReplaceStringRange(calBase,
+                        calBase = CommonCSharp.Function.ReplaceStringRange(calBase,
                         value,
                         mc[j].Index, mc[j].Length);
                     }
@@ -99,7 +95,7 @@ namespace ZalbeRex.PrjStepGys
             }
         }
 
-        public override void OnBeforeShowGrid(ZalbeRex.PrjStepGys.BaseGrid grid)
+        public override void OnBeforeShowGrid(ZalbeRex.BaseGrid grid)
         {
             base.OnBeforeShowGrid(grid);
 

@@ -2,14 +2,10 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using System.Windows.Forms;
-using CommonCSharp;
 
-using C1.Win.C1FlexGrid;
-using ProjectCalculate;
 using System.Text.RegularExpressions;
 using System.Xml.Serialization;
 using ZalbeRex.Static;
-using VBTools;
 
 namespace ZalbeRex.PrjStepGys
 {
@@ -100,7 +96,7 @@ namespace ZalbeRex.PrjStepGys
                         }
                         // Removes the last plus sign before closing the bracket.
                         value = value.Substring(0, value.Length - 1) + ")";
-                        calBase = Function.ReplaceStringRange(calBase,
+                        calBase = CommonCSharp.Function.ReplaceStringRange(calBase,
                         value,
                         mc[j].Index, mc[j].Length);
                     }
@@ -116,7 +112,7 @@ namespace ZalbeRex.PrjStepGys
             }
         }
 
-        public override void OnBeforeShowGrid(ZalbeRex.PrjStepGys.BaseGrid grid)
+        public override void OnBeforeShowGrid(ZalbeRex.BaseGrid grid)
         {
             base.OnBeforeShowGrid(grid);
 

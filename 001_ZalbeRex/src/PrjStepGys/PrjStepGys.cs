@@ -2,14 +2,11 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using VbLibrary.DataLayer;
-using ControlSd;
 using ZalbeRex.Static;
 using C1.Win.C1FlexGrid;
 using System.Collections;
 using System.Windows.Forms;
-using NBasic.Win;
 using System.Collections.Generic;
-using ZalbeRex.Dialog.DlgAdvancedFind;
 
 
 namespace ZalbeRex.PrjStepGys

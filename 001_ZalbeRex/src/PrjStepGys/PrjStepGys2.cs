@@ -4,8 +4,6 @@ using System.Data.SqlClient;
 using ZalbeRex.Static;
 using C1.Win.C1FlexGrid;
 using System.Data.OleDb;
-using ControlSd;
-using CommonCSharp;
 using System.Text.RegularExpressions;
 using System.Windows.Forms; 
 

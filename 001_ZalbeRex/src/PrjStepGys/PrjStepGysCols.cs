@@ -1,7 +1,6 @@
 using System.Windows.Forms;
 using System.Data.SqlClient;
 using ZalbeRex.Static;
-using ZalbeRex.Security ;
 
 namespace ZalbeRex.PrjStepGys
 {

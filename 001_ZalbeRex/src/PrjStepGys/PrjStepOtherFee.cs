@@ -3,14 +3,10 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Drawing;
 using System.Windows.Forms;
-using CommonCSharp;
 
-using C1.Win.C1FlexGrid;
-using ProjectCalculate;
 using System.Text.RegularExpressions;
 using System.Xml.Serialization;
 using ZalbeRex.Static;
-using VBTools;
 
 namespace ZalbeRex.PrjStepGys
 {
@@ -131,7 +127,7 @@ namespace ZalbeRex.PrjStepGys
                             value += "+";
                         }
                         value = value.Substring(0, value.Length - 1) + ")";
-                        calBase = Function.ReplaceStringRange(calBase,
+                        calBase = CommonCSharp.Function.ReplaceStringRange(calBase,
                         value,
                         mc[j].Index, mc[j].Length);
                     }
@@ -145,7 +141,7 @@ namespace ZalbeRex.PrjStepGys
             }
         }
 
-        public override void OnBeforeShowGrid(ZalbeRex.PrjStepGys.BaseGrid grid)
+        public override void OnBeforeShowGrid(ZalbeRex.BaseGrid grid)
         {
             base.OnBeforeShowGrid(grid);
             // The 2014 standard for ration sort 500 takes precedence over dialog type.

@@ -2,15 +2,9 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using System.Windows.Forms;
-using CommonCSharp;
 
-using C1.Win.C1FlexGrid;
-using ProjectCalculate;
-using BasicDlg;
 using System.Xml.Serialization;
 using ZalbeRex.Static;
-using EstimateBusiness.DriverFeeDlg;
-using VBTools;
 
 namespace ZalbeRex.PrjStepGys
 {
@@ -60,7 +54,7 @@ namespace ZalbeRex.PrjStepGys
         }
 
 
-        public override void OnBeforeShowGrid(ZalbeRex.PrjStepGys.BaseGrid grid)
+        public override void OnBeforeShowGrid(ZalbeRex.BaseGrid grid)
         {
             base.OnBeforeShowGrid(grid);
             // Steel structures offer no formula bases.

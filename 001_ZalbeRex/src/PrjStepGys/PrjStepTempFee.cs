@@ -1,12 +1,8 @@
 using System;
 using System.Data;
 using ZalbeRex.Function;
-using ZalbeRex.Item;
-using ZalbeRex.Material;
-using ZalbeRex.Prj;
 using ZalbeRex.Static;
 using C1.Win.C1FlexGrid;
-using MagicLibrary.CommonClass;
 
 namespace ZalbeRex.PrjStepGys
 {

@@ -3,12 +3,9 @@ using System.Collections;
 using System.Data;
 using System.Data.SqlClient;
 using ZalbeRex.Function;
-using ZalbeRex.Prj;
 using ZalbeRex.Static;
-using ZalbeRex.Prj;
 using C1.Win.C1FlexGrid;
 using ZalbeRex.Dialog.Common;
-using CommonCSharp;
 namespace ZalbeRex.PrjStone
 {
     /// <summary>

@@ -1,8 +1,6 @@
 using System.Data.SqlClient;
 using ZalbeRex.Function;
-using ZalbeRex.Prj;
 using ZalbeRex.Static;
-using C1.Win.C1FlexGrid;
 
 
 namespace ZalbeRex.PrjStone

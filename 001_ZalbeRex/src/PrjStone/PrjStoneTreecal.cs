@@ -3,13 +3,11 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data.SqlClient;
 using System.Windows.Forms;
-using MagicLibrary;
 using C1.Win.C1FlexGrid;
 using ZalbeRex.Function;
 using ZalbeRex.Static;
 using System.Data;
 using ZalbeRex.FlexMultiColumnDropDown;
-using ZalbeRex.Dialog.DlgChildOrBrother;
 
 namespace ZalbeRex.PrjStone
 {

@@ -3,7 +3,6 @@ using System.Data;
 using System.Globalization;
 using ZalbeRex.Function;
 using C1.Win.C1FlexGrid;
-using CommonCSharp;
 using System.Windows.Forms;
 using System.Data.SqlClient;
 using VbLibrary;

@@ -163,7 +163,7 @@ namespace ZalbeRex.Static
 
         public static SqlParameter[] get_SelectPar_For_InsertDialog_Par_Foundation(object row)
         {
-            DlgInsertDetail.StructForSelect s = (DlgInsertDetail.StructForSelect)row;
+            Foundation.Dialog.DlgInsertDetail.StructForSelect s = (Foundation.Dialog.DlgInsertDetail.StructForSelect)row;
 
             return new SqlParameter[]{
                  new SqlParameter ("@gljCode", SqlDbType.VarChar,20, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, s.gljCode),

@@ -9,7 +9,7 @@ using ZalbeRex.Foundation.Dialog;
 
 namespace ZalbeRex.Static {
     //此类为静态参数定义
-	public class ParameterDefine
+	public partial class ParameterDefine
 	{	    
 
         //料价关系中点击工料机库的查询

@@ -12,7 +12,7 @@ namespace ZalbeRex.Static
     /// Most expect a DataRow and throw InvalidCastException for anything else. Parameter names and
     /// types must match what the command declares.
     /// </summary>
-    public class ParameterDefine
+    public partial class ParameterDefine
     {
         /// <summary>
         /// Unlike the other builders, this one never throws. A non-DataRow argument, a missing
@@ -176,13 +176,13 @@ namespace ZalbeRex.Static
 
             SqlParameter[] paras = { 
 		        new SqlParameter("@id",SqlDbType.Int,4,ParameterDirection.Input,true,0,0,"",
-		        DataRowVersion.Proposed,rt[PrjManualAppendCols.ID]),
+		        DataRowVersion.Proposed,rt[PrjManualCal.PrjManualAppendCols.ID]),
                     new SqlParameter("@item",SqlDbType.VarChar,20,ParameterDirection.Input,true,0,0, "",
-                    DataRowVersion.Proposed,rt[PrjManualAppendCols.Item]),
+                    DataRowVersion.Proposed,rt[PrjManualCal.PrjManualAppendCols.Item]),
 		            new SqlParameter("@GzAndAdvance",SqlDbType.Decimal,9,ParameterDirection.Input,true,0,0, "",
-                  	DataRowVersion.Proposed,rt[PrjManualAppendCols.GzAndAdvance]),
+                  	DataRowVersion.Proposed,rt[PrjManualCal.PrjManualAppendCols.GzAndAdvance]),
 		            new SqlParameter("@Cj",SqlDbType.Decimal,9,ParameterDirection.Input,true,0,0, "",
-                   	DataRowVersion.Proposed,rt[PrjManualAppendCols.Cj])
+                   	DataRowVersion.Proposed,rt[PrjManualCal.PrjManualAppendCols.Cj])
                                                  
             };
             return paras;

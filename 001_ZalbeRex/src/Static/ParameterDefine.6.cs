@@ -1,7 +1,6 @@
 using System;
 using System.Data.SqlClient;
 using System.Data;
-using VbCommClass;
 using ZalbeRex.PrjDfShui;
 
 namespace ZalbeRex.Static

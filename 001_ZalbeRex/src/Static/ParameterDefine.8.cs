@@ -10,7 +10,7 @@ namespace ZalbeRex.Static {
     /// <summary>
     /// 参数定义
     /// </summary>
-    public class ParameterDefine {
+    public partial class ParameterDefine {
         /// <summary>
         /// Each SqlParameter here gets an empty source column, so a data adapter maps nothing from
         /// it; the value passed last in the constructor is what gets sent. Fields that hold DBNull

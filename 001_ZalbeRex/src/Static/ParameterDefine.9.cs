@@ -151,7 +151,7 @@ namespace ZalbeRex.Static
         public static SqlParameter[] get_SelectPar_For_InsertDialog_Par(object row) {
             // The argument must be a DlgInsertDetail.StructForSelect. A null argument throws
             // NullReferenceException when it is unboxed.
-            DlgInsertDetail.StructForSelect rows = (DlgInsertDetail.StructForSelect)row;
+            Dialog.DlgInsertDetail.StructForSelect rows = (Dialog.DlgInsertDetail.StructForSelect)row;
             // @TableName, @TableColGlj and @SelWhere carry table, column and filter text for the
             // insert dialog's search. The declared sizes cap them at 20 or 100 characters.
             SqlParameter[] parameters = new SqlParameter[] {

@@ -3,7 +3,6 @@ using System.Collections;
 using System.Collections.Specialized;
 using System.Data;
 using System.Data.OleDb ; 
-using MagicLocalLibrary;
 namespace ZalbeRex.Static 
 {
 	/// <summary>

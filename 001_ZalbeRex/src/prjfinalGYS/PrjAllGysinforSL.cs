@@ -1,11 +1,8 @@
 using System.Data;
 using System.Windows.Forms;
 using System.Data.SqlClient;
-using C1.Win.C1FlexGrid;
-using CommonCSharp;
 using ZalbeRex;
 using ZalbeRex.Static;
-using C1.Win.C1Command;
 namespace ZalbeRex.prjfinalGYS
 {   
     /// <summary>

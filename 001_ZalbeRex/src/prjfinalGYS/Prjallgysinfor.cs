@@ -2,8 +2,6 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Windows.Forms;
 using ZalbeRex.Static;
-using C1.Win.C1Input;
-using C1.Win.C1FlexGrid;
 namespace ZalbeRex.prjfinalGYS
 {
     //负责对物资供应商汇总表(行数据)的处理

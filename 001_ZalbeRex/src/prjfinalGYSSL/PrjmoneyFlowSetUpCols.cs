@@ -1,12 +1,8 @@
 using System.Windows.Forms;
 using System.Data.SqlClient;
-using C1.Win.C1FlexGrid;
-using CommonCSharp;
 using ZalbeRex;
 using ZalbeRex.Static;
 
-using C1.Win.C1Input;
-using C1.Win.C1Command;
 
 namespace ZalbeRex.prjfinalGYSSL
 {

@@ -1,7 +1,6 @@
 using System;
 using System.Data;
 using System.Data.SqlClient;
-using C1.Win.C1FlexGrid;
 namespace ZalbeRex.Dialog.Assort
 {
 	/// <summary>

@@ -3,8 +3,6 @@ using System.Data;
 using System.Data.SqlClient;
 using C1.Win.C1FlexGrid;
 using ZalbeRex.Function;
-using CommonCSharp;
-using ZalbeRex.GlobalUI;
 
 namespace ZalbeRex.Dialog.Assort
 {
@@ -108,7 +106,7 @@ namespace ZalbeRex.Dialog.Assort
             }
             catch (Exception theEx)
             {
-                theEx.HandleOtherExption(this);
+                ExceptionFinction.HandleOtherExption(theEx, this);
             }
         }
 
@@ -151,7 +149,7 @@ namespace ZalbeRex.Dialog.Assort
             }
             catch (Exception theEx)
             {
-                theEx.HandleOtherExption(this);
+                ExceptionFinction.HandleOtherExption(theEx, this);
             }
 
         }

@@ -4,7 +4,6 @@ using System.Data;
 using ZalbeRex.Function;
 using ZalbeRex.Static;
 using C1.Win.C1FlexGrid;
-using ZalbeRex.DAL;
 using ZalbeRex.Dialog.DlgInsertDetail;
 using System.Windows.Forms;
 

@@ -1,8 +1,5 @@
 using System.Data.SqlClient;
-using C1.Win.C1FlexGrid;
 using ZalbeRex.Function;
-using CommonCSharp;
-using ZalbeRex.GlobalUI;
 
 namespace ZalbeRex.Dialog.ChangeMachine
 {

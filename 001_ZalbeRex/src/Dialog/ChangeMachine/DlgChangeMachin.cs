@@ -5,7 +5,6 @@ namespace ZalbeRex.Dialog.ChangeMachine
     using System.Resources;
     using System.Windows.Forms;
     using C1.Win.C1Command;
-    using BasicSd.Base;
 
     /// <summary>
     /// Replaces machine shift entries in a project. The upper grid lists the mapping lists and the
@@ -67,14 +66,14 @@ namespace ZalbeRex.Dialog.ChangeMachine
             System.Resources.ResourceManager resources = new System.Resources.ResourceManager(typeof(DlgChangeMachin));
             this.label1 = new System.Windows.Forms.Label();
             this.panel1 = new System.Windows.Forms.Panel();
-            this.m_GridChangeMain = new ZalbeRex.Dialog.BaseGrid();
+            this.m_GridChangeMain = new ZalbeRex.BaseGrid();
             this.panel2 = new System.Windows.Forms.Panel();
             this.btnBack = new System.Windows.Forms.Button();
             this.BtnChange = new System.Windows.Forms.Button();
             this.btnPrePareData = new System.Windows.Forms.Button();
             this.lblMemo = new System.Windows.Forms.Label();
             this.label2 = new System.Windows.Forms.Label();
-            this.M_Grid_ChangeDetail = new ZalbeRex.Dialog.BaseGrid();
+            this.M_Grid_ChangeDetail = new ZalbeRex.BaseGrid();
             this.splitter1 = new System.Windows.Forms.Splitter();
             this.panel1.SuspendLayout();
             ((System.ComponentModel.ISupportInitialize)(this.m_GridChangeMain)).BeginInit();

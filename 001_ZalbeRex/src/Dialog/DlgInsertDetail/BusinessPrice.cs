@@ -1,7 +1,6 @@
 using System.Data;
 using System.Data.SqlClient;
 
-using CommonCSharp;
 using ZalbeRex.Static;
 
 namespace ZalbeRex.Dialog.DlgInsertDetail

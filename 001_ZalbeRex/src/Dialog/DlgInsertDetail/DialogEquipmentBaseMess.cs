@@ -1,12 +1,4 @@
-using VBLibrary;
-using MagicLibrary;
-using Business.ChoiceList.UC;
-using Business.Dialog;
-using Business;
 using System.Windows.Forms;
-using Magic_LibraryDotNET;
-using C1.Win.C1FlexGrid;
-using C1.Win.C1Input;
 
 namespace ZalbeRex.Dialog.DlgInsertDetail
 {

@@ -8,14 +8,9 @@ using System.Data.SqlClient;
 using System.ComponentModel.Design.Serialization;
 
 using ZalbeRex;
-using ProgressBar;
 using ZalbeRex.Function;
-using ZalbeRex.Exc;
 using VersionControl;
-using ZalbeRex.Class;
-using VBADataLibrary;
 using MagicLocalLibrary.MagicGridGlobal;
-using MagicLocalLibrary;
 using C1.Win.C1FlexGrid;
 
 namespace ZalbeRex.Dialog.DlgInsertDetail

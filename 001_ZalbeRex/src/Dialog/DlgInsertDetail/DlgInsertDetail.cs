@@ -9,12 +9,8 @@ using ZalbeRex;
 using ZalbeRex.Function;
 using ZalbeRex.Static;
 using C1.Win.C1FlexGrid;
-using C1.Win.C1FlexGrid.Util;
-using CommonCSharp;
 using VbLibrary;
 using System.Text;
-using Crownwood.Magic.Controls;
-using Crownwood.Magic.Collections;
 
 namespace ZalbeRex.Dialog.DlgInsertDetail
 {

@@ -1,6 +1,5 @@
 using System.Data.SqlClient;
 
-using CommonCSharp;
 
 namespace ZalbeRex.Dialog.DlgInsertDetail
 {

@@ -2,9 +2,7 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using System.Windows.Forms;
-using C1.Win.C1FlexGrid;
 using ZalbeRex.Static;
-using ZalbeRex.Bid;
 
 
 namespace ZalbeRex.Dialog.DlgInsertDetail

@@ -4,13 +4,8 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using System.Data;
 using System.Data.SqlClient;
-using C1.Win.C1FlexGrid;
-using C1.Win.C1Command;
 using ZalbeRex.Static;
-using ZalbeRex.Option;
-using ZalbeRex.Bid;
 using UI;
-using C1.Win.C1Input;
 
 
 namespace ZalbeRex.Dialog.DlgInsertDetail

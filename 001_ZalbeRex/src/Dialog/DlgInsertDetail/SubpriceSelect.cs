@@ -2,11 +2,7 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
 using System.Data.SqlClient;
-using C1.Win.C1FlexGrid;
-using C1.Win.C1Command;
 using ZalbeRex.Static;
-using ZalbeRex.Option;
-using ZalbeRex.Bid;
 using UI;
 
 

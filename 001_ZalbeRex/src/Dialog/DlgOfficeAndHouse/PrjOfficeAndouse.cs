@@ -2,7 +2,6 @@ using System.Data.SqlClient;
 using System.Data;
 using System.Windows.Forms;
 using ZalbeRex.Dialog;
-using VBLibrary;
 using ZalbeRex.Static;
 
 
@@ -29,7 +28,7 @@ namespace ZalbeRex.Dialog.DlgOfficeAndHouse
     /// Typed view of the current office-fee row. While m_Row is null, getters return null or 0 and
     /// setters do nothing.
     /// </summary>
-    public class PrjOfficeAndouse : ZalbeRex.Dialog.PrjDataAccess
+    public class PrjOfficeAndouse : ZalbeRex.PrjDataAccess
     {
         public string colA
         {

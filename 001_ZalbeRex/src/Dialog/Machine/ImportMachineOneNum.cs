@@ -3,9 +3,6 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
 using System.Data;
-using VBReport;
-using VBReport.Formula;
-using GC;
 namespace ZalbeRex.Dialog.Machine
 {
 	/// <summary>

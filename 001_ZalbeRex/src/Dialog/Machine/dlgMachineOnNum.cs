@@ -65,7 +65,7 @@ namespace ZalbeRex.Dialog.Machine
             this.btnOK = new System.Windows.Forms.Button();
             this.btnCancel = new System.Windows.Forms.Button();
             this.ckbAll = new System.Windows.Forms.CheckBox();
-            this.m_GridItems = new ZalbeRex.Dialog.BaseGrid();
+            this.m_GridItems = new ZalbeRex.BaseGrid();
             ((System.ComponentModel.ISupportInitialize)(this.m_GridItems)).BeginInit();
             this.SuspendLayout();
             // 

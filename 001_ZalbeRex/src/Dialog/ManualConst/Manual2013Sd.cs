@@ -3,9 +3,6 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
 using C1.Win.C1FlexGrid;
-using C1.Win.C1FlexGrid.Util;
-using VBReport;
-using VBReport.Formula;
 
 namespace ZalbeRex.Dialog.ManualConst
 {

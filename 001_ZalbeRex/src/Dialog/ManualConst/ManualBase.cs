@@ -6,7 +6,6 @@ using VbLibrary;//基本库
 
 using ZalbeRex.PageControls;
 
-using BaseBll;
 
 namespace ZalbeRex.Dialog.ManualConst
 {
@@ -51,7 +50,7 @@ namespace ZalbeRex.Dialog.ManualConst
         /// </summary>
         private void InitializeComponent()
         {
-            this.m_GridItems = new ZalbeRex.PageControls.BaseGrid();
+            this.m_GridItems = new ZalbeRex.BaseGrid();
             ((System.ComponentModel.ISupportInitialize)(this.m_GridItems)).BeginInit();
             this.SuspendLayout();
             // 

@@ -4,7 +4,7 @@ using System.ComponentModel;
 using System.Data;
 using System.Resources;
 using System.Windows.Forms;
-using Crownwood.Magic.Controls;
+using ZalbeRex.PageControls;
 namespace ZalbeRex.Dialog.ManualConst
 {
 	/// <summary>

@@ -2,8 +2,6 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
-using C1.Win.C1FlexGrid;
-using C1.Win.C1Command;
 namespace ZalbeRex.Dialog.RationChange
 {
 	/// <summary>

@@ -51,7 +51,7 @@ namespace ZalbeRex.Foundation.Dialog
 			result.CommandText = "dbo.PR_FoundationRationSort_Update";
 			// The parameter list is built from the edited row together with the chosen quota set
 			// and copied onto the command in the order returned.
-			System.Data.SqlClient.SqlParameter[] uPDATE_RationManage_Foundation = ZalbeRex.Static.ParameterDefine.get_UPDATE_RationManage_Foundation(row, ZalbeRex.Foundation.Dialog.TheModuleFoundation.WorldSelectRationsort);
+			System.Data.SqlClient.SqlParameter[] uPDATE_RationManage_Foundation = ZalbeRex.Static.ParameterDefine.get_UPDATE_RationManage_Foundation(row, TheModuleFoundation.WorldSelectRationsort);
 			for (int i = 0; i < uPDATE_RationManage_Foundation.Length; i++)
 			{
 				System.Data.SqlClient.SqlParameter value = uPDATE_RationManage_Foundation[i];

@@ -32,7 +32,7 @@ namespace ZalbeRex.Foundation.Dialog
 			result.CommandText = " Select gljcode ,name,spell,unit from  dbo.GljMachine where rationsort=@rationsort";
 			// A null quota set is sent as DBNull, and "rationsort = NULL" matches no rows, so the
 			// grid comes up empty.
-			result.Parameters.AddWithValue("@rationsort", (object)ZalbeRex.Foundation.Dialog.TheModuleFoundation.WorldSelectRationsort ?? DBNull.Value);
+			result.Parameters.AddWithValue("@rationsort", (object)TheModuleFoundation.WorldSelectRationsort ?? DBNull.Value);
 			return result;
 		}
 	}

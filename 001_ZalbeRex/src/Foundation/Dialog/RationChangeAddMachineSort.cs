@@ -28,7 +28,7 @@ namespace ZalbeRex.Foundation.Dialog
 			result.CommandType = CommandType.Text;
 			result.CommandText = " Select treecode,name from dbo.GljMachinesort where rationsort=@rationsort";
 			// With no quota set chosen the parameter is DBNull and no categories are returned.
-			result.Parameters.AddWithValue("@rationsort", (object)ZalbeRex.Foundation.Dialog.TheModuleFoundation.WorldSelectRationsort ?? DBNull.Value);
+			result.Parameters.AddWithValue("@rationsort", (object)TheModuleFoundation.WorldSelectRationsort ?? DBNull.Value);
 			return result;
 		}
 	}

@@ -31,7 +31,7 @@ namespace ZalbeRex.Foundation.Dialog
 			// database the connection opens.
 			result.CommandText = " Select gljcode ,name,spell,unit from  SDfoundation.dbo.GljManual where rationsort=@rationsort";
 			// DBNull stands in for a missing quota set, which yields no rows rather than an error.
-			result.Parameters.AddWithValue("@rationsort", (object)ZalbeRex.Foundation.Dialog.TheModuleFoundation.WorldSelectRationsort ?? DBNull.Value);
+			result.Parameters.AddWithValue("@rationsort", (object)TheModuleFoundation.WorldSelectRationsort ?? DBNull.Value);
 			return result;
 		}
 	}

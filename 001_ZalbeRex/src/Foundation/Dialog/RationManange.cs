@@ -3,9 +3,7 @@ namespace ZalbeRex.Foundation.Dialog {
 	using System.Drawing;
 	using System.ComponentModel;
 	using System.Windows.Forms;
-	using C1.Win.C1FlexGrid;
 	using UI;
-	using xn;
 
     public class RationManange : BaseForm {
         internal System.Windows.Forms.Button ButtonOpen;
@@ -49,7 +47,7 @@ namespace ZalbeRex.Foundation.Dialog {
             this.ButtonDelete = new System.Windows.Forms.Button();
             this.ButtonMoveDown = new System.Windows.Forms.Button();
             this.ButtonMoveUp = new System.Windows.Forms.Button();
-            this.m_Grid = new ZalbeRex.Foundation.Dialog.BaseGrid();
+            this.m_Grid = new ZalbeRex.BaseGrid();
             ((System.ComponentModel.ISupportInitialize)(this.m_Grid)).BeginInit();
             this.SuspendLayout();
             // 

@@ -4,8 +4,6 @@ namespace ZalbeRex.Foundation.Dialog
 	using System.Drawing;
 	using System.Text;
 	using System.Windows.Forms;
-	using C1.Win.C1FlexGrid;
-	using C1.Win.C1Command;
 	
 	public class dlgRationChangeSelectGLJ :  BaseForm
 	{

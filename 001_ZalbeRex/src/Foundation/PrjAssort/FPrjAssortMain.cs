@@ -4,7 +4,6 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Text;
 using System.Windows.Forms;
-using BaseSd;
 using BaseSd.Grid;
 using C1.Win.C1FlexGrid;
 using C1.Win.C1Command;

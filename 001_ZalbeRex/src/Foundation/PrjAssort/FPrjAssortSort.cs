@@ -1,6 +1,4 @@
 using System;
-using BaseSd;
-using BaseSd.Grid;
 using System.Data;
 using System.Data.SqlClient;
 using System.Windows.Forms;

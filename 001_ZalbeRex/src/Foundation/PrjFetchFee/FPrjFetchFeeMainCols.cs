@@ -4,7 +4,6 @@ using System.Data.SqlClient;
 
 using C1.Win.C1FlexGrid;
 using ZalbeRex.FetchFee;
-using CommonCSharp;
 using ZalbeRex.Static;
 
 namespace ZalbeRex.Foundation.PrjFetchFee

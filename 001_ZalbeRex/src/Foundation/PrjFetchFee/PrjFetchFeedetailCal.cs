@@ -5,7 +5,6 @@ using System.Collections;
 using System.Collections.Specialized;
 using System.Windows.Forms;
 
-using CommonCSharp;
 using ZalbeRex.Function;
 using ZalbeRex.Static;
 using ZalbeRex.FetchFee;
@@ -34,7 +33,7 @@ namespace ZalbeRex.Foundation.PrjFetchFee
 			// class.
 			GridCaption = "TreeId|TreeCode|编号|名称|单位|计算基数|费率(%)|是否打印";
             // use for sort
-            m_ColIdex = new ZalbeRex.FetchFee.ColIdexs();
+            m_ColIdex = new ZalbeRex.ColIdexs();
             m_ColIdex.ID = 0;
             m_ColIdex.TreeCode = 1; 
 	

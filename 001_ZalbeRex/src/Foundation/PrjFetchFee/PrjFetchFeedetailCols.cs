@@ -1,8 +1,5 @@
 using System.Data.SqlClient;
 using System.Windows.Forms;
-using BaseSd;
-using BaseSd.Grid;
-using C1.Win.C1FlexGrid;
 using ZalbeRex.Static;
 
 namespace ZalbeRex.Foundation.PrjFetchFee

@@ -3,7 +3,6 @@ using System.Data.SqlClient;
 using C1.Win.C1FlexGrid;
 
 
-using CommonCSharp;
 using ZalbeRex.Function;
 using ZalbeRex.FetchFee;
 using ZalbeRex.Static;
@@ -31,7 +30,7 @@ namespace ZalbeRex.Foundation.PrjFoundation
 		public FPrjFoundationChapter():base()
 		{
             GridCaption = "TreeID|TreeCode|章节名称|范围|内容";
-            m_ColIdex = new ZalbeRex.FetchFee.ColIdexs();
+            m_ColIdex = new ZalbeRex.ColIdexs();
             m_ColIdex.TreeCode = FPrjFoundationChapterCols.ColTreeCode;
         }
      

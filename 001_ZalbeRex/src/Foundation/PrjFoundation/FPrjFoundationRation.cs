@@ -15,8 +15,6 @@ using System.Drawing.Imaging;
 using VbLibrary.EFunctionReport;
 
 
-using C1.Win.C1Report;
-using CommonCSharp;
 using ZalbeRex.Foundation.Dialog;
 using ZalbeRex.Foundation.Dialog.DlgInsertDetail;
 

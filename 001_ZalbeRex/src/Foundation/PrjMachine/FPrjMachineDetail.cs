@@ -3,14 +3,11 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 
 using ZalbeRex.Static;
-using ZalbeRex.Module;
 using ZalbeRex.Function;
 
 using System.Data.SqlClient;
 using C1.Win.C1FlexGrid;
 using System.Data;
-using C1.Win.C1Command;
-using VbLibrary.DragBetweenGrids;
 using ZalbeRex.Dialog;
 using ZalbeRex.Dialog.DlgInsertDetail;
 

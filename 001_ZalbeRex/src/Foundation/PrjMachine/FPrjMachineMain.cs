@@ -3,11 +3,10 @@ using System.Text;
 using System.Windows.Forms;
 
 using ZalbeRex.Static;
-using ZalbeRex.Module;
 
 using C1.Win.C1Command;
 using C1.Win.C1FlexGrid;
-using VbLibrary.DragBetweenGrids;
+using static VbLibrary.DragBetweenGrids;
 using System.Data.SqlClient;
 using System.Data;
 using ZalbeRex.Function;

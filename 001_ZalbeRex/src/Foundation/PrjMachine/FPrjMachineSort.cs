@@ -1,13 +1,10 @@
 using System.Windows.Forms;
 
 using ZalbeRex.Static;
-using ZalbeRex.Module;
 using ZalbeRex.Function;
 
 using C1.Win.C1FlexGrid;
 using System.Drawing.Drawing2D;
-using C1.Win.C1Command;
-using VbLibrary.DragBetweenGrids;
 using System.Data.SqlClient;
 using System.Data;
 using ZalbeRex.Dialog;

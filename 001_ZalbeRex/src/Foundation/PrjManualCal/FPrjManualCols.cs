@@ -1,7 +1,6 @@
 namespace ZalbeRex.Foundation.PrjManualCal
 {
 	using System.Data.SqlClient;
-	using C1.Win.C1FlexGrid;
 
 	using ZalbeRex.Static;
 	using System.Windows.Forms;

@@ -7,7 +7,6 @@ using System.Data.SqlClient;
 using ZalbeRex.Function;
 using C1.Win.C1FlexGrid;
 using ZalbeRex.Foundation;
-using ZalbeRex.Module;
 
 namespace ZalbeRex.Foundation.PrjMaterialCal
 {

@@ -1,7 +1,6 @@
 using System.Data;
 using System.Data.SqlClient;
 
-using ZalbeRex.Module;
 using ZalbeRex.Function;
 
 using ZalbeRex.Static;

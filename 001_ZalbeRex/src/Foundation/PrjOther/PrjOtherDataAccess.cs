@@ -3,7 +3,6 @@ using System.Data;
 using System.Data.SqlClient;
 
 using ZalbeRex.Foundation;
-using ZalbeRex.Module;
 using ZalbeRex.Function;
 using C1.Win.C1FlexGrid;
 namespace ZalbeRex.Foundation.PrjOther

@@ -5,7 +5,6 @@ using System.Resources;
 
 using C1.Win.C1FlexGrid;
 
-using CommonCSharp;
 
 namespace ZalbeRex.Foundation.PrjRationChange
 {

@@ -1,8 +1,6 @@
 using System.Data.SqlClient;
 using System.Resources;
 
-using C1.Win.C1FlexGrid;
-using CommonCSharp;
 
 namespace ZalbeRex.Foundation.PrjRationChange
 {

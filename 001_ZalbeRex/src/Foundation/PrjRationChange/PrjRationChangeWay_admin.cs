@@ -2,8 +2,6 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using C1.Win.C1FlexGrid;
-using C1.Win.C1FlexGrid.Util;
-using CommonCSharp;
 using System.Windows.Forms;
 
 namespace ZalbeRex.Foundation.PrjRationChange
@@ -187,7 +185,7 @@ namespace ZalbeRex.Foundation.PrjRationChange
                 // Values whose magnitude is below 0.0001 are shown as blank, so 0 and values like
                 // 0.00004 both appear empty while the stored value is kept.
                 if ((e.Col == grid.ColFixed + PrjRationChangeWayCol_admin.calnumber)
-                       && (Math.Abs(Function.ToDouble(grid[e.Row, e.Col], 0, false)) < 0.0001))
+                       && (Math.Abs(CommonCSharp.Function.ToDouble(grid[e.Row, e.Col], 0, false)) < 0.0001))
                     e.Text = "";
             }
             catch (Exception )

@@ -1,6 +1,5 @@
 using System.Data.SqlClient;
 
-using ZalbeRex.Module;
 using ZalbeRex.Static;
 using ZalbeRex.Function;
 namespace ZalbeRex.Foundation.PrjRationChange

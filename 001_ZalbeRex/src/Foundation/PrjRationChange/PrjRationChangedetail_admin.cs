@@ -6,7 +6,6 @@ using System.Resources;
 using	C1.Win.C1Command;
 using	C1.Win.C1FlexGrid;
 
-using CommonCSharp;
 
 namespace ZalbeRex.Foundation.PrjRationChange
 {
@@ -169,7 +168,7 @@ namespace ZalbeRex.Foundation.PrjRationChange
 				{
 					// Coefficients within 0.0001 of zero are drawn blank, so a zero and an unset
 					// value look the same.
-					if (Math.Abs(Function.ToDouble(grid [e.Row ,e.Col],0,false) ) < 0.0001)
+					if (Math.Abs(CommonCSharp.Function.ToDouble(grid [e.Row ,e.Col],0,false) ) < 0.0001)
 						e.Text = "" ;
 				}
 

@@ -4,11 +4,7 @@ using System.ComponentModel;
 
 using UI;
 using C1.Win.C1Command;
-using C1.Win.C1FlexGrid;
 using ZalbeRex.Enum;
-using ZalbeRex.Frame;
-using ZalbeRex.PrjStructure;
-using ZalbeRex.Forms;
 using ZalbeRex.Static;
 
 
@@ -62,10 +58,10 @@ namespace ZalbeRex.PageControls.AppendRation
 		private void InitializeComponent()
 		{
 			this.pnlappendRation = new System.Windows.Forms.Panel();
-			this.m_AppendRationMain = new ZalbeRex.Frame.BaseGrid();
+			this.m_AppendRationMain = new ZalbeRex.BaseGrid();
 			this.splitter1 = new System.Windows.Forms.Splitter();
 			this.pnlAppendRationdetail = new System.Windows.Forms.Panel();
-			this.m_AppendRationDetail = new ZalbeRex.Frame.BaseGrid();
+			this.m_AppendRationDetail = new ZalbeRex.BaseGrid();
 			this.pnlAppendrationDetailToolBar = new System.Windows.Forms.Panel();
 			this.pnlappendRation.SuspendLayout();
 			((System.ComponentModel.ISupportInitialize)(this.m_AppendRationMain)).BeginInit();

@@ -4,14 +4,11 @@ namespace ZalbeRex.PageControls.Assort
 	using System.Drawing;
 	using System.Data;
 	using System.Windows.Forms;
-	using C1.Win.C1FlexGrid;
 	using C1.Win.C1Command;
-	using Business=VBPj.BusinessLogic;
 	using ZalbeRex.Function;
 	using ZalbeRex.Static;
 	using ZalbeRex.Enum;
 	using UI;
-	using ZalbeRex.sd_ProjMgr;
 
 	/// <summary>
 	/// PAssortCtrl 的摘要说明。

@@ -11,9 +11,7 @@ using System.Windows.Forms;
 
 using ZalbeRex;
 using ZalbeRex.Dialog;
-using ZalbeRex.Dialog.DlgLogin;
 using ZalbeRex.Dialog.DlgInsertDetail;
-using ZalbeRex.Dialog.PageDataRation;
 using ZalbeRex.EngineePrice;
 
 #endregion

@@ -7,9 +7,6 @@ using C1.Win.C1Command;
 using C1.Win.C1FlexGrid;
 using ZalbeRex.EngineePrice;
 using ZalbeRex.Enum;
-using ZalbeRex.UIForm;
-using ZalbeRex.UIForm.CalcEngine;
-using CommonCSharp;
 using ZalbeRex.Static;
 using ZalbeRex.Function;
 

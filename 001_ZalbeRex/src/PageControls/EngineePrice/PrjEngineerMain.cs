@@ -4,7 +4,6 @@ using System.Data;
 using System;
 using ZalbeRex.PageControls.FetchFee;
 using ZalbeRex.PageControls.AppendRation;
-using C1.Win.C1FlexGrid;
 namespace ZalbeRex.PageControls.EngineePrice
 {
     /// <summary>

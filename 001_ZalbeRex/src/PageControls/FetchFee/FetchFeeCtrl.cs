@@ -3,11 +3,10 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Data;
 using System.Windows.Forms;
-using C1.Win.C1Command;
 
 namespace ZalbeRex.PageControls.FetchFee
 {
-	public class FetchFeeCtrl : ZalbeRex.PageControlBase
+	public class FetchFeeCtrl : ZalbeRex.PageControls.PageControlBase
     {
         #region 设计器变量
 

@@ -1,6 +1,5 @@
 namespace ZalbeRex.PageControls.FinalGYS
 {
-    using Crownwood.Magic.Controls;
     using System;
     using System.ComponentModel;
     using System.Windows.Forms;

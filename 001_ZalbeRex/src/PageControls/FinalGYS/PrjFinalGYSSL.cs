@@ -3,18 +3,13 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 
-using VBReport=ZalbeRex.Report;
 
-using ZalbeRex.Report;
-using ZalbeRex.PageControls.TZGSCommon;
 
 using VbLibrary;
-using CommonCSharp;
 
 using System.Collections.Generic;
 using VersionControl;
 
-using MagicLocalLibrary;
 
 using ZalbeRex;
 

@@ -6,8 +6,6 @@ using System.Windows.Forms;
 using VbLibrary;
 using C1.Win.C1FlexGrid;
 
-using PlatCommon;
-using PlatCommon.Print;
 using ZalbeRex.Function;
 namespace ZalbeRex.PageControls.FinalGYS
 {

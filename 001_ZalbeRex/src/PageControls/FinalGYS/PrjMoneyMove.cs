@@ -5,26 +5,16 @@ using System.Drawing;
 using System.Data;
 using System.Windows.Forms;
 
-using MagicLibrary;
-using C1.Win.C1FlexGrid;
 
 using System.Data.OleDb;
 using System.Data.SqlClient;
 
 using ZalbeRex.Function;
 
-using ZalbeRex.Common;
 using ZalbeRex.Enum;
-using NetTime;
 using VersionControl;
 using ZalbeRex.prjfinalGYS;
-using ZalbeRex.Service;
-using ZalbeRex.prjall;
 using ZalbeRex.Dialog;
-using ZalbeRex.Report.Base;
-using ZalbeRex.Report;
-using ZalbeRex.Service.Legacy;
-using ZalbeRex.Function.Legacy;
 using System.Data.Common;
 
 
@@ -95,7 +85,7 @@ namespace ZalbeRex.PageControls.FinalGYS
         private void InitializeComponent()
         {
             this.pnlMain = new System.Windows.Forms.Panel();
-            this.m_MoneyMove = new ZalbeRex.PageControls.BaseTree();
+            this.m_MoneyMove = new ZalbeRex.BaseTree();
             this.pnlTitle = new System.Windows.Forms.Panel();
             this.btnCreat = new System.Windows.Forms.Button();
             this.nupdepend = new System.Windows.Forms.NumericUpDown();
@@ -108,7 +98,7 @@ namespace ZalbeRex.PageControls.FinalGYS
             this.pnldetail = new System.Windows.Forms.Panel();
             this.btnSetEng = new System.Windows.Forms.Button();
             this.button1 = new System.Windows.Forms.Button();
-            this.m_GridMoneyFlowDetail = new ZalbeRex.PageControls.BaseGrid();
+            this.m_GridMoneyFlowDetail = new ZalbeRex.BaseGrid();
             this.lblDetail = new System.Windows.Forms.Label();
             this.splitter1 = new System.Windows.Forms.Splitter();
             this.pnlMain.SuspendLayout();

@@ -3,7 +3,6 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
 using ZalbeRex.Function;
-using C1.Win.C1FlexGrid;
 using System.Data;
 
 namespace ZalbeRex.PageControls.FinalGYS

@@ -5,16 +5,13 @@ namespace ZalbeRex.PageControls.FinalGYS
 	using System.ComponentModel;
 	using System.Windows.Forms;
 	using System.Data.SqlClient;
-	using VBToCSFunctionAdapter;
 	using System.Resources;
 	using Function;
-	using C1.Win.C1FlexGrid.Util;
 	using C1.Win.C1FlexGrid;
-	using CommonCSharp;
 	using System.Data;
 	using C1.Win.C1Command;
 
-	public class PrjMoneyYear : ZalbeRex.PageControlBase
+	public class PrjMoneyYear : ZalbeRex.PageControls.PageControlBase
 	{
 		private BaseTree m_MoneyYear;
 		private Panel pnltitle;

@@ -5,15 +5,12 @@ using System.Windows.Forms;
 using C1.Win.C1FlexGrid;
 using ZalbeRex.Function;
 using ZalbeRex.Enum;
-using CommonCSharp;
-using ZalbeRex.prj_land;
 using ZalbeRex.PrjMoneyYyear;
 using System.Data;
 
 
 
 using System.Drawing.Imaging;
-using C1.Win.C1FlexGrid.Util;
 
 namespace ZalbeRex.PageControls.FinalGYS
 {

@@ -2,15 +2,9 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
-using C1.Win.C1FlexGrid;
-using C1.Win.C1Command;
 using ZalbeRex;
 using ZalbeRex.PageControls;   
-using VBPRJITEM;
-using VBPRJITEM.PRJCOST;
 using System.Data.SqlClient ; 
-using MyWork.VBFunction; 
-using MyWork.VBResource;
 using System.Data;
 using System.Data.OleDb;
  

@@ -6,10 +6,7 @@ using System.Drawing.Printing;
 using System.Windows.Forms;
 using System.Data;
 using System.Data.SqlClient;
-using C1.Win.C1FlexGrid;
-using C1.Win.C1FlexGrid.Util;
 using C1.Win.C1Command;
-using C1.Win.C1Input;
 using VbLibrary;
 using UI;
 using ZalbeRex;
@@ -19,7 +16,7 @@ using ZalbeRex.Static;
 
 namespace ZalbeRex.PageControls.Machine
 {
-    public class PMachineControl : ZalbeRex.PageControlBase
+    public class PMachineControl : ZalbeRex.PageControls.PageControlBase
     {
         //==============================设计时 添加控件 Begin==============================
         private System.Windows.Forms.Panel PnlMachineTree;

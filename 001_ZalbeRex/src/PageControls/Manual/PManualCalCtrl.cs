@@ -1,18 +1,13 @@
 namespace ZalbeRex.PageControls.Manual
 {
 	using ZalbeRex;
-	using ZalbeRex.Classes;
 	using ZalbeRex.Enum;
-	using ZalbeRex.Forms;
 	using ZalbeRex.PageControls;
-	using ZalbeRex.Properties;
 	using ZalbeRex.Static;
-	using ZalbeRex.TableDifinition;
 	using C1.Win.C1Command;
 	using C1.Win.C1FlexGrid;
 	using C1.Win.C1FlexGrid.Util.BaseControls;
 	using CommonCSharp;
-	using MagicLocalLibrary;
 	using System;
 	using System.ComponentModel;
 	using System.Data;
@@ -389,8 +384,8 @@ namespace ZalbeRex.PageControls.Manual
 			// The stored areakind is a code starting at 6; each pricing standard maps codes 6
 			// upward onto its own combo list in order, and a missing or unparsable value falls
 			// back to 6. dt.Rows[0] assumes the orderid=1 row exists; an empty table throws here.
-			int mareakind = Function.ToInt(dt.Rows[0][0].ToString(), 6, false);
-			double maddnum = Function.ToDouble(dt.Rows[0][1].ToString(), 10d, false);
+			int mareakind = CommonCSharp.Function.ToInt(dt.Rows[0][0].ToString(), 6, false);
+			double maddnum = CommonCSharp.Function.ToDouble(dt.Rows[0][1].ToString(), 10d, false);
 			string name="";
 			// A code with no match for the active standard leaves name empty, so the combo shows
 			// no selection.

@@ -2,14 +2,11 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
-using C1.Win.C1FlexGrid;
-using C1.Win.C1FlexGrid.Util;
 using C1.Win.C1Command;
 using ZalbeRex.Static;
 using UI;
 using VbLibrary;
 
-using MDIForm;
 using System.Data;
 
 namespace ZalbeRex.PageControls.Manual

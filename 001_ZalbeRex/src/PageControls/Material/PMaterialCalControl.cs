@@ -14,7 +14,7 @@ namespace ZalbeRex.PageControls.Material
 	{
 		private System.Windows.Forms.Panel pnlTree;
 		private System.Windows.Forms.Splitter splitter1;
-		public ZalbeRex.GridControl.BaseTree m_Grid_Tree;
+		public ZalbeRex.BaseTree m_Grid_Tree;
 		private System.Windows.Forms.Panel pnlfilter;
 		private System.Windows.Forms.GroupBox groupBox1;
 		internal System.Windows.Forms.CheckBox CheckBoxOnlyUsed;
@@ -26,13 +26,13 @@ namespace ZalbeRex.PageControls.Material
 		private System.Windows.Forms.Label lblfind;
 		private System.Windows.Forms.Label lblmaterialprice;
 		private System.Windows.Forms.Panel pnlMaterial;
-		public ZalbeRex.GridControl.BaseGrid m_Grid_Material;
+		public ZalbeRex.BaseGrid m_Grid_Material;
 		private System.ComponentModel.Container components = null;
         private System.Threading.Thread threadRefresh = null;
 		private System.Windows.Forms.Button btnSetupXs;
         private Splitter splitter2;
         private Label label1;
-        public ZalbeRex.GridControl.BaseGrid m_ComMataerial;
+        public ZalbeRex.BaseGrid m_ComMataerial;
         private Panel pnlComp;
         private Button btnYZG;
 
@@ -62,7 +62,7 @@ namespace ZalbeRex.PageControls.Material
 		private void InitializeComponent()
 		{
             this.pnlTree = new System.Windows.Forms.Panel();
-            this.m_Grid_Tree = new ZalbeRex.GridControl.BaseTree();
+            this.m_Grid_Tree = new ZalbeRex.BaseTree();
             this.splitter1 = new System.Windows.Forms.Splitter();
             this.pnlfilter = new System.Windows.Forms.Panel();
             this.groupBox1 = new System.Windows.Forms.GroupBox();
@@ -78,10 +78,10 @@ namespace ZalbeRex.PageControls.Material
             this.lblmaterialprice = new System.Windows.Forms.Label();
             this.pnlMaterial = new System.Windows.Forms.Panel();
             this.pnlComp = new System.Windows.Forms.Panel();
-            this.m_ComMataerial = new ZalbeRex.GridControl.BaseGrid();
+            this.m_ComMataerial = new ZalbeRex.BaseGrid();
             this.label1 = new System.Windows.Forms.Label();
             this.splitter2 = new System.Windows.Forms.Splitter();
-            this.m_Grid_Material = new ZalbeRex.GridControl.BaseGrid();
+            this.m_Grid_Material = new ZalbeRex.BaseGrid();
             this.pnlTree.SuspendLayout();
             ((System.ComponentModel.ISupportInitialize)(this.m_Grid_Tree)).BeginInit();
             this.pnlfilter.SuspendLayout();
@@ -514,11 +514,11 @@ namespace ZalbeRex.PageControls.Material
 		/// Lists the tree before the detail grid, matching their parent-child order; the composite
 		/// grid is not included.
 		/// </summary>
-		public override ZalbeRex.GridControl.BaseGrid[] SortedBaseGrid
+		public override ZalbeRex.BaseGrid[] SortedBaseGrid
 		{
 			get
 			{
-				GridControl.BaseGrid []	gs= new ZalbeRex.GridControl.BaseGrid[2];
+				BaseGrid []	gs= new ZalbeRex.BaseGrid[2];
 				gs[0]=m_Grid_Tree;
 				gs[1]=m_Grid_Material;
 				return gs;

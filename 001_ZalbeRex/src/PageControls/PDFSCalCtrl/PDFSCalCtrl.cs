@@ -9,7 +9,6 @@ using VbLibrary;
 using ZalbeRex.Function;
 using ZalbeRex.Static ;
 using ZalbeRex.PrjDfShui;
-using Crownwood.Magic.Controls;
 
 using TreeDataRow = System.Windows.Forms.TreeNode;
 
@@ -132,7 +131,7 @@ namespace ZalbeRex.PageControls.PDFSCalCtrl
         this.CrownWood_D = new Crownwood.Magic.Controls.TabPage();
         this.splitter1 = new System.Windows.Forms.Splitter();
         this.pnlDMachine = new System.Windows.Forms.Panel();
-        this.m_DMachine_grid = new ZalbeRex.Function.BaseGrid();
+        this.m_DMachine_grid = new ZalbeRex.BaseGrid();
         this.label3 = new System.Windows.Forms.Label();
         this.pnlDMachineToolBar = new System.Windows.Forms.Panel();
         this.pnlDFS_DPar = new System.Windows.Forms.Panel();
@@ -140,7 +139,7 @@ namespace ZalbeRex.PageControls.PDFSCalCtrl
         this.label7 = new System.Windows.Forms.Label();
         this.splitter7 = new System.Windows.Forms.Splitter();
         this.panel1 = new System.Windows.Forms.Panel();
-        this.m_DPar_grid = new ZalbeRex.Function.BaseGrid();
+        this.m_DPar_grid = new ZalbeRex.BaseGrid();
         this.pnltopD = new System.Windows.Forms.Panel();
         this.btnComuptebasePrice = new System.Windows.Forms.Button();
         this.txtEndDnum = new VbLibrary.VEditBox();
@@ -149,35 +148,35 @@ namespace ZalbeRex.PageControls.PDFSCalCtrl
         this.label1 = new System.Windows.Forms.Label();
         this.CrownWood_S = new Crownwood.Magic.Controls.TabPage();
         this.pnlSSB = new System.Windows.Forms.Panel();
-        this.m_SMachine_grid = new ZalbeRex.Function.BaseGrid();
+        this.m_SMachine_grid = new ZalbeRex.BaseGrid();
         this.label6 = new System.Windows.Forms.Label();
         this.splitter6 = new System.Windows.Forms.Splitter();
         this.pnlSPar = new System.Windows.Forms.Panel();
         this.pnlSMemo = new System.Windows.Forms.Panel();
         this.RtxtSMemo = new System.Windows.Forms.RichTextBox();
-        this.m_SPar_grid = new ZalbeRex.Function.BaseGrid();
+        this.m_SPar_grid = new ZalbeRex.BaseGrid();
         this.lblSmemo = new System.Windows.Forms.Label();
         this.splitter5 = new System.Windows.Forms.Splitter();
         this.pnlSTree = new System.Windows.Forms.Panel();
-        this.m_SCal_tree = new ZalbeRex.Function.BaseTree();
+        this.m_SCal_tree = new ZalbeRex.BaseTree();
         this.label4 = new System.Windows.Forms.Label();
         this.CrownWood_F = new Crownwood.Magic.Controls.TabPage();
         this.pnlFSB = new System.Windows.Forms.Panel();
-        this.m_FMachineSB_grid = new ZalbeRex.Function.BaseGrid();
+        this.m_FMachineSB_grid = new ZalbeRex.BaseGrid();
         this.lblWatermachine = new System.Windows.Forms.Label();
         this.splitter4 = new System.Windows.Forms.Splitter();
         this.pnlF_MachineKYJ = new System.Windows.Forms.Panel();
-        this.m_FMachineKYJ_grid = new ZalbeRex.Function.BaseGrid();
+        this.m_FMachineKYJ_grid = new ZalbeRex.BaseGrid();
         this.lblWindmachine = new System.Windows.Forms.Label();
         this.splitter3 = new System.Windows.Forms.Splitter();
         this.pnlFpar = new System.Windows.Forms.Panel();
         this.pnlFmemo = new System.Windows.Forms.Panel();
         this.rtxFmemo = new System.Windows.Forms.RichTextBox();
-        this.m_FPar_grid = new ZalbeRex.Function.BaseGrid();
+        this.m_FPar_grid = new ZalbeRex.BaseGrid();
         this.lblFpar = new System.Windows.Forms.Label();
         this.splitter2 = new System.Windows.Forms.Splitter();
         this.pnlF = new System.Windows.Forms.Panel();
-        this.m_FCal_tree = new ZalbeRex.Function.BaseTree();
+        this.m_FCal_tree = new ZalbeRex.BaseTree();
         this.lblFtree = new System.Windows.Forms.Label();
         this.CrownWood_D.SuspendLayout();
         this.pnlDMachine.SuspendLayout();
@@ -1288,7 +1287,7 @@ namespace ZalbeRex.PageControls.PDFSCalCtrl
             
         }
         //***************************************************************************************
-        public override ZalbeRex.Function.BaseGrid[] SortedBaseGrid
+        public override ZalbeRex.BaseGrid[] SortedBaseGrid
         {
             get
             {

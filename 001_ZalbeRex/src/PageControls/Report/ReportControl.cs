@@ -17,7 +17,7 @@ using  UI;
 
 namespace ZalbeRex.PageControls.Report
 {
-	public class ReportControl : ZalbeRex.PageControl.PageControlBase
+	public class ReportControl : ZalbeRex.PageControls.PageControlBase
 	{		
 		private System.Windows.Forms.Panel pnlReportSort;
 		private System.Windows.Forms.Panel pnlReportdetail; 
@@ -69,7 +69,7 @@ namespace ZalbeRex.PageControls.Report
 		{
 			System.Resources.ResourceManager resources = new System.Resources.ResourceManager(typeof(ReportControl));
 			this.pnlReportSort = new System.Windows.Forms.Panel();
-			this.m_ReportSort = new ZalbeRex.PageControls.BaseTree();
+			this.m_ReportSort = new ZalbeRex.BaseTree();
 			this.pnlReportdetail = new System.Windows.Forms.Panel();
 			this.cell_Report = new AxCELL50Lib.AxCell();
 			this.paneltop = new System.Windows.Forms.Panel();
@@ -337,7 +337,7 @@ namespace ZalbeRex.PageControls.Report
 			m_ReportSort.SetGridFace(ItemForm.m_PrjGridSetting);
             m_ReportSort.RowColChange +=new System.EventHandler(this.m_ReportSort_RowColChange);
 			m_ReportSort.DoubleClick +=new System.EventHandler(this.m_ReportSort_DoubleClick);
-			ZalbeRex.PageControls.BaseGrid.ActiveGrid=m_ReportSort;
+			ZalbeRex.BaseGrid.ActiveGrid=m_ReportSort;
 			m_ReportSort.SelChange +=new System.EventHandler(this.m_ReportSort.BaseGrid_SelChange);
 
 			// cell

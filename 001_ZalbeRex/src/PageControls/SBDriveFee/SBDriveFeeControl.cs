@@ -2,9 +2,7 @@ using System;
 using System.Drawing;
 using System.Windows.Forms;
 
-using C1.Win.C1FlexGrid;
 using C1.Win.C1Command;
-using VBLibrary;
 using ZalbeRex.Static;
 using ZalbeRex.Enum;
 
@@ -55,10 +53,10 @@ namespace ZalbeRex.PageControls.SBDriveFee
         /// </summary>
         private void InitializeComponent()
         {
-            this.m_Grid_SBDriveFee = new ZalbeRex.PageControls.BaseGrid();
+            this.m_Grid_SBDriveFee = new ZalbeRex.BaseGrid();
             this.groupBox1 = new System.Windows.Forms.GroupBox();
             this.label1 = new System.Windows.Forms.Label();
-            this.tblgrid = new ZalbeRex.PageControls.BaseGrid();
+            this.tblgrid = new ZalbeRex.BaseGrid();
             this.label2 = new System.Windows.Forms.Label();
             ((System.ComponentModel.ISupportInitialize)(this.m_Grid_SBDriveFee)).BeginInit();
             this.groupBox1.SuspendLayout();

@@ -3,7 +3,6 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
 using C1.Win.C1Command;
-using CommonCSharp.ComponentEx;
 
 
 using UI;
@@ -13,12 +12,11 @@ using UI;
 
 using ZalbeRex.PrjStepGys;
 using ZalbeRex.Static;
-using C1.Win.C1FlexGrid;
 
 
 namespace ZalbeRex.PageControls.StepGYS
 {
-    public class ConstructAndMove : ZalbeRex.PageControlBase
+    public class ConstructAndMove : ZalbeRex.PageControls.PageControlBase
     {
         private System.Windows.Forms.Panel panelMain;
         /// <summary>

@@ -3,11 +3,9 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 using System.Data;
-using CommonCSharp;
 using UI;
 using VersionControl;
 using ZalbeRex.PrjStepGys;
-using VBLibrary;
 namespace ZalbeRex.PageControls.StepGYS
 {
 	/// <summary>

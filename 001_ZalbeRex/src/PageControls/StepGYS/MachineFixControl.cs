@@ -6,20 +6,12 @@ using System.Data;
 using System.Windows.Forms;
 
 
-using C1.Win.C1FlexGrid;
-using C1.Win.C1FlexGrid.Util;
 using C1.Win.C1Command;
 using UI;
-using UI.ControlEx;
 using ZalbeRex.Enum;
 using ZalbeRex.Function;
 using ZalbeRex.PrjStepGys;
 using ZalbeRex.Static;
-using CellMachine;
-using MagicLocal;
-using C1.Win.C1FlexGrid.Classic;
-using CommandMagic;
-using C1.Win.C1Command.Classic;
 using System.Drawing.Drawing2D;
 
 namespace ZalbeRex.PageControls.StepGYS
@@ -34,7 +26,7 @@ namespace ZalbeRex.PageControls.StepGYS
 		/// project module's machine-fix step.
 		/// </summary>
 		private System.Windows.Forms.Panel panelMain;
-		public ZalbeRex.PageControls.BaseTree m_StepGYSMachineFix;
+		public ZalbeRex.BaseTree m_StepGYSMachineFix;
 		private System.ComponentModel.IContainer components = null;
         public System.Collections.ArrayList cmdDriveFees = null;
 
@@ -65,7 +57,7 @@ namespace ZalbeRex.PageControls.StepGYS
 		private void InitializeComponent()
 		{
 			this.panelMain = new System.Windows.Forms.Panel();
-			this.m_StepGYSMachineFix = new ZalbeRex.PageControls.BaseTree();
+			this.m_StepGYSMachineFix = new ZalbeRex.BaseTree();
 			this.panelMain.SuspendLayout();
 			((System.ComponentModel.ISupportInitialize)(this.m_StepGYSMachineFix)).BeginInit();
 			this.SuspendLayout();
@@ -229,7 +221,7 @@ namespace ZalbeRex.PageControls.StepGYS
 			// StepGYSControlSL; a wrong UserData type throws on the cast.
 			if (this.ItemForm._type == 1)
 			{
-				ZalbeRex.PageControls.StepGYSControl Parent=(ZalbeRex.PageControls.StepGYSControl)this.UserData;
+				ZalbeRex.PageControls.StepGYS.StepGYSControl Parent=(ZalbeRex.PageControls.StepGYS.StepGYSControl)this.UserData;
 				Parent.ComposeMode = false;
 				Parent.comboBox1.Items.Clear();
                 Parent.comboBox1.Items.Add(PriceType.InstallPrice);
@@ -242,7 +234,7 @@ namespace ZalbeRex.PageControls.StepGYS
 			}
 			if (this.ItemForm._type == 2 || this.ItemForm._type == 4)
 			{
-				ZalbeRex.PageControls.StepGYSControlSL Parent=(ZalbeRex.PageControls.StepGYSControlSL)this.UserData;
+				ZalbeRex.PageControls.StepGYS.StepGYSControlSL Parent=(ZalbeRex.PageControls.StepGYS.StepGYSControlSL)this.UserData;
 				Parent.ComposeMode = false;
 				Parent.comboBox1.Items.Clear();
                 Parent.comboBox1.Items.Add(PriceType.InstallPrice);
@@ -294,7 +286,7 @@ namespace ZalbeRex.PageControls.StepGYS
 			// can still be aggregated.
 			if (this.ItemForm.m_PrjModule.m_PrjStepMachineFix.TheGrid==null)
 			{
-				ZalbeRex.PageControls.BaseTree tmpGrid =new ZalbeRex.PageControls.BaseTree();
+				ZalbeRex.BaseTree tmpGrid =new ZalbeRex.BaseTree();
 				PrjStepMachineFix tmpN= new PrjStepMachineFix();
 				tmpN.TheModule = m_ItemForm.m_PrjModule;
 				tmpGrid.InitialBaseGrid(null,tmpN);
@@ -322,7 +314,7 @@ namespace ZalbeRex.PageControls.StepGYS
 			}
 		}
 
-		public override ZalbeRex.PageControls.BaseGrid[] SortedBaseGrid
+		public override ZalbeRex.BaseGrid[] SortedBaseGrid
 		{
 			get
 			{

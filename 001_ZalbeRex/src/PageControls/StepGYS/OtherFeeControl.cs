@@ -4,8 +4,6 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using ZalbeRex.Enum;
 using ZalbeRex.Static;
-using ZalbeRex.Data;
-using C1.Win.C1FlexGrid;
 
 namespace ZalbeRex.PageControls.StepGYS
 {

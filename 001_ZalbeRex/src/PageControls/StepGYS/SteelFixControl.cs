@@ -6,20 +6,12 @@ using System.Data;
 using System.Windows.Forms;
 
 
-using C1.Win.C1FlexGrid;
-using C1.Win.C1FlexGrid.Util;
 using C1.Win.C1Command;
 using UI;
-using UI.ControlEx;
 using ZalbeRex.Enum;
 using ZalbeRex.Function;
 using ZalbeRex.PrjStepGys;
 using ZalbeRex.Static;
-using CellMachine;
-using MagicLocal;
-using C1.Win.C1FlexGrid.Classic;
-using CommandMagic;
-using C1.Win.C1Command.Classic;
 using System.Drawing.Drawing2D;
 
 namespace ZalbeRex.PageControls.StepGYS
@@ -34,7 +26,7 @@ namespace ZalbeRex.PageControls.StepGYS
 		/// Page for the steel supplier list; it mirrors the machinery page with the steel-fix step,
 		/// page name and clipboard format.
 		/// </summary>
-		public ZalbeRex.PageControls.BaseTree m_StepGYSSteelFix;
+		public ZalbeRex.BaseTree m_StepGYSSteelFix;
 		private System.ComponentModel.IContainer components = null;
         public System.Collections.ArrayList cmdDriveFees = null;
 		public SteelFixControl()
@@ -64,7 +56,7 @@ namespace ZalbeRex.PageControls.StepGYS
 		private void InitializeComponent()
 		{
 			this.panelMain = new System.Windows.Forms.Panel();
-			this.m_StepGYSSteelFix = new ZalbeRex.PageControls.BaseTree();
+			this.m_StepGYSSteelFix = new ZalbeRex.BaseTree();
 			this.panelMain.SuspendLayout();
 			((System.ComponentModel.ISupportInitialize)(this.m_StepGYSSteelFix)).BeginInit();
 			this.SuspendLayout();
@@ -221,7 +213,7 @@ namespace ZalbeRex.PageControls.StepGYS
 			// UserData type fails the cast.
 			if (this.ItemForm._type == 1)
 			{
-				ZalbeRex.PageControls.StepGYSControl Parent=(ZalbeRex.PageControls.StepGYSControl)this.UserData;
+				ZalbeRex.PageControls.StepGYS.StepGYSControl Parent=(ZalbeRex.PageControls.StepGYS.StepGYSControl)this.UserData;
 				Parent.ComposeMode = false;
 				Parent.comboBox1.Items.Clear();
                 Parent.comboBox1.Items.Add(PriceType.InstallPrice);
@@ -232,7 +224,7 @@ namespace ZalbeRex.PageControls.StepGYS
 			}
 			if (this.ItemForm._type == 2 || this.ItemForm._type == 4)
 			{
-				ZalbeRex.PageControls.StepGYSControlSL Parent=(ZalbeRex.PageControls.StepGYSControlSL)this.UserData;
+				ZalbeRex.PageControls.StepGYS.StepGYSControlSL Parent=(ZalbeRex.PageControls.StepGYS.StepGYSControlSL)this.UserData;
 				Parent.ComposeMode = false;
 				Parent.comboBox1.Items.Clear();
                 Parent.comboBox1.Items.Add(PriceType.InstallPrice);
@@ -278,7 +270,7 @@ namespace ZalbeRex.PageControls.StepGYS
 			// Without a visible grid a temporary one is built just to drive the total aggregation.
 			if (this.ItemForm.m_PrjModule.m_PrjStepStellFix.TheGrid==null)
 			{
-				ZalbeRex.PageControls.BaseTree tmpGrid =new ZalbeRex.PageControls.BaseTree();
+				ZalbeRex.BaseTree tmpGrid =new ZalbeRex.BaseTree();
 				PrjStepSteelFix tmpN= new PrjStepSteelFix();
 				tmpN.TheModule = m_ItemForm.m_PrjModule;
 				tmpGrid.InitialBaseGrid(null,tmpN);
@@ -304,7 +296,7 @@ namespace ZalbeRex.PageControls.StepGYS
 			}
 		}
 
-		public override ZalbeRex.PageControls.BaseGrid[] SortedBaseGrid
+		public override ZalbeRex.BaseGrid[] SortedBaseGrid
 		{
 			get
 			{

@@ -6,21 +6,14 @@ using System.Windows.Forms;
 using  System.Collections.Generic;
 using ZalbeRex;
 using ZalbeRex.PrjStepGys;
-using Crownwood.Magic.Controls;
-using Crownwood.Magic.Docking;
 using System.Data.SqlClient;
 using System.Data;
-using C1.Win.C1FlexGrid;
 using VbLibrary;
 using UI;
-using UI.Common;
-using ZalbeRex.Query;
 using ZalbeRex.Function;
 using C1.Win.C1Command;
 using ZalbeRex.SBDriveFee;
 using ZalbeRex.Static;
-using ZalbeRex.Report;
-using LibraryCommon_Net;
 
 namespace ZalbeRex.PageControls.StepGYS
 {

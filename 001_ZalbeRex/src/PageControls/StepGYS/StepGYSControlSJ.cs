@@ -4,11 +4,9 @@ using System.Collections;
 using System.ComponentModel;
 using System.Data;
 using System.Windows.Forms;
-using  ZalbeRex.Project;
 using C1.Win.C1FlexGrid;
 using C1.Win.C1Command;
 using UI;//uiresource
-using ZalbeRex.PageControls.FindFeeRate;
 using VbLibrary;
 using ZalbeRex.Static;
 using ZalbeRex.Function;

@@ -8,9 +8,7 @@ using VbLibrary;
 using C1.Win.C1Command;
 using ZalbeRex.Function;
 using UI;
-using UI.PriceForm;
 using ZalbeRex.Static;
-using Crownwood.Magic.Controls;
 using ZalbeRex.SBDriveFee;
 using System.Data;
 

@@ -6,17 +6,13 @@ using System.Drawing;
 using ZalbeRex.Function;
 using ZalbeRex.Static;
 
-using C1.Win.C1FlexGrid ;
-using C1.Win.C1Input ;
 using VbLibrary;
 using UI;
 using C1.Win.C1Command;
-using UI.CommonControl;
 using VbLibrary.DataLayer;
 using ZalbeRex.PrjStepGys;
 
 
-using ZalbeRex.TableMap;
 namespace ZalbeRex.PageControls.StepGYS
 {
     public partial class TempFeeControl : PageControlBase

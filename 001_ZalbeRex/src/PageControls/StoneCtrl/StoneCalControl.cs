@@ -1,10 +1,8 @@
 using System;
 using System.Drawing;
 using System.Windows.Forms;
-using C1.Win.C1FlexGrid;
 using C1.Win.C1Command;
 using System.Data;
-using VBLibrary;
 using ZalbeRex.Static;
 using ZalbeRex.Enum;
 using ZalbeRex.Function;
@@ -59,10 +57,10 @@ namespace ZalbeRex.PageControls.StoneCtrl
 		private void InitializeComponent()
 		{
 			this.pnlMain = new System.Windows.Forms.Panel();
-			this.m_Stone_maingrid = new ZalbeRex.PageControls.BaseGrid();
+			this.m_Stone_maingrid = new ZalbeRex.BaseGrid();
 			this.lblSSLSort = new System.Windows.Forms.Label();
 			this.pnlStoneTree = new System.Windows.Forms.Panel();
-			this.m_Stone_tree = new ZalbeRex.PageControls.BaseTree();
+			this.m_Stone_tree = new ZalbeRex.BaseTree();
 			this.lblStoneDetail = new System.Windows.Forms.Label();
 			this.splitter1 = new System.Windows.Forms.Splitter();
 			this.pnlSSLDetailToolBar = new System.Windows.Forms.Panel();

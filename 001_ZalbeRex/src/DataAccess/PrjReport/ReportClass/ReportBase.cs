@@ -4,7 +4,6 @@ using System.Data ;
 using System.Data.SqlClient ;
 using ZalbeRex.Function;
 using ZalbeRex.Static;
-using ZalbeRex.PrjUI;
 namespace ZalbeRex.DataAccess.PrjReport.ReportClass
 {
 	public abstract class ReportBase : IComparable

@@ -4,7 +4,6 @@ using System.Reflection;
 using System.Data;
 using System.Data.SqlClient;
 using ZalbeRex.Function;
-using ZalbeRex.PrjUI;
 namespace ZalbeRex.DataAccess.PrjReport.ReportClass
 {
 	public class ReportUtility

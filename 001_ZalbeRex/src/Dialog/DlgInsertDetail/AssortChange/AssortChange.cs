@@ -1,9 +1,6 @@
 using System;
 using System.Drawing;
 using System.Windows.Forms;
-using GlobalData;
-using DataUtility;
-using CommonCSharp;
 using VersionControl;
 
 namespace ZalbeRex.Dialog.DlgInsertDetail.AssortChange
@@ -209,11 +206,11 @@ namespace ZalbeRex.Dialog.DlgInsertDetail.AssortChange
 				// The first row whose select cell is checked wins; if none is checked, or its ID
 				// cannot be read, ChangeWayID stays -1.
 				object obj=m_Grid_ChangeMain[nRow,m_Grid_ChangeMain.ColFixed+PrjAssortChangeCol.CalisSelect];
-				if(Function.ToBool(obj,false,false))
+				if(CommonCSharp.Function.ToBool(obj,false,false))
 				{
 					//获取调整方案的ID
 					object obj2=m_Grid_ChangeMain[nRow,m_Grid_ChangeMain.ColFixed+PrjAssortChangeCol.CalID];
-					ChangeWayID=Function.ToInt(obj2,-1,false);
+					ChangeWayID=CommonCSharp.Function.ToInt(obj2,-1,false);
 					break;
 				}
 			}
@@ -223,7 +220,7 @@ namespace ZalbeRex.Dialog.DlgInsertDetail.AssortChange
 			{
 				// Empty or unreadable text gives 1; when the box is unchecked, ChangeNum keeps its
 				// previous value, initially 1.
-				ChangeNum=Function.ToDouble(txtNum.Text,1,false);
+				ChangeNum=CommonCSharp.Function.ToDouble(txtNum.Text,1,false);
 			}
 
 			this.Close();

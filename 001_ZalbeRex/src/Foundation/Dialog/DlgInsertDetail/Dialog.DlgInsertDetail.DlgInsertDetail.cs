@@ -7,15 +7,8 @@ using System.Data;
 using System.Data.SqlClient;
 using ZalbeRex;
 using ZalbeRex.Function;
-using BusinessComm.Static;
 using ZalbeRex.Static;
 using ZalbeRex.Dialog.DlgInsertDetail;
-using NetReusable;
-using NetReusable.Ddl;
-using Crownwood.Magic.Common;
-using Crownwood.Magic.Controls;
-using Crownwood.Magic.Docking;
-using C1.Win.C1FlexGrid;
 using System.Collections.Generic;
 
 namespace ZalbeRex.Foundation.Dialog.DlgInsertDetail
@@ -166,7 +159,7 @@ namespace ZalbeRex.Foundation.Dialog.DlgInsertDetail
             this.PanelBottom = new System.Windows.Forms.Panel();
             this.panel2 = new System.Windows.Forms.Panel();
             this.panel4 = new System.Windows.Forms.Panel();
-            this.m_SelectedGrid = new ZalbeRex.Function.BaseGrid();
+            this.m_SelectedGrid = new ZalbeRex.BaseGrid();
             this.ButtonUnSel = new System.Windows.Forms.Button();
             this.panel5 = new System.Windows.Forms.Panel();
             this.ButtonOk = new System.Windows.Forms.Button();

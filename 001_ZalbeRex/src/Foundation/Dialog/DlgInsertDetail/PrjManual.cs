@@ -1,6 +1,5 @@
 using System.Data;
 using System.Data.SqlClient;
-using TreeDataLocal.公共服务接口;
 
 namespace ZalbeRex.Foundation.Dialog.DlgInsertDetail
 {

@@ -4,12 +4,6 @@ using System.Data;
 using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
-using CommonLibrary.AInterface;
-using CommonLibrary.CustomComponents;
-using C1.Win.C1FlexGrid;
-using CommonLibrary.StaticProcess;
-using TreeDataLocal.RationAvail;
-using TreeDataLocal.公共服务接口;
 using ZalbeRex.Dialog.DlgInsertDetail;
 
 namespace ZalbeRex.Foundation.Dialog.DlgInsertDetail

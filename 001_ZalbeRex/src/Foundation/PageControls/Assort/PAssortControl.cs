@@ -2,13 +2,9 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
-using VBQuery;
 using ZalbeRex.Static;
-using BaseData;
 using C1.Win.C1FlexGrid;
 using C1.Win.C1Command;
-using ZalbeRex.Concrete.Entities;
-using ZalbeRex.ManageExpense;
 using UI;
 
 namespace ZalbeRex.Foundation.PageControls.Assort

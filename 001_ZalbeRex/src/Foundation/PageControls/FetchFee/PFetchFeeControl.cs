@@ -2,7 +2,6 @@ using ZalbeRex.Foundation.PrjFetchFee;
 using System;
 using System.Windows.Forms;
 using C1.Win.C1Command;
-using C1.Win.C1FlexGrid;
 using ZalbeRex;
 using ZalbeRex.Foundation;
 using ZalbeRex.Dialog.DlgFormula;

@@ -5,13 +5,9 @@ namespace ZalbeRex.Foundation.PageControls.FoundationControl
 	using System.ComponentModel;
 	using System.Windows.Forms;
 
-	using C1.Win.C1FlexGrid;
-	using C1.Win.C1FlexGrid.Util;
-	using C1.Win.C1Input;
 	using C1.Win.C1Command;
 
 	using ZalbeRex.PageControls;
-	using ZalbeRex.Foundation.ItemForm.FormFoundation;
 
 	public class PFoundationControl : PageControlBase
 	{
@@ -63,12 +59,12 @@ namespace ZalbeRex.Foundation.PageControls.FoundationControl
 		{
             this.PnlFoundationTree = new System.Windows.Forms.Panel();
             this.C1EditControl = new C1.Win.C1Input.C1DropDownControl();
-            this.m_Foundation_Tree = new ZalbeRex.PageControls.BaseTree();
+            this.m_Foundation_Tree = new ZalbeRex.BaseTree();
             this.splitter1 = new System.Windows.Forms.Splitter();
             this.PnlFoundationMain = new System.Windows.Forms.Panel();
-            this.m_Foundation_Main = new ZalbeRex.PageControls.BaseGrid();
+            this.m_Foundation_Main = new ZalbeRex.BaseGrid();
             this.splitter2 = new System.Windows.Forms.Splitter();
-            this.m_Foundation_Detail = new ZalbeRex.PageControls.BaseGrid();
+            this.m_Foundation_Detail = new ZalbeRex.BaseGrid();
             this.pnlFoundationDetail = new System.Windows.Forms.Panel();
             this.PnlFoundationTree.SuspendLayout();
             ((System.ComponentModel.ISupportInitialize)(this.C1EditControl)).BeginInit();
@@ -256,7 +252,7 @@ namespace ZalbeRex.Foundation.PageControls.FoundationControl
             this.m_Foundation_Tree.GridName =           
                 this.m_PageName + "_Sort";
             this.m_Foundation_Tree.UIElement =
-                new ZalbeRex.UI.UIElement(ItemFormFoundation.c1CmdHolderItem);
+                new UI.UIElement(ItemFormFoundation.c1CmdHolderItem);
             // These are toolbar captions separated by '|'. The tree's toolbar shows images only
             // and has the extra "级别" button.
             string strTreeButtons = "添加|删除|同级插入|下级插入|上移|下移|升级|降级|级别";
@@ -276,7 +272,7 @@ namespace ZalbeRex.Foundation.PageControls.FoundationControl
             m_Foundation_Main.InitialBaseGrid(ItemFormFoundation.m_PrjGridSetting,
                 ItemFormFoundation.m_PrjModuleFoundation.Fm_PrjFoundationRation);
             this.m_Foundation_Main.UIElement =
-                new ZalbeRex.UI.UIElement(ItemFormFoundation.c1CmdHolderItem);            
+                new UI.UIElement(ItemFormFoundation.c1CmdHolderItem);            
 
             strTreeButtons = "添加|删除";
 
@@ -298,8 +294,8 @@ namespace ZalbeRex.Foundation.PageControls.FoundationControl
             c1CmdAddItemSetup.Text = "编辑规格";
 
             c1CmdAddItemSetup.Image =
-                ZalbeRex.UI.UIResource.ImageList.
-                Images[ZalbeRex.UI.UIResourceIndex.EditGG];
+                UI.UIResource.ImageList.
+                Images[UI.UIResourceIndex.EditGG];
             C1.Win.C1Command.C1CommandLink CmdLinkAdditionSetup =
                 new C1.Win.C1Command.C1CommandLink(c1CmdAddItemSetup);
 
@@ -326,7 +322,7 @@ namespace ZalbeRex.Foundation.PageControls.FoundationControl
             m_Foundation_Detail.InitialBaseGrid(ItemFormFoundation.m_PrjGridSetting,
                 ItemFormFoundation.m_PrjModuleFoundation.Fm_PrjFoundationRationDetail);
             this.m_Foundation_Detail.UIElement =
-                new ZalbeRex.UI.UIElement(ItemFormFoundation.c1CmdHolderItem);
+                new UI.UIElement(ItemFormFoundation.c1CmdHolderItem);
 
             strTreeButtons = "添加|删除|复制|粘贴";
 
@@ -338,8 +334,8 @@ namespace ZalbeRex.Foundation.PageControls.FoundationControl
             c1CmdAddItemSetupChild.Text = "编辑分组";
 
             c1CmdAddItemSetupChild.Image =
-                ZalbeRex.UI.UIResource.ImageList.
-                Images[ZalbeRex.UI.UIResourceIndex.List];
+                UI.UIResource.ImageList.
+                Images[UI.UIResourceIndex.List];
             C1.Win.C1Command.C1CommandLink CmdLinkAdditionSetupChild =
                 new C1.Win.C1Command.C1CommandLink(c1CmdAddItemSetupChild);
 
@@ -438,12 +434,12 @@ namespace ZalbeRex.Foundation.PageControls.FoundationControl
         /// <summary>
         /// Each read builds a new array in the fixed order tree, main, detail.
         /// </summary>
-        public override ZalbeRex.PageControls.BaseGrid[] SortedBaseGrid
+        public override ZalbeRex.BaseGrid[] SortedBaseGrid
         {
             get
             {
-                ZalbeRex.PageControls.BaseGrid[] theGrid =
-                    new ZalbeRex.PageControls.BaseGrid[3];
+                ZalbeRex.BaseGrid[] theGrid =
+                    new ZalbeRex.BaseGrid[3];
 
                 theGrid[0] = this.m_Foundation_Tree;
                 theGrid[1] = this.m_Foundation_Main;

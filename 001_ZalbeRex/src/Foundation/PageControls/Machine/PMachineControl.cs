@@ -5,10 +5,8 @@ using System.ComponentModel;
 
 using ZalbeRex;
 using ZalbeRex.Enum;
-using ZalbeRex.Message;
 using System.Data.SqlClient;
 using ZalbeRex.Static;
-using ZalbeRex.Foundation.ElementVisible;
 
 namespace ZalbeRex.Foundation.PageControls.Machine
 {

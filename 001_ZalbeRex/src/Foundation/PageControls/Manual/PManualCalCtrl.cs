@@ -6,7 +6,6 @@ using System.ComponentModel;
 
 using UI;
 
-using C1.Win.C1FlexGrid;
 
 
 namespace ZalbeRex.Foundation.PageControls.Manual

@@ -3,23 +3,12 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.Data.OleDb;
 using System.Data.SqlClient;
-using C1.Win.C1FlexGrid;
 using ZalbeRex.PageControls;
-using GYM.OLE.Drawing;
 using System.ComponentModel;
-using Common.WinForms;
-using C1.Win.C1FlexGrid.Util;
-using GYM.Data;
-using MagicLibrary;
 using UI;
-using UI.Data;
 using ZalbeRex.Foundation.Enum;
 using C1.Win.C1Command;
-using GYM.GYMCollection;
 using VbLibrary;
-using Common;
-using Common.Bo;
-using Common.BoCollection;
 
 using ZalbeRex;
 

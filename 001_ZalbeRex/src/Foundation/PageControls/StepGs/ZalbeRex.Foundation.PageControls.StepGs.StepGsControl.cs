@@ -3,18 +3,10 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Drawing.Drawing2D;
 using System.Windows.Forms;
-using C1.Win.C1FlexGrid;
-using C1.Win.C1FlexGrid.Util;
-using C1.Win.C1Command;
-using Crownwood.Magic;
-using Crownwood.Magic.Common;
-using Crownwood.Magic.Controls;
-using Crownwood.Magic.Docking;
 using VbLibrary;
 using ZalbeRex;
 using ZalbeRex.PageControls;
 using ZalbeRex.Foundation;
-using ZalbeRex.Foundation.PrjManual;
 using ZalbeRex.Foundation.PrjStepGys;
 
 

@@ -2,7 +2,6 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
-using C1.Win.C1FlexGrid;
 using System.Data.SqlClient;
 using System.Data;
 
@@ -21,14 +20,14 @@ namespace LordaTor.ZalbeRex.Dialog
 		private System.Windows.Forms.Button btndel;
 		private System.Windows.Forms.Button btnClose;
 		private System.Windows.Forms.Button btnAdd;
-		private ZalbeRex.PrjModule _Module;
+		private global::ZalbeRex.PrjModule _Module;
 
 		private System.ComponentModel.Container components = null;
 	
 		/// <summary>
 		/// The form opens in project mode, which matches rbtnItem being checked by default.
 		/// </summary>
-		public FecthFeeSortSet(ZalbeRex.PrjModule Module)
+		public FecthFeeSortSet(global::ZalbeRex.PrjModule Module)
 		{
 			InitializeComponent();
             this._Module=Module;
@@ -248,7 +247,7 @@ namespace LordaTor.ZalbeRex.Dialog
 			m_Grid.Cols[1].Caption=strWord;
 			m_Grid.Cols[2].Caption="取费名称";
 
-			ZalbeRex.Static.EngineeTypeFee ET=new ZalbeRex.Static.EngineeTypeFee();
+			global::ZalbeRex.Static.EngineeTypeFee ET=new global::ZalbeRex.Static.EngineeTypeFee();
 			// Column 2 shows names through the map and stays read-only; only the tick column is
 			// editable.
 			m_Grid.Cols[2].DataMap=ET.dic;

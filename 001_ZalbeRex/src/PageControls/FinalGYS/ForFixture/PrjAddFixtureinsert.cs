@@ -5,9 +5,7 @@ using System.Data.SqlClient;
 
 using C1.Win.C1FlexGrid;
 
-using CommonCSharp;
 using ZalbeRex.Function;
-using VBGeneral;
 
 using ZalbeRex.Static;
 

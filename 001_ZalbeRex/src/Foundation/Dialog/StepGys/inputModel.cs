@@ -1,0 +1,325 @@
+using System;
+using System.Data;
+using System.Data.SqlClient;
+using System.Drawing;
+using System.Windows.Forms;
+using ZalbeRex.Foundation.PrjStepGys;
+
+namespace ZalbeRex.Foundation.Dialog.StepGys
+{
+	/// <summary>
+	/// 导入其他定额分项：shows the divisional-estimate templates of another ration book (the same
+	/// step class, two levels deep) and copies the template the user picks into the current ration
+	/// book, under the current row or beside it. Twin of the project's ZalbeRex.Dialog.StepGys.inputModel,
+	/// working on the foundation database.
+	/// </summary>
+	public class inputModel : Form
+	{
+		private BaseTree m_GridModel;
+		private Panel panelTop;
+		private Label labelRationSort;
+		private ComboBox cmbRationSort;
+		private Panel panelBottom;
+		private RadioButton rbtnBrother;
+		private RadioButton rbtnSon;
+		private Button buttonOK;
+		private Button buttonCancel;
+		private System.ComponentModel.Container components = null;
+
+		/// <summary>Depth of the template tree that is shown: templates and their items.</summary>
+		private const int ModelLevel = 2;
+
+		private PrjinputModel acc = new PrjinputModel();
+		private PrjModuleFoundation _module;
+		private string _treeCode;
+		private int _sortID;
+
+		/// <param name="treeCode">当前行的分类编码</param>
+		/// <param name="sortID">分部工程类别</param>
+		/// <param name="totalRows">分部工程的行数</param>
+		public inputModel(string treeCode, int sortID, int totalRows)
+		{
+			InitializeComponent();
+			_treeCode = (treeCode ?? "").Trim();
+			_sortID = sortID;
+			if (_treeCode.Length <= 4 || totalRows <= 1)
+			{
+				rbtnSon.Checked = true;
+				rbtnBrother.Enabled = false;
+			}
+		}
+
+		/// <summary>
+		/// Setting the module lists the other ration books and loads the templates of the first.
+		/// </summary>
+		public PrjModuleFoundation TheModule
+		{
+			get { return _module; }
+			set
+			{
+				_module = value;
+				acc.TheModuleFoundation = value;
+				m_GridModel.InitialBaseTree(null, acc);
+				m_GridModel.GridName = "FStepGys_InputModel";
+				m_GridModel.AllowEditing = false;
+
+				DataTable sorts = _module.ExecuteDataset(CommandType.Text,
+					"SELECT Rationsort, name FROM foundationRationSort ORDER BY sortindex").Tables[0];
+				cmbRationSort.Items.Clear();
+				foreach (DataRow r in sorts.Rows)
+				{
+					int id = Convert.ToInt32(r[0]);
+					if (id == _module.WorldSelectRationsort)
+						continue;
+					cmbRationSort.Items.Add(new RationSortItem(id, Convert.ToString(r[1])));
+				}
+				if (cmbRationSort.Items.Count > 0)
+					cmbRationSort.SelectedIndex = 0;
+			}
+		}
+
+		private class RationSortItem
+		{
+			public int ID;
+			public string Name;
+			public RationSortItem(int id, string name)
+			{
+				ID = id;
+				Name = name;
+			}
+			public override string ToString()
+			{
+				return Name;
+			}
+		}
+
+		protected override void Dispose(bool disposing)
+		{
+			if (disposing)
+			{
+				if (components != null)
+				{
+					components.Dispose();
+				}
+			}
+			base.Dispose(disposing);
+		}
+
+		#region Windows 窗体设计器生成的代码
+		private void InitializeComponent()
+		{
+			this.m_GridModel = new ZalbeRex.BaseTree();
+			this.panelTop = new Panel();
+			this.labelRationSort = new Label();
+			this.cmbRationSort = new ComboBox();
+			this.panelBottom = new Panel();
+			this.rbtnBrother = new RadioButton();
+			this.rbtnSon = new RadioButton();
+			this.buttonOK = new Button();
+			this.buttonCancel = new Button();
+			((System.ComponentModel.ISupportInitialize)(this.m_GridModel)).BeginInit();
+			this.panelTop.SuspendLayout();
+			this.panelBottom.SuspendLayout();
+			this.SuspendLayout();
+			// 
+			// panelTop
+			// 
+			this.panelTop.Controls.Add(this.labelRationSort);
+			this.panelTop.Controls.Add(this.cmbRationSort);
+			this.panelTop.Dock = DockStyle.Top;
+			this.panelTop.Name = "panelTop";
+			this.panelTop.Size = new Size(560, 32);
+			this.panelTop.TabIndex = 0;
+			// 
+			// labelRationSort
+			// 
+			this.labelRationSort.Location = new Point(8, 9);
+			this.labelRationSort.Name = "labelRationSort";
+			this.labelRationSort.Size = new Size(64, 18);
+			this.labelRationSort.Text = "定额";
+			// 
+			// cmbRationSort
+			// 
+			this.cmbRationSort.DropDownStyle = ComboBoxStyle.DropDownList;
+			this.cmbRationSort.Location = new Point(76, 6);
+			this.cmbRationSort.Name = "cmbRationSort";
+			this.cmbRationSort.Size = new Size(300, 20);
+			this.cmbRationSort.TabIndex = 0;
+			this.cmbRationSort.SelectedIndexChanged += new EventHandler(this.cmbRationSort_SelectedIndexChanged);
+			// 
+			// m_GridModel
+			// 
+			this.m_GridModel.Dock = DockStyle.Fill;
+			this.m_GridModel.ExtendLastCol = true;
+			this.m_GridModel.GridCaption = "";
+			this.m_GridModel.GridName = "GRIDSTATUS_FInputModel";
+			this.m_GridModel.Name = "m_GridModel";
+			this.m_GridModel.ParentGrid = null;
+			this.m_GridModel.PrimaryKeyName = "";
+			this.m_GridModel.Rows.DefaultSize = 18;
+			this.m_GridModel.Size = new Size(560, 332);
+			this.m_GridModel.TabIndex = 1;
+			this.m_GridModel.DoubleClick += new EventHandler(this.buttonOK_Click);
+			// 
+			// panelBottom
+			// 
+			this.panelBottom.Controls.Add(this.rbtnBrother);
+			this.panelBottom.Controls.Add(this.rbtnSon);
+			this.panelBottom.Controls.Add(this.buttonOK);
+			this.panelBottom.Controls.Add(this.buttonCancel);
+			this.panelBottom.Dock = DockStyle.Bottom;
+			this.panelBottom.Name = "panelBottom";
+			this.panelBottom.Size = new Size(560, 36);
+			this.panelBottom.TabIndex = 2;
+			// 
+			// rbtnBrother
+			// 
+			this.rbtnBrother.Checked = true;
+			this.rbtnBrother.Location = new Point(8, 8);
+			this.rbtnBrother.Name = "rbtnBrother";
+			this.rbtnBrother.Size = new Size(100, 20);
+			this.rbtnBrother.TabIndex = 0;
+			this.rbtnBrother.TabStop = true;
+			this.rbtnBrother.Text = "同级插入";
+			// 
+			// rbtnSon
+			// 
+			this.rbtnSon.Location = new Point(112, 8);
+			this.rbtnSon.Name = "rbtnSon";
+			this.rbtnSon.Size = new Size(100, 20);
+			this.rbtnSon.TabIndex = 1;
+			this.rbtnSon.Text = "下级插入";
+			// 
+			// buttonOK
+			// 
+			this.buttonOK.FlatStyle = FlatStyle.System;
+			this.buttonOK.Location = new Point(392, 7);
+			this.buttonOK.Name = "buttonOK";
+			this.buttonOK.TabIndex = 2;
+			this.buttonOK.Text = "确定";
+			this.buttonOK.Click += new EventHandler(this.buttonOK_Click);
+			// 
+			// buttonCancel
+			// 
+			this.buttonCancel.DialogResult = DialogResult.Cancel;
+			this.buttonCancel.FlatStyle = FlatStyle.System;
+			this.buttonCancel.Location = new Point(473, 7);
+			this.buttonCancel.Name = "buttonCancel";
+			this.buttonCancel.TabIndex = 3;
+			this.buttonCancel.Text = "取消";
+			// 
+			// inputModel
+			// 
+			this.AutoScaleBaseSize = new Size(6, 14);
+			this.CancelButton = this.buttonCancel;
+			this.ClientSize = new Size(560, 400);
+			this.Controls.Add(this.m_GridModel);
+			this.Controls.Add(this.panelTop);
+			this.Controls.Add(this.panelBottom);
+			this.MinimizeBox = false;
+			this.Name = "inputModel";
+			this.ShowInTaskbar = false;
+			this.StartPosition = FormStartPosition.CenterParent;
+			this.Text = "导入其他定额分项";
+			((System.ComponentModel.ISupportInitialize)(this.m_GridModel)).EndInit();
+			this.panelTop.ResumeLayout(false);
+			this.panelBottom.ResumeLayout(false);
+			this.ResumeLayout(false);
+		}
+		#endregion
+
+		private void cmbRationSort_SelectedIndexChanged(object sender, EventArgs e)
+		{
+			RationSortItem item = cmbRationSort.SelectedItem as RationSortItem;
+			if (item == null || _module == null)
+				return;
+			m_GridModel.UpdateData(true, new object[] { ModelLevel, _sortID, item.ID }, null);
+		}
+
+		/// <summary>
+		/// The rows of the template the selected row belongs to: every row whose tree code starts
+		/// with the selected row's first four characters, in tree-code order.
+		/// </summary>
+		private DataTable SelectModel(string selectedTreeCode)
+		{
+			DataTable source = acc.TheDataTable;
+			DataTable result = source.Clone();
+			if (selectedTreeCode == null || selectedTreeCode.Length < 4)
+				return result;
+			string top = selectedTreeCode.Substring(0, 4);
+			foreach (DataRow row in source.Select("TreeCode LIKE '" + top.Replace("'", "''") + "%'", "TreeCode"))
+				result.ImportRow(row);
+			return result;
+		}
+
+		private void buttonOK_Click(object sender, EventArgs e)
+		{
+			BaseGrid grid = m_GridModel;
+			if (_module == null || grid.Row < grid.Rows.Fixed || grid.Row >= grid.Rows.Count)
+				return;
+			try
+			{
+				string treeCode = Convert.ToString(grid[grid.Row, grid.ColFixed + PrjinputModelCols.TreeCode]).Trim();
+				DataTable model = SelectModel(treeCode);
+				if (model.Rows.Count <= 0)
+					return;
+
+				// The template keeps its own shape: its first row takes the new code and the rows
+				// under it keep their code tails.
+				string parentCode = rbtnSon.Checked ? _treeCode : (_treeCode.Length > 4 ? _treeCode.Substring(0, _treeCode.Length - 4) : "");
+				string newTop = parentCode + NextChildIndex(parentCode).ToString("0000");
+				string oldTop = Convert.ToString(model.Rows[0][PrjinputModelCols.TreeCode]).Trim();
+
+				DataTable step = new DataTable();
+				for (int i = 0; i <= PrjStepGysCols.colMemo; i++)
+					step.Columns.Add("c" + i, typeof(object));
+				foreach (DataRow m in model.Rows)
+				{
+					string code = Convert.ToString(m[PrjinputModelCols.TreeCode]).Trim();
+					DataRow dr = step.NewRow();
+					dr[PrjStepGysCols.colSortID] = _sortID;
+					dr[PrjStepGysCols.colTreeID] = DBNull.Value;
+					dr[PrjStepGysCols.colTreeCode] = newTop + (code.Length > oldTop.Length ? code.Substring(oldTop.Length) : "");
+					dr[PrjStepGysCols.colCode] = m[PrjinputModelCols.Code];
+					dr[PrjStepGysCols.colName] = m[PrjinputModelCols.Name];
+					dr[PrjStepGysCols.colUnit] = m[PrjinputModelCols.Unit];
+					dr[PrjStepGysCols.colCalBase] = m[PrjinputModelCols.calbase];
+					dr[PrjStepGysCols.colPrice] = m[PrjinputModelCols.price];
+					dr[PrjStepGysCols.colMemo] = m[PrjinputModelCols.memo];
+					_module.ExecuteNonQuery(CommandType.StoredProcedure, "[DBO].[PR_projtable_Insert]",
+						ZalbeRex.Static.ParameterDefine.get_INSERT_SetpGys_Foundation(dr, _module.WorldSelectRationsort));
+				}
+				this.DialogResult = DialogResult.OK;
+				this.Close();
+			}
+			catch (Exception ex)
+			{
+				ZalbeRex.Function.ExceptionFinction.HandleOtherExption(ex, this);
+			}
+		}
+
+		/// <summary>
+		/// 1 + the largest 4-digit sequence among the existing children of parentCode in the
+		/// current ration book and step class.
+		/// </summary>
+		private int NextChildIndex(string parentCode)
+		{
+			string sql = "SELECT TreeCode FROM ProjTable WHERE rationsort=@RationSort AND sortid=@SortID AND LEN(TreeCode)=@Len AND LEFT(TreeCode,@ParentLen)=@Parent";
+			DataTable dt = _module.ExecuteDataset(CommandType.Text, sql,
+				new SqlParameter("@RationSort", _module.WorldSelectRationsort),
+				new SqlParameter("@SortID", _sortID),
+				new SqlParameter("@Len", parentCode.Length + 4),
+				new SqlParameter("@ParentLen", parentCode.Length),
+				new SqlParameter("@Parent", parentCode)).Tables[0];
+			int max = 0;
+			foreach (DataRow r in dt.Rows)
+			{
+				string code = Convert.ToString(r[0]).Trim();
+				int n;
+				if (code.Length >= 4 && int.TryParse(code.Substring(code.Length - 4), out n) && n > max)
+					max = n;
+			}
+			return max + 1;
+		}
+	}
+}
