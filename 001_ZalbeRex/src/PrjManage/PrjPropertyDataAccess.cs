@@ -214,6 +214,14 @@ namespace ZalbeRex.PrjManage
             }
         }
         /// <summary>
+        /// The units a material row offers (砂石料 and new materials), separated by "|" as the
+        /// material grid's unit list is.
+        /// </summary>
+        public string MaterialUnit
+        {
+            get { return "元|%|根|吨|t|tkm|m³|条"; }
+        }
+        /// <summary>
         /// 项目地点
         /// </summary>
         public string ItemPlace
