@@ -3,7 +3,6 @@ Option Explicit On
 
 Imports VbLibrary
 Imports ZalbeRex.Dialog.EngineePrice
-Imports ZalbeRex.DataAccess.PrjReport.ReportCommon
 
 Public Class ReportProjFixtureEngineerPrice
     Inherits ZalbeRex.DataAccess.PrjReport.ReportClass.ReportBase

@@ -2,7 +2,6 @@ Imports ZalbeRex
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
 Imports C1.Win.C1FlexGrid
 Imports AxCELL50Lib
-Imports Interop.CELL50Lib
 Imports System.Windows.Forms
 Imports ZalbeRex.Dialog.EngineePrice
 Imports ZalbeRex.Static

@@ -13,7 +13,6 @@ Imports ZalbeRex.DataAccess.PrjReport
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
 
 
-Imports ReportCommon = ZalbeRex.DataAccess.PrjReport.Report.Common
 
 Public Class ReportProjPrice_Pricediff
     Inherits ReportBase

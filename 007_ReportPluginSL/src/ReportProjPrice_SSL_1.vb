@@ -3,7 +3,6 @@ Imports VbLibrary.DataLayer
 Imports ZalbeRex.Static
 Imports ZalbeRex.DataAccess
 Imports ZalbeRex.DataAccess.PrjReport
-Imports ZalbeRex.DataAccess.PrjReport.ReportCommon
 
 ''' <summary>
 ''' Report 3.10 of the estimate annexes. It writes one template block per selected

@@ -24,7 +24,7 @@ namespace WaterCost.Foundation
 			ToolStripMenuItem file = new ToolStripMenuItem("文件(&F)");
 			file.DropDownItems.Add("退出(&X)", null, delegate { Close(); });
 			ToolStripMenuItem help = new ToolStripMenuItem("帮助(&H)");
-			help.DropDownItems.Add("关于(&A)", null, delegate { new Aboutdlgf().ShowDialog(this); });
+			help.DropDownItems.Add("关于(&A)", null, delegate { new AboutDlgF().ShowDialog(this); });
 			menu.Items.AddRange(new ToolStripItem[] { file, help });
 			MainMenuStrip = menu;
 			Controls.Add(menu);

@@ -1,0 +1,72 @@
+Imports System.IO
+Imports System.Runtime.Serialization.Formatters.Binary
+Imports ZalbeRex.DataAccess.PrjReport.ReportClass
+
+' Z67 / RD / RL: the report page finds the plug-ins' reports by reflection in ReportsSd\ and
+' ReportsSl\ beside the program, each report pointing at its .cll template there.
+Public Class ReportPluginTests
+
+    ' A reports folder as the program has it: the plug-in with the templates it ships.
+    Private Shared Function ReportsFolder(ByVal plugin As String, ByVal part As String, ByVal folder As String) As String
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "wcreports" & Guid.NewGuid().ToString("N"), folder)
+        Directory.CreateDirectory(dir)
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, plugin & ".dll"), Path.Combine(dir, plugin & ".dll"))
+        Dim templates As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", part, "src", "Templates"))
+        For Each f As String In Directory.GetFiles(templates, "*.cll")
+            File.Copy(f, Path.Combine(dir, Path.GetFileName(f)))
+        Next
+        Return dir
+    End Function
+
+    Private Shared Function ListReports(ByVal dir As String) As List(Of ReportBase)
+        ' No project open: the host still builds every report (its constructor reads the report's
+        ' order from the project and keeps 0 when it cannot).
+        Return ReportUtility.GetReportList(dir, Nothing, True).Cast(Of ReportBase)().ToList()
+    End Function
+
+    <Fact>
+    Public Sub GetReportListFindsEveryReportOfEachPluginWithItsTemplate()
+        Dim sd As List(Of ReportBase) = ListReports(ReportsFolder("ReportPluginSD", "006_ReportPluginSD", "ReportsSd"))
+        Dim sl As List(Of ReportBase) = ListReports(ReportsFolder("ReportPluginSL", "007_ReportPluginSL", "ReportsSl"))
+
+        Assert.Equal(74, sd.Count)
+        Assert.Contains("1.01、工程总概算表", sd.Select(Function(r) r.ToString()))
+        Assert.Contains("5.20、扉页（插页）20", sd.Select(Function(r) r.ToString()))
+        ' The host leaves out five water-conservancy reports by name; 1.1 工程概算总表 takes its name
+        ' from the project's ration standard, so it is listed only once a project is open.
+        Assert.Equal(22, sl.Count)
+        Assert.Contains("1.2、总概算表", sl.Select(Function(r) r.ToString()))
+        Assert.DoesNotContain("1.2_2、总概算表(格式2)", sl.Select(Function(r) r.ToString()))
+
+        ' Sorted by name, and every template the reports open is in the folder.
+        Assert.Equal(sd.Select(Function(r) r.ToString()).OrderBy(Function(n) n, StringComparer.CurrentCulture), sd.Select(Function(r) r.ToString()))
+        For Each r As ReportBase In sd.Concat(sl)
+            Assert.True(File.Exists(r.TempletFileFullName.Replace("\"c, Path.DirectorySeparatorChar)), r.TempletFileFullName)
+        Next
+    End Sub
+
+    ' The 分部概算 option (不打印末级项目编号) as a report keeps it: the form preset from the saved
+    ' option_report.frm_FBGS, confirmed, and saved back (BinaryFormatter bytes, as ReportBase does).
+    <Fact>
+    Public Sub FbGSOptionRoundTripsThroughOptionReport()
+        Dim stored As option_report.frm_FBGS = RoundTrip(New option_report.frm_FBGS With {.NotShowEndCode = True})
+        Dim form As ReportPluginSD.frmFbGS = Nothing
+        UpdaterTests.RunForm(Function()
+                                 form = New ReportPluginSD.frmFbGS()
+                                 form.loadSet(stored.NotShowEndCode)
+                                 Return form
+                             End Function, "btnOK")
+        Dim saved As option_report.frm_FBGS = RoundTrip(New option_report.frm_FBGS With {.NotShowEndCode = form.NotPrintSonCode})
+        Assert.True(saved.NotShowEndCode)
+    End Sub
+
+    Private Shared Function RoundTrip(Of T)(ByVal value As T) As T
+        Using ms As New MemoryStream()
+            Dim bf As New BinaryFormatter()
+            bf.Serialize(ms, value)
+            ms.Position = 0
+            Return CType(bf.Deserialize(ms), T)
+        End Using
+    End Function
+
+End Class
