@@ -22,11 +22,11 @@ Public NotInheritable Class ADLLList
     End Function
 
     <DllImport("A", EntryPoint:="W", ExactSpelling:=True, CharSet:=CharSet.Ansi)> _
-    Public Shared Function W(<MarshalAs(UnmanagedType.VBByRefStr)> ByRef Version As String) As Boolean
+    Public Shared Function W(ByVal Version As String) As Boolean
     End Function
 
     <DllImport("A", EntryPoint:="T", ExactSpelling:=True, CharSet:=CharSet.Ansi)> _
-    Public Shared Function T(<MarshalAs(UnmanagedType.VBByRefStr)> ByRef code As String) As Integer
+    Public Shared Function T(ByVal code As String) As Integer
     End Function
 
     ''' <summary>

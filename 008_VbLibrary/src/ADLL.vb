@@ -3,28 +3,28 @@ Imports VbLibrary.DataLayer
 Imports System.Data.SqlClient
  
 ''' <summary>
-''' Direct P/Invoke declarations into the native driver "A1", bound by exact export name. VBByRefStr
-''' strings are passed as ANSI buffers that the driver may write back into. With SetLastError set,
+''' Direct P/Invoke declarations into the native driver "A1", bound by exact export name. Strings
+''' are passed by value as ANSI buffers (Mono has no VBByRefStr marshalling; the driver only reads them). With SetLastError set,
 ''' Marshal.GetLastWin32Error is valid straight after a call.
 ''' </summary>
 Public Class ADLLN
     '/ 寻找锁的个数
     '/ @return 找到锁的个数
     <DllImport("A1", EntryPoint:="I", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> _
-    Public Shared Function I(<MarshalAs(UnmanagedType.VBByRefStr)> ByRef ServName As String, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef UserName As String, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef PassWord As String) As Integer
+    Public Shared Function I(ByVal ServName As String, ByVal UserName As String, ByVal PassWord As String) As Integer
     End Function
 
     '/ 新产品增加如下
     <DllImport("A1", EntryPoint:="A", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> _
-    Public Shared Function A(ByVal iMasterBility As Integer, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef strLoginName As String, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef strItemName As String, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef strDbName As String, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef strDir As String, ByVal iRationSort As Integer, ByVal pFun As StepInFuc) As Integer
+    Public Shared Function A(ByVal iMasterBility As Integer, ByVal strLoginName As String, ByVal strItemName As String, ByVal strDbName As String, ByVal strDir As String, ByVal iRationSort As Integer, ByVal pFun As StepInFuc) As Integer
     End Function
 
     <DllImport("A1", EntryPoint:="G", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> _
-    Public Shared Function G(<MarshalAs(UnmanagedType.VBByRefStr)> ByRef dbName As String) As Integer
+    Public Shared Function G(ByVal dbName As String) As Integer
     End Function
 
     <DllImport("A1", EntryPoint:="M", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> _
-    Public Shared Function M(<MarshalAs(UnmanagedType.VBByRefStr)> ByRef dbName As String) As Integer
+    Public Shared Function M(ByVal dbName As String) As Integer
     End Function
 
     ' write salect count
@@ -43,7 +43,7 @@ Public Class ADLLN
 
     ' write version 写软件版本
     <DllImport("A1", EntryPoint:="W", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> _
-    Public Shared Function W(<MarshalAs(UnmanagedType.VBByRefStr)> ByRef Version As String) As Boolean
+    Public Shared Function W(ByVal Version As String) As Boolean
     End Function
 
     ' write UserID 写用户id
@@ -56,12 +56,12 @@ Public Class ADLLN
     '/ 如：°121+°123+°124
     '/ <returns>由公式计算的结果数据作为返回值</returns>
     <DllImport("A1", EntryPoint:="C", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> _
-    Public Shared Function C(<MarshalAs(UnmanagedType.VBByRefStr)> ByRef strFormula As String) As Double
+    Public Shared Function C(ByVal strFormula As String) As Double
     End Function
 
     '/ 注册
     <DllImport("A1", EntryPoint:="T", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> _
-    Public Shared Function T(<MarshalAs(UnmanagedType.VBByRefStr)> ByRef dbName As String) As Integer
+    Public Shared Function T(ByVal dbName As String) As Integer
     End Function
 
     '/ 试验次数

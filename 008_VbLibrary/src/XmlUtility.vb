@@ -254,20 +254,20 @@ End Class
 ''' </summary>
 Public Class ADLLS
     ''' <summary>
-    ''' ByRef String parameters let the native side hand back a replaced string.
+    ''' String parameters go by value as ANSI buffers (Mono has no ByRef-string marshalling for Declare).
     ''' </summary>
-    Public Declare Ansi Function I Lib "A0" Alias "I" (ByRef ServName As String, ByRef UserName As String, ByRef PassWord As String) As Integer
+    Public Declare Ansi Function I Lib "A0" Alias "I" (ByVal ServName As String, ByVal UserName As String, ByVal PassWord As String) As Integer
 
     Public Declare Ansi Function A Lib "A0" Alias "A" (ByVal iMasterBility As Integer, _
-                                        ByRef strLoginName As String, _
-                                        ByRef strItemName As String, _
-                                        ByRef strDbName As String, _
-                                        ByRef strDir As String, _
+                                        ByVal strLoginName As String, _
+                                        ByVal strItemName As String, _
+                                        ByVal strDbName As String, _
+                                        ByVal strDir As String, _
                                         ByVal iRationSort As Integer, ByVal pFun As StepInFuc) As Integer
 
-    Public Declare Ansi Function G Lib "A0" Alias "G" (ByRef dbName As String) As Integer
+    Public Declare Ansi Function G Lib "A0" Alias "G" (ByVal dbName As String) As Integer
 
-    Public Declare Ansi Function M Lib "A0" Alias "M" (ByRef dbName As String) As Integer
+    Public Declare Ansi Function M Lib "A0" Alias "M" (ByVal dbName As String) As Integer
 
     Public Declare Ansi Function WriteCount Lib "A0" Alias "WriteCount" (ByVal i As Integer) As Integer
 
@@ -275,13 +275,13 @@ Public Class ADLLS
 
     Public Declare Ansi Function R Lib "A0" Alias "R" () As Integer
 
-    Public Declare Ansi Function W Lib "A0" Alias "W" (ByRef Version As String) As Boolean
+    Public Declare Ansi Function W Lib "A0" Alias "W" (ByVal Version As String) As Boolean
 
     Public Declare Ansi Function WU Lib "A0" Alias "WU" (ByVal UserID As Integer) As Boolean
 
-    Public Declare Ansi Function C Lib "A0" Alias "C" (ByRef strFormula As String) As Double
+    Public Declare Ansi Function C Lib "A0" Alias "C" (ByVal strFormula As String) As Double
 
-    Public Declare Ansi Function T Lib "A0" Alias "T" (ByRef dbName As String) As Integer
+    Public Declare Ansi Function T Lib "A0" Alias "T" (ByVal dbName As String) As Integer
 
     Public Declare Ansi Function U Lib "A0" Alias "U" () As Integer
 
@@ -290,7 +290,7 @@ Public Class ADLLS
     Public Declare Ansi Function WDE Lib "A0" Alias "WDE" (ByVal i1 As Integer, ByVal i2 As Integer, ByVal i3 As Integer, ByVal i4 As Integer, _
                                ByVal i5 As Integer, ByVal i6 As Integer, ByVal i7 As Integer, ByVal i8 As Integer) As Integer
 
-    Public Declare Ansi Function N Lib "A0" Alias "N" (ByRef dbName As String) As Boolean
+    Public Declare Ansi Function N Lib "A0" Alias "N" (ByVal dbName As String) As Boolean
 
     Public Declare Ansi Sub CL Lib "A0" Alias "CL" ()
 
