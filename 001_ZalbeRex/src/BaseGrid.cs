@@ -1918,7 +1918,7 @@ namespace ZalbeRex
                 "System.Int16", "System.UInt16", "System.Int32", "System.UInt32", "System.Int64",
                 "System.UInt64", "System.Single", "System.Double", "System.Decimal", "System.DateTime",
                 "System.TimeSpan", "System.Guid", "System.Object[]", "System.String[]", "System.Int32[]",
-                "System.Byte[]", "System.Boolean[]",
+                "System.Byte[]", "System.Boolean[]", "System.Version",
                 "System.Collections.ArrayList", "System.Collections.Hashtable"
             };
 

@@ -261,7 +261,7 @@ namespace ZalbeRex.PrjStepGys
 		/// </summary>
 		private double FD_GetGCJSGLfee(double AllFee)
 		{
-			double[] x = { 23000, 40000, 80000, 150000, 2300000, 300000 };
+			double[] x = { 23000, 40000, 80000, 150000, 230000, 300000 };
 			double[] y = { 2.21, 1.71, 1.13, 0.76, 0.67, 0.6 };
 			double xx = (double)(AllFee / 10000);
 			if (xx <= x[0])
@@ -284,7 +284,7 @@ namespace ZalbeRex.PrjStepGys
 		}
 		private double FD_GetGCJSJLfee(double AllFee)
 		{
-			double[] x = { 23000, 40000, 80000, 150000, 2300000, 300000 };
+			double[] x = { 23000, 40000, 80000, 150000, 230000, 300000 };
 			double[] y = { 0.47, 0.38, 0.25, 0.17, 0.15, 0.13 };
 			double xx = (double)(AllFee / 10000);
 			if (xx <= x[0])
@@ -305,7 +305,7 @@ namespace ZalbeRex.PrjStepGys
 		}
 		private double FD_GetXMZXfee(double AllFee)
 		{
-			double[] x = { 23000, 40000, 80000, 150000, 2300000, 300000 };
+			double[] x = { 23000, 40000, 80000, 150000, 230000, 300000 };
 			double[] y = { 0.65, 0.38, 0.25, 0.17, 0.13, 0.1 };
 			double xx = (double)(AllFee / 10000);
 			if (xx <= x[0])
@@ -326,7 +326,7 @@ namespace ZalbeRex.PrjStepGys
 		}
 		private double FD_GetXMJSPSfee(double AllFee)
 		{
-			double[] x = { 23000, 40000, 80000, 150000, 2300000, 300000 };
+			double[] x = { 23000, 40000, 80000, 150000, 230000, 300000 };
 			double[] y = { 0.87, 0.5, 0.31,0.2,0.15,0.12 };
 			double xx = (double)(AllFee / 10000);
 
@@ -349,7 +349,7 @@ namespace ZalbeRex.PrjStepGys
 		}
 		private double FD_GetXMYSfee(double AllFee)
 		{
-			double[] x = { 23000, 40000, 80000, 150000, 2300000, 300000 };
+			double[] x = { 23000, 40000, 80000, 150000, 230000, 300000 };
 			double[] y = { 1.09, 0.75, 0.44, 0.23, 0.15, 0.12 };
 			double xx = (double)(AllFee / 10000);
 			if (xx <= x[0])
