@@ -93,6 +93,19 @@ Public Module ReportCommon
     End Sub
 
     ''' <summary>
+    ''' ReportFillHeadBotton for a page that shows several items side by side: only the columns 1 to
+    ''' lastCol are filled (the columns of the items already written), so the placeholders of the
+    ''' items still to come, further right, stay for them. lastCol 0 or less fills every column.
+    ''' </summary>
+    Public Sub ReportFillHeadBotton_1(ByVal item As ZalbeRex.PrjModule, ByVal cell As AxCell, ByVal sheet As Integer, _
+                                      ByVal dtRow As DataRow, ByVal RowHeadBegin As Integer, ByVal RowHeadEnd As Integer, _
+                                      ByVal RowBottonBegin As Integer, ByVal RowBottonEnd As Integer, ByVal lastCol As Integer)
+        If lastCol <= 0 Then lastCol = cell.GetCols(sheet) - 1
+        FillPlaceholders(item, cell, sheet, dtRow, RowHeadBegin, RowHeadEnd, lastCol)
+        FillPlaceholders(item, cell, sheet, dtRow, RowBottonBegin, RowBottonEnd, lastCol)
+    End Sub
+
+    ''' <summary>
     ''' Writes dtRow into row curRow, columns 1 to colCount, as fields() names them ("[name]").
     ''' A column with decimals gets the value as a number rounded to them, and only when it is above
     ''' zero; any other column gets the value as text. Fields the row does not have, and nulls, leave

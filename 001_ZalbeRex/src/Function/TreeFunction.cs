@@ -96,22 +96,9 @@ namespace ZalbeRex.Function
         {
             if (grid == null || node == null || func == null)
                 return;
-            if (affected == null)
-                affected = new ArrayList();
-
-            ArrayList children = GetChildren(node);
-            if (children.Count == 0)
-                return;
-
-            if (recursive)
-            {
-                foreach (Node child in children)
-                    AggreteNode(grid, child, col, colPercent, true, func, ref affected);
-            }
-
-            double value = func(children, col, colPercent);
-            SetCellValue(grid, node.Row.Index, col, value);
-            affected.Add(node);
+            // The one-column sum is the many-column one with a single column.
+            AggreteNode(grid, node, new int[] { col }, colPercent, recursive,
+                (rows, cols, percent) => new double[] { func(rows, cols[0], percent) }, ref affected);
         }
 
         /// <summary>
@@ -198,10 +185,8 @@ namespace ZalbeRex.Function
         /// </summary>
         public static Node InsertBrotherRow(ZalbeRex.BaseGrid grid, int row, int treeCodeCol, ref IList changedList)
         {
-            if (!IsDataRow(grid, row))
+            if (!BeginOperate(grid, row, ref changedList))
                 return null;
-            if (changedList == null)
-                changedList = new ArrayList();
 
             Node node = grid.Rows[row].Node;
             Node newNode = node.AddNode(NodeTypeEnum.NextSibling, null);
@@ -218,10 +203,8 @@ namespace ZalbeRex.Function
         /// </summary>
         public static Node InsertChildRow(ZalbeRex.BaseGrid grid, int row, int treeCodeCol, ref IList changedList)
         {
-            if (!IsDataRow(grid, row))
+            if (!BeginOperate(grid, row, ref changedList))
                 return null;
-            if (changedList == null)
-                changedList = new ArrayList();
 
             Node node = grid.Rows[row].Node;
             Node newNode = node.AddNode(NodeTypeEnum.LastChild, null);
@@ -239,10 +222,8 @@ namespace ZalbeRex.Function
         /// </summary>
         public static IList DeleteRow(ZalbeRex.BaseGrid grid, int row, int treeCodeCol, ref IList changedList)
         {
-            if (!IsDataRow(grid, row))
+            if (!BeginOperate(grid, row, ref changedList))
                 return null;
-            if (changedList == null)
-                changedList = new ArrayList();
 
             int end = SubtreeEnd(grid, row);
             int parent = ParentRowOf(grid, row);
@@ -253,14 +234,8 @@ namespace ZalbeRex.Function
 
             grid.Rows.RemoveRange(row, end - row + 1);
 
-            Node parentNode = null;
-            if (parent >= 0)
-            {
-                RecodeChildren(grid, parent, CodeOf(grid, parent, treeCodeCol), treeCodeCol, changedList, -1);
-                parentNode = grid.Rows[parent].Node;
-            }
-            else
-                RecodeChildren(grid, -1, "", treeCodeCol, changedList, -1);
+            RecodeChildrenOf(grid, parent, treeCodeCol, changedList, -1);
+            Node parentNode = parent >= 0 ? grid.Rows[parent].Node : null;
 
             AfterStructChanged(grid, parentNode == null ? null : GetTopMostParent(parentNode), EnumTreeOperate.DeleteRow);
             return deleted;
@@ -271,10 +246,8 @@ namespace ZalbeRex.Function
         /// </summary>
         public static Node MoveUpRow(ZalbeRex.BaseGrid grid, int row, int treeCodeCol, ref IList changedList)
         {
-            if (!IsDataRow(grid, row))
+            if (!BeginOperate(grid, row, ref changedList))
                 return null;
-            if (changedList == null)
-                changedList = new ArrayList();
 
             int prev = PreviousSiblingRow(grid, row);
             if (prev < 0)
@@ -295,10 +268,8 @@ namespace ZalbeRex.Function
         /// </summary>
         public static Node MoveDownRow(ZalbeRex.BaseGrid grid, int row, int treeCodeCol, ref IList changedList)
         {
-            if (!IsDataRow(grid, row))
+            if (!BeginOperate(grid, row, ref changedList))
                 return null;
-            if (changedList == null)
-                changedList = new ArrayList();
 
             int end = SubtreeEnd(grid, row);
             int next = end + 1;
@@ -321,10 +292,8 @@ namespace ZalbeRex.Function
         /// </summary>
         public static Node UpgradeRow(ZalbeRex.BaseGrid grid, int row, int treeCodeCol, ref IList changedList)
         {
-            if (!IsDataRow(grid, row))
+            if (!BeginOperate(grid, row, ref changedList))
                 return null;
-            if (changedList == null)
-                changedList = new ArrayList();
 
             int parent = ParentRowOf(grid, row);
             if (parent < 0)
@@ -356,10 +325,8 @@ namespace ZalbeRex.Function
         /// </summary>
         public static Node DegradeRow(ZalbeRex.BaseGrid grid, int row, int treeCodeCol, ref IList changedList)
         {
-            if (!IsDataRow(grid, row))
+            if (!BeginOperate(grid, row, ref changedList))
                 return null;
-            if (changedList == null)
-                changedList = new ArrayList();
 
             int prev = PreviousSiblingRow(grid, row);
             if (prev < 0)
@@ -372,10 +339,7 @@ namespace ZalbeRex.Function
                 grid.Rows[i].Node.Level = LevelOf(grid, i) + 1;
 
             RecodeChildren(grid, prev, CodeOf(grid, prev, treeCodeCol), treeCodeCol, changedList, -1);
-            if (parent >= 0)
-                RecodeChildren(grid, parent, CodeOf(grid, parent, treeCodeCol), treeCodeCol, changedList, -1);
-            else
-                RecodeChildren(grid, -1, "", treeCodeCol, changedList, -1);
+            RecodeChildrenOf(grid, parent, treeCodeCol, changedList, -1);
 
             Node moved = grid.Rows[row].Node;
             AfterStructChanged(grid, GetTopMostParent(moved), EnumTreeOperate.Degrade);
@@ -434,11 +398,18 @@ namespace ZalbeRex.Function
         /// </summary>
         private static void RecodeSiblingsOf(ZalbeRex.BaseGrid grid, int row, int treeCodeCol, IList changedList, int excludeRow)
         {
-            int parent = ParentRowOf(grid, row);
-            if (parent < 0)
+            RecodeChildrenOf(grid, ParentRowOf(grid, row), treeCodeCol, changedList, excludeRow);
+        }
+
+        /// <summary>
+        /// RecodeChildren of the node in parentRow with its own code, or of the top level for -1
+        /// </summary>
+        private static void RecodeChildrenOf(ZalbeRex.BaseGrid grid, int parentRow, int treeCodeCol, IList changedList, int excludeRow)
+        {
+            if (parentRow < 0)
                 RecodeChildren(grid, -1, "", treeCodeCol, changedList, excludeRow);
             else
-                RecodeChildren(grid, parent, CodeOf(grid, parent, treeCodeCol), treeCodeCol, changedList, excludeRow);
+                RecodeChildren(grid, parentRow, CodeOf(grid, parentRow, treeCodeCol), treeCodeCol, changedList, excludeRow);
         }
 
         private static void SetCode(ZalbeRex.BaseGrid grid, int row, int treeCodeCol, string code, IList changedList, int excludeRow)
@@ -469,6 +440,18 @@ namespace ZalbeRex.Function
         private static bool IsDataRow(ZalbeRex.BaseGrid grid, int row)
         {
             return grid != null && row >= grid.Rows.Fixed && row < grid.Rows.Count;
+        }
+
+        /// <summary>
+        /// A structure operation on row goes ahead only on a data row; it gets a changedList
+        /// </summary>
+        private static bool BeginOperate(ZalbeRex.BaseGrid grid, int row, ref IList changedList)
+        {
+            if (!IsDataRow(grid, row))
+                return false;
+            if (changedList == null)
+                changedList = new ArrayList();
+            return true;
         }
 
         private static int LevelOf(ZalbeRex.BaseGrid grid, int row)

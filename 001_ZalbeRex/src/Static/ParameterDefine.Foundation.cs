@@ -18,18 +18,24 @@ namespace ZalbeRex.Static
     /// </summary>
     public partial class ParameterDefine
     {
-        #region PrjMachine.FPrjMachineSort
-
         /// <summary>
-        /// The argument is the ration book itself; a null argument becomes the marker text.
+        /// The select of a ration book's list: the argument is the ration book itself; a null
+        /// argument becomes the marker text.
         /// </summary>
-        public static SqlParameter[] get_SELECT_MachineSort_Foundation(object row)
+        private static SqlParameter[] RationSortSelect(object row)
         {
             object rationsort = row == null ? "unknown" : row;
 
             return new SqlParameter[]{
                 new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, rationsort)
             };
+        }
+
+        #region PrjMachine.FPrjMachineSort
+
+        public static SqlParameter[] get_SELECT_MachineSort_Foundation(object row)
+        {
+            return RationSortSelect(row);
         }
 
         /// <summary>
@@ -53,14 +59,7 @@ namespace ZalbeRex.Static
         /// </summary>
         public static SqlParameter[] get_INSERT_MachineSort_Foundation(object row, object rationsort)
         {
-            DataRow dr = (DataRow)row;
-
-            return new SqlParameter[]{
-                new SqlParameter ("@TreeID", SqlDbType.Int,4, ParameterDirection.Input,true, 10,0, "", DataRowVersion.Proposed, dr[FPrjMachineSortCols.ColTreeID]),
-                new SqlParameter ("@TreeCode", SqlDbType.VarChar,100, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjMachineSortCols.ColTreeCode]),
-                new SqlParameter ("@Name", SqlDbType.VarChar,100, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjMachineSortCols.ColGLjName]),
-                new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 10,0, "", DataRowVersion.Proposed, rationsort)
-            };
+            return get_UPDATE_MachineSort_Foundation(row, rationsort);
         }
 
         /// <summary>
@@ -94,13 +93,7 @@ namespace ZalbeRex.Static
 
         public static SqlParameter[] get_INSERT_MATERIALSort_Foundation(object row)
         {
-            DataRow dr = (DataRow)row;
-
-            return new SqlParameter[]{
-                new SqlParameter ("@TreeID", SqlDbType.Int,4, ParameterDirection.Input,true, 10,0, "", DataRowVersion.Proposed, dr[FPrjMaterialSortCols.ColTreeID]),
-                new SqlParameter ("@TreeCode", SqlDbType.VarChar,100, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjMaterialSortCols.ColTreeCode]),
-                new SqlParameter ("@Name", SqlDbType.VarChar,100, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjMaterialSortCols.ColGLjName])
-            };
+            return get_UPDATE_MATERIALSort_Foundation(row);
         }
 
         public static SqlParameter[] get_DELETE_MATERIALSort_Foundation(object row)
@@ -136,18 +129,7 @@ namespace ZalbeRex.Static
 
         public static SqlParameter[] get_INSERT_MATERIAL_Foundation(object row)
         {
-            DataRow dr = (DataRow)row;
-
-            return new SqlParameter[]{
-                new SqlParameter ("@TreeId", SqlDbType.Int,4, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[PrjMaterialDetailCols.ColTreeId]),
-                new SqlParameter ("@GljCode", SqlDbType.VarChar,20, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[PrjMaterialDetailCols.ColGLjCode]),
-                new SqlParameter ("@Name", SqlDbType.VarChar,100, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[PrjMaterialDetailCols.ColName]),
-                new SqlParameter ("@NameNew", SqlDbType.VarChar,100, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[PrjMaterialDetailCols.ColNameNew]),
-                new SqlParameter ("@NameSort", SqlDbType.VarChar,100, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[PrjMaterialDetailCols.ColNameSort]),
-                new SqlParameter ("@Unit", SqlDbType.VarChar,20, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[PrjMaterialDetailCols.ColUnit]),
-                new SqlParameter ("@Price", SqlDbType.Decimal,18, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[PrjMaterialDetailCols.ColPrice]),
-                new SqlParameter ("@Memo", SqlDbType.VarChar,200, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[PrjMaterialDetailCols.ColMemo])
-            };
+            return get_UPDATE_MATERIAL_Foundation(row);
         }
 
         /// <summary>
@@ -167,11 +149,7 @@ namespace ZalbeRex.Static
 
         public static SqlParameter[] get_SELECT_AssortSort_Foundation(object row)
         {
-            object rationsort = row == null ? "unknown" : row;
-
-            return new SqlParameter[]{
-                new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, rationsort)
-            };
+            return RationSortSelect(row);
         }
 
         public static SqlParameter[] get_UPDATE_AssortSort_Foundation(object row, object rationsort)
@@ -188,14 +166,7 @@ namespace ZalbeRex.Static
 
         public static SqlParameter[] get_INSERT_AssortSort_Foundation(object row, object rationsort)
         {
-            DataRow dr = (DataRow)row;
-
-            return new SqlParameter[]{
-                new SqlParameter ("@TreeID", SqlDbType.Int,4, ParameterDirection.Input,true, 10,0, "", DataRowVersion.Proposed, dr[FPrjAssortSortCols.ColTreeID]),
-                new SqlParameter ("@TreeCode", SqlDbType.VarChar,100, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortSortCols.ColTreeCode]),
-                new SqlParameter ("@Name", SqlDbType.VarChar,100, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortSortCols.ColGLjName]),
-                new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 10,0, "", DataRowVersion.Proposed, rationsort)
-            };
+            return get_UPDATE_AssortSort_Foundation(row, rationsort);
         }
 
         public static SqlParameter[] get_DELETE_AssortSort_Foundation(object row)
@@ -212,11 +183,7 @@ namespace ZalbeRex.Static
 
         public static SqlParameter[] get_SELECT_AssortMain_Foundation(object row)
         {
-            object rationsort = row == null ? "unknown" : row;
-
-            return new SqlParameter[]{
-                new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, rationsort)
-            };
+            return RationSortSelect(row);
         }
 
         /// <summary>
@@ -248,25 +215,7 @@ namespace ZalbeRex.Static
 
         public static SqlParameter[] get_INSERT_AssortMain_Foundation(object row, object rationsort)
         {
-            DataRow dr = (DataRow)row;
-
-            return new SqlParameter[]{
-                new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 10,0, "", DataRowVersion.Proposed, rationsort),
-                new SqlParameter ("@TreeId", SqlDbType.Int,4, ParameterDirection.Input,true, 10,0, "", DataRowVersion.Proposed, dr[FPrjAssortMainCols.ColTreeId]),
-                new SqlParameter ("@GljCode", SqlDbType.VarChar,20, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortMainCols.ColGljCode]),
-                new SqlParameter ("@Name", SqlDbType.VarChar,100, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortMainCols.ColName]),
-                new SqlParameter ("@Unit", SqlDbType.VarChar,20, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortMainCols.ColUnit]),
-                new SqlParameter ("@QiangDuDengJi", SqlDbType.VarChar,50, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortMainCols.ColQiangDuDengJi]),
-                new SqlParameter ("@ShuiNiQiangDu", SqlDbType.Decimal,18, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortMainCols.ColShuiNiQiangDu]),
-                new SqlParameter ("@ShuiHueiBi", SqlDbType.Decimal,18, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortMainCols.ColShuiHueiBi]),
-                new SqlParameter ("@JiPei", SqlDbType.Decimal,18, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortMainCols.ColJiPei]),
-                new SqlParameter ("@MaxLiJing", SqlDbType.Decimal,18, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortMainCols.ColMaxLiJing]),
-                new SqlParameter ("@PeiHeBi", SqlDbType.Decimal,18, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortMainCols.ColPeiHeBi]),
-                new SqlParameter ("@ChiQi", SqlDbType.Decimal,18, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortMainCols.ColChiQi]),
-                new SqlParameter ("@ShuiJiaoBi", SqlDbType.Decimal,18, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortMainCols.ColShuiJiaoBi]),
-                new SqlParameter ("@ShaLv", SqlDbType.Decimal,18, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortMainCols.ColShaLv]),
-                new SqlParameter ("@Capability", SqlDbType.Decimal,18, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjAssortMainCols.ColCapability])
-            };
+            return get_UPDATE_AssortMain_Foundation(row, rationsort);
         }
 
         /// <summary>
@@ -411,11 +360,7 @@ namespace ZalbeRex.Static
 
         public static SqlParameter[] get_SELECT_MANUAL_Foundation(object row)
         {
-            object rationsort = row == null ? "unknown" : row;
-
-            return new SqlParameter[]{
-                new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, rationsort)
-            };
+            return RationSortSelect(row);
         }
 
         /// <summary>
@@ -439,18 +384,7 @@ namespace ZalbeRex.Static
 
         public static SqlParameter[] get_INSERT_MANUAL_Foundation(object row)
         {
-            DataRow dr = (DataRow)row;
-
-            return new SqlParameter[]{
-                new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 10,0, "", DataRowVersion.Proposed, dr[FPrjManualCols.Rationsort]),
-                new SqlParameter ("@GljCode", SqlDbType.VarChar,20, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjManualCols.GljCode]),
-                new SqlParameter ("@Name", SqlDbType.VarChar,100, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjManualCols.Name]),
-                new SqlParameter ("@Unit", SqlDbType.VarChar,20, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjManualCols.Unit]),
-                new SqlParameter ("@AreaKind", SqlDbType.Int,10, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjManualCols.AreaKind]),
-                new SqlParameter ("@EngineeType", SqlDbType.Int,10, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjManualCols.EngineeType]),
-                new SqlParameter ("@Grade", SqlDbType.Int,10, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjManualCols.Grade]),
-                new SqlParameter ("@Memo", SqlDbType.VarChar,200, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, dr[FPrjManualCols.Memo])
-            };
+            return get_UPDATE_MANUAL_Foundation(row);
         }
 
         /// <summary>

@@ -13,13 +13,13 @@ namespace ZalbeRex.DataAccess.Print
 	/// </summary>
 	public class frmBatchPrint : Form
 	{
-		private Label label1;
-		private CheckedListBox chkReports;
-		private Button btnAll;
-		private Button btnNone;
-		private Button btnPrint;
-		private Button btnClose;
-		private AxCELL50Lib.AxCell cell;
+		protected Label label1;
+		protected CheckedListBox chkReports;
+		protected Button btnAll;
+		protected Button btnNone;
+		protected Button btnPrint;
+		protected Button btnClose;
+		protected AxCELL50Lib.AxCell cell;
 		private System.ComponentModel.Container components = null;
 
 		private PrjModule _module;
@@ -157,11 +157,14 @@ namespace ZalbeRex.DataAccess.Print
 
 		private void btnPrint_Click(object sender, EventArgs e)
 		{
+			if (!CanOutput())
+				return;
 			if (chkReports.CheckedIndices.Count == 0)
 			{
-				MessageBox.Show("请选择要打印的报表！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information);
+				MessageBox.Show("请选择要" + OutputName + "的报表！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information);
 				return;
 			}
+			int count = 0;
 			string failed = "";
 			foreach (int i in chkReports.CheckedIndices)
 			{
@@ -173,10 +176,35 @@ namespace ZalbeRex.DataAccess.Print
 					failed += Environment.NewLine + row["Name"];
 					continue;
 				}
-				foreach (int sheet in BatchReportList.Sheets(row["exportFilename"], cell.GetTotalSheets()))
-					cell.PrintPreview(1, sheet);
+				Output(row);
 				cell.closefile();
+				count++;
 			}
+			OutputDone(count, failed);
+		}
+
+		/// <summary>What the form does with the reports, as its messages name it.</summary>
+		protected virtual string OutputName
+		{
+			get { return "打印"; }
+		}
+
+		/// <summary>Whether the output can start; printing needs nothing more.</summary>
+		protected virtual bool CanOutput()
+		{
+			return true;
+		}
+
+		/// <summary>Prints the sheets of the report open in cell.</summary>
+		protected virtual void Output(DataRow row)
+		{
+			foreach (int sheet in BatchReportList.Sheets(row["exportFilename"], cell.GetTotalSheets()))
+				cell.PrintPreview(1, sheet);
+		}
+
+		/// <summary>Names the reports whose data file could not be opened.</summary>
+		protected virtual void OutputDone(int count, string failed)
+		{
 			if (failed.Length > 0)
 				MessageBox.Show("以下报表尚未生成，请先生成报表：" + failed, "提示", MessageBoxButtons.OK, MessageBoxIcon.Information);
 		}

@@ -29,10 +29,9 @@ namespace ZalbeRex.Dialog.Common
 		private bool _isCanAdd = false;
 
 		public NewGljCode(PrjModule module, int type)
+			: this(type)
 		{
-			InitializeComponent();
 			_module = module;
-			_type = type;
 			// The unit lists are the ones the grids of each kind offer.
 			string units = "";
 			switch (type)
@@ -44,6 +43,21 @@ namespace ZalbeRex.Dialog.Common
 				case 32: this.Text = "新增补充定额"; labelCode.Text = "定额编号"; break;
 				default: this.Text = "新增"; break;
 			}
+			AddUnits(units);
+		}
+
+		/// <summary>
+		/// The form for a kind (the bits above); the caller names it and offers its units.
+		/// </summary>
+		protected NewGljCode(int type)
+		{
+			InitializeComponent();
+			_type = type;
+		}
+
+		/// <summary>Offers the units of a "|"-separated list (none for null).</summary>
+		protected void AddUnits(string units)
+		{
 			foreach (string unit in (units ?? "").Split('|'))
 				if (unit.Length > 0)
 					cmbUnit.Items.Add(unit);
@@ -189,7 +203,7 @@ namespace ZalbeRex.Dialog.Common
 		/// project's supplementary rations, every other kind among all its labour, material and
 		/// machine codes, since those share one code space.
 		/// </summary>
-		private bool CodeExists(string code)
+		protected virtual bool CodeExists(string code)
 		{
 			string sql;
 			if (_type == 32)

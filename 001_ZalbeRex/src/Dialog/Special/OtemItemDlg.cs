@@ -12,7 +12,7 @@ namespace ZalbeRex.Dialog.Special
 	/// </summary>
 	public class OtemItemDlg : Form
 	{
-		private Label label1;
+		protected Label label1;
 		private ListBox listItems;
 		private Button buttonOK;
 		private Button buttonCancel;

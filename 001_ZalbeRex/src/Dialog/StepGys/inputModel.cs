@@ -16,20 +16,20 @@ namespace ZalbeRex.Dialog.StepGys
 	/// </summary>
 	public class inputModel : Form
 	{
-		private BaseTree m_GridModel;
-		private Panel panelBottom;
+		protected BaseTree m_GridModel;
+		protected Panel panelBottom;
 		private RadioButton rbtnBrother;
-		private RadioButton rbtnSon;
+		protected RadioButton rbtnSon;
 		private Button buttonOK;
 		private Button buttonCancel;
 		private System.ComponentModel.Container components = null;
 
 		/// <summary>Depth of the template tree that is shown: templates and their items.</summary>
-		private const int ModelLevel = 2;
+		protected const int ModelLevel = 2;
 
 		private PrjinputModel acc = new PrjinputModel();
 		private PrjModule _module;
-		private int _sortID;
+		protected int _sortID;
 		private bool _isOK = false;
 		private DataTable _dt = null;
 
@@ -199,7 +199,7 @@ namespace ZalbeRex.Dialog.StepGys
 			return result;
 		}
 
-		private void buttonOK_Click(object sender, EventArgs e)
+		protected virtual void buttonOK_Click(object sender, EventArgs e)
 		{
 			BaseGrid grid = m_GridModel;
 			if (grid.PrjDataAccess == null || grid.Row < grid.Rows.Fixed || grid.Row >= grid.Rows.Count)

@@ -10,49 +10,33 @@ namespace ZalbeRex.Foundation.Dialog.StepGys
 	/// <summary>
 	/// 导入其他定额分项：shows the divisional-estimate templates of another ration book (the same
 	/// step class, two levels deep) and copies the template the user picks into the current ration
-	/// book, under the current row or beside it. Twin of the project's ZalbeRex.Dialog.StepGys.inputModel,
-	/// working on the foundation database.
+	/// book, under the current row or beside it. The project's ZalbeRex.Dialog.StepGys.inputModel
+	/// with a ration book choice above the list, working on the foundation database.
 	/// </summary>
-	public class inputModel : Form
+	public class inputModel : ZalbeRex.Dialog.StepGys.inputModel
 	{
-		private BaseTree m_GridModel;
 		private Panel panelTop;
 		private Label labelRationSort;
 		private ComboBox cmbRationSort;
-		private Panel panelBottom;
-		private RadioButton rbtnBrother;
-		private RadioButton rbtnSon;
-		private Button buttonOK;
-		private Button buttonCancel;
-		private System.ComponentModel.Container components = null;
-
-		/// <summary>Depth of the template tree that is shown: templates and their items.</summary>
-		private const int ModelLevel = 2;
 
 		private PrjinputModel acc = new PrjinputModel();
 		private PrjModuleFoundation _module;
 		private string _treeCode;
-		private int _sortID;
 
 		/// <param name="treeCode">当前行的分类编码</param>
 		/// <param name="sortID">分部工程类别</param>
 		/// <param name="totalRows">分部工程的行数</param>
 		public inputModel(string treeCode, int sortID, int totalRows)
+			: base((treeCode ?? "").Trim(), sortID, totalRows)
 		{
-			InitializeComponent();
+			InitializeTop();
 			_treeCode = (treeCode ?? "").Trim();
-			_sortID = sortID;
-			if (_treeCode.Length <= 4 || totalRows <= 1)
-			{
-				rbtnSon.Checked = true;
-				rbtnBrother.Enabled = false;
-			}
 		}
 
 		/// <summary>
 		/// Setting the module lists the other ration books and loads the templates of the first.
 		/// </summary>
-		public PrjModuleFoundation TheModule
+		public new PrjModuleFoundation TheModule
 		{
 			get { return _module; }
 			set
@@ -93,140 +77,39 @@ namespace ZalbeRex.Foundation.Dialog.StepGys
 			}
 		}
 
-		protected override void Dispose(bool disposing)
+		/// <summary>The ration book choice above the template list.</summary>
+		private void InitializeTop()
 		{
-			if (disposing)
-			{
-				if (components != null)
-				{
-					components.Dispose();
-				}
-			}
-			base.Dispose(disposing);
-		}
-
-		#region Windows 窗体设计器生成的代码
-		private void InitializeComponent()
-		{
-			this.m_GridModel = new ZalbeRex.BaseTree();
 			this.panelTop = new Panel();
 			this.labelRationSort = new Label();
 			this.cmbRationSort = new ComboBox();
-			this.panelBottom = new Panel();
-			this.rbtnBrother = new RadioButton();
-			this.rbtnSon = new RadioButton();
-			this.buttonOK = new Button();
-			this.buttonCancel = new Button();
-			((System.ComponentModel.ISupportInitialize)(this.m_GridModel)).BeginInit();
 			this.panelTop.SuspendLayout();
-			this.panelBottom.SuspendLayout();
 			this.SuspendLayout();
-			// 
-			// panelTop
-			// 
 			this.panelTop.Controls.Add(this.labelRationSort);
 			this.panelTop.Controls.Add(this.cmbRationSort);
 			this.panelTop.Dock = DockStyle.Top;
 			this.panelTop.Name = "panelTop";
 			this.panelTop.Size = new Size(560, 32);
 			this.panelTop.TabIndex = 0;
-			// 
-			// labelRationSort
-			// 
 			this.labelRationSort.Location = new Point(8, 9);
 			this.labelRationSort.Name = "labelRationSort";
 			this.labelRationSort.Size = new Size(64, 18);
 			this.labelRationSort.Text = "定额";
-			// 
-			// cmbRationSort
-			// 
 			this.cmbRationSort.DropDownStyle = ComboBoxStyle.DropDownList;
 			this.cmbRationSort.Location = new Point(76, 6);
 			this.cmbRationSort.Name = "cmbRationSort";
 			this.cmbRationSort.Size = new Size(300, 20);
 			this.cmbRationSort.TabIndex = 0;
 			this.cmbRationSort.SelectedIndexChanged += new EventHandler(this.cmbRationSort_SelectedIndexChanged);
-			// 
-			// m_GridModel
-			// 
-			this.m_GridModel.Dock = DockStyle.Fill;
-			this.m_GridModel.ExtendLastCol = true;
-			this.m_GridModel.GridCaption = "";
 			this.m_GridModel.GridName = "GRIDSTATUS_FInputModel";
-			this.m_GridModel.Name = "m_GridModel";
-			this.m_GridModel.ParentGrid = null;
-			this.m_GridModel.PrimaryKeyName = "";
-			this.m_GridModel.Rows.DefaultSize = 18;
 			this.m_GridModel.Size = new Size(560, 332);
 			this.m_GridModel.TabIndex = 1;
-			this.m_GridModel.DoubleClick += new EventHandler(this.buttonOK_Click);
-			// 
-			// panelBottom
-			// 
-			this.panelBottom.Controls.Add(this.rbtnBrother);
-			this.panelBottom.Controls.Add(this.rbtnSon);
-			this.panelBottom.Controls.Add(this.buttonOK);
-			this.panelBottom.Controls.Add(this.buttonCancel);
-			this.panelBottom.Dock = DockStyle.Bottom;
-			this.panelBottom.Name = "panelBottom";
-			this.panelBottom.Size = new Size(560, 36);
 			this.panelBottom.TabIndex = 2;
-			// 
-			// rbtnBrother
-			// 
-			this.rbtnBrother.Checked = true;
-			this.rbtnBrother.Location = new Point(8, 8);
-			this.rbtnBrother.Name = "rbtnBrother";
-			this.rbtnBrother.Size = new Size(100, 20);
-			this.rbtnBrother.TabIndex = 0;
-			this.rbtnBrother.TabStop = true;
-			this.rbtnBrother.Text = "同级插入";
-			// 
-			// rbtnSon
-			// 
-			this.rbtnSon.Location = new Point(112, 8);
-			this.rbtnSon.Name = "rbtnSon";
-			this.rbtnSon.Size = new Size(100, 20);
-			this.rbtnSon.TabIndex = 1;
-			this.rbtnSon.Text = "下级插入";
-			// 
-			// buttonOK
-			// 
-			this.buttonOK.FlatStyle = FlatStyle.System;
-			this.buttonOK.Location = new Point(392, 7);
-			this.buttonOK.Name = "buttonOK";
-			this.buttonOK.TabIndex = 2;
-			this.buttonOK.Text = "确定";
-			this.buttonOK.Click += new EventHandler(this.buttonOK_Click);
-			// 
-			// buttonCancel
-			// 
-			this.buttonCancel.DialogResult = DialogResult.Cancel;
-			this.buttonCancel.FlatStyle = FlatStyle.System;
-			this.buttonCancel.Location = new Point(473, 7);
-			this.buttonCancel.Name = "buttonCancel";
-			this.buttonCancel.TabIndex = 3;
-			this.buttonCancel.Text = "取消";
-			// 
-			// inputModel
-			// 
-			this.AutoScaleBaseSize = new Size(6, 14);
-			this.CancelButton = this.buttonCancel;
-			this.ClientSize = new Size(560, 400);
-			this.Controls.Add(this.m_GridModel);
 			this.Controls.Add(this.panelTop);
-			this.Controls.Add(this.panelBottom);
-			this.MinimizeBox = false;
-			this.Name = "inputModel";
-			this.ShowInTaskbar = false;
-			this.StartPosition = FormStartPosition.CenterParent;
 			this.Text = "导入其他定额分项";
-			((System.ComponentModel.ISupportInitialize)(this.m_GridModel)).EndInit();
 			this.panelTop.ResumeLayout(false);
-			this.panelBottom.ResumeLayout(false);
 			this.ResumeLayout(false);
 		}
-		#endregion
 
 		private void cmbRationSort_SelectedIndexChanged(object sender, EventArgs e)
 		{
@@ -236,23 +119,7 @@ namespace ZalbeRex.Foundation.Dialog.StepGys
 			m_GridModel.UpdateData(true, new object[] { ModelLevel, _sortID, item.ID }, null);
 		}
 
-		/// <summary>
-		/// The rows of the template the selected row belongs to: every row whose tree code starts
-		/// with the selected row's first four characters, in tree-code order.
-		/// </summary>
-		private DataTable SelectModel(string selectedTreeCode)
-		{
-			DataTable source = acc.TheDataTable;
-			DataTable result = source.Clone();
-			if (selectedTreeCode == null || selectedTreeCode.Length < 4)
-				return result;
-			string top = selectedTreeCode.Substring(0, 4);
-			foreach (DataRow row in source.Select("TreeCode LIKE '" + top.Replace("'", "''") + "%'", "TreeCode"))
-				result.ImportRow(row);
-			return result;
-		}
-
-		private void buttonOK_Click(object sender, EventArgs e)
+		protected override void buttonOK_Click(object sender, EventArgs e)
 		{
 			BaseGrid grid = m_GridModel;
 			if (_module == null || grid.Row < grid.Rows.Fixed || grid.Row >= grid.Rows.Count)
@@ -260,7 +127,7 @@ namespace ZalbeRex.Foundation.Dialog.StepGys
 			try
 			{
 				string treeCode = Convert.ToString(grid[grid.Row, grid.ColFixed + PrjinputModelCols.TreeCode]).Trim();
-				DataTable model = SelectModel(treeCode);
+				DataTable model = SelectModel(acc.TheDataTable, treeCode);
 				if (model.Rows.Count <= 0)
 					return;
 
