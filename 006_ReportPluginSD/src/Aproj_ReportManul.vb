@@ -1,5 +1,4 @@
 Imports VbLibrary.DataLayer
-Imports LordaTor.DataAccess
 Imports System.Math
 ''' <summary>
 ''' Builds one sheet per material group from priceMaterialDriveSort, leaving out driveSortID −1.

@@ -1,7 +1,6 @@
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
 Imports ZalbeRex.DataAccess
 Imports LordaTor
-Imports VBReportTool
 Imports VbLibrary.DataLayer
 
 ''' <summary>

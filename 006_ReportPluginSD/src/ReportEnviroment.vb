@@ -1,9 +1,6 @@
 Imports ZalbeRex.PrjModule
-Imports CommonCSharp.Common
 Imports VbLibrary
 Imports VbLibrary.DataLayer
-Imports VbLibrary.Common
-Imports VbLibrary.AppDefine
 Imports System.Configuration.ConfigurationSettings
 Imports System.io
 Imports System.Data.OleDb

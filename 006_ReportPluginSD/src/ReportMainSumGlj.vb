@@ -5,7 +5,6 @@ Imports ZalbeRex.DataAccess.PrjReport.ReportClass
 Imports VbLibrary.DataLayer
 Imports System.Data.SqlClient
 
-Imports C1.Win.C1FlexGrid
 
 
 ''' <summary>

@@ -1,7 +1,6 @@
 Imports ZalbeRex.DataAccess
 Imports System.Data.SqlClient
 Imports VbLibrary.DataLayer
-Imports VbLibrary.ReportLayer
 Imports ZalbeRex.Dialog
 
 

@@ -3,7 +3,6 @@ Imports ZalbeRex.DataAccess
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
 Imports VbLibrary.dataLayer
 Imports System.Data.SqlClient
-Imports CommonCSharp
 Imports AxCELL50Lib
 Public Class ReportMainSumGlj_Man
     Inherits ReportBase

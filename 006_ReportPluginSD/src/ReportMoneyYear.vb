@@ -1,7 +1,4 @@
 Imports VbLibrary.DataLayer
-Imports CommonCSharp
-Imports C1.Win.C1FlexGrid
-Imports AxCELL50Lib
 Imports option_report
 Imports ZalbeRex
 ''' <summary>

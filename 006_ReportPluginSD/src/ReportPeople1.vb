@@ -1,8 +1,5 @@
 Imports System.Data.SqlClient
 Imports VbLibrary.DataLayer
-Imports CommonCSharp
-Imports C1.Win.C1FlexGrid
-Imports AxCELL50Lib
 Imports ZalbeRex
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
 

@@ -1,7 +1,4 @@
-Imports VBReport
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
-Imports VBReport.CellUtility
-Imports VBReport.ExcelUtility
 Imports ZalbeRex.PrjModule
 Imports VbLibrary.DataLayer
 

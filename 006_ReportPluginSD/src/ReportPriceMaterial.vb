@@ -1,5 +1,4 @@
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
-Imports ReportGeneratorBj
 Imports VbLibrary.DataLayer
 ''' <summary>
 ''' Fills the "2.3" main material price summary sheet. The chosen price columns are laid out from

@@ -1,5 +1,4 @@
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
-Imports ReportGeneratorBj
 Imports VbLibrary.DataLayer
 ''' <summary>
 ''' Fills the "3.03_1" material price calculation sheet. Unlike ReportPriceMaterial, it can place

@@ -1,8 +1,5 @@
 Imports System.Data.SqlClient
 Imports VbLibrary
-Imports VBReport
-Imports ZalbeRex.Dialog.ReportPlugin
-Imports ZalbeRex.Dialog.UnitPrice
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
 Partial Public Class ReportPriceTypeAnalyse001
     ''' <summary>

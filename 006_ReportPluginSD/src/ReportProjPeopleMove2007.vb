@@ -1,8 +1,6 @@
 Imports System.Data.SqlClient
 Imports ZalbeRex
-Imports AxCELL50Lib
 Imports VbLibrary.DataLayer
-Imports ZalbeRex.DataAccess.PrjDic
 Public Class ReportProjPeopleMove2007
     Inherits ZalbeRex.DataAccess.PrjReport.ReportClass.ReportBase
 

@@ -1,6 +1,5 @@
 Imports ZalbeRex
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
-Imports C1.Win.C1FlexGrid
 Imports AxCELL50Lib
 Imports System.Windows.Forms
 Imports ZalbeRex.Dialog.EngineePrice

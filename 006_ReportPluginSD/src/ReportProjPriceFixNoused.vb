@@ -1,7 +1,6 @@
 Imports ZalbeRex
 Imports ZalbeRex.DataAccess.PrjReport
 Imports ZalbeRex.Dialog.EngineePrice
-Imports ZalbeRex.Dialog.Selects
 Imports ZalbeRex.[Static]
 Imports System
 Imports System.Data

@@ -1,11 +1,8 @@
-Imports AxCELL50Lib
-Imports CELL50Lib
 Imports ZalbeRex.Dialog
 Imports ZalbeRex.Dialog.EngineePrice
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
 Imports System.Runtime.InteropServices
 Imports VbLibrary.DataLayer
-Imports VbLibrary.Common
 Imports VbLibrary
 Imports ZalbeRex
 Imports ZalbeRex.DataAccess

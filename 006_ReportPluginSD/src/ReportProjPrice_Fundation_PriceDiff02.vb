@@ -1,7 +1,5 @@
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
 Imports ZalbeRex
-Imports ZalbeRex.DataAccess.Misc
-Imports AxCELL50Lib
 Imports VbLibrary.DataLayer
 ''' <summary>
 ''' Unit-price analysis sheet with price differences and owner-supplied materials. Its options

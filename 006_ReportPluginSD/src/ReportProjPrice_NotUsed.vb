@@ -1,8 +1,6 @@
 Imports VbLibrary.DataLayer
-Imports CommonCSharp
 Imports System.Data
 Imports System.Windows.Forms
-Imports AxCELL50Lib
 Imports Microsoft.VisualBasic
 Imports ZalbeRex.Static
 Public Class ReportProjPrice_NotUsed

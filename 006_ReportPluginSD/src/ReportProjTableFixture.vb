@@ -1,11 +1,9 @@
 Option Strict Off
 Option Explicit On
-Imports VbCommonClass
 Imports LordaTor
 Imports VbLibrary
 Imports VbLibrary.DataLayer
 Imports System.Windows.Forms
-Imports CommonCSharp
 Imports System.Data.SqlClient
 
 

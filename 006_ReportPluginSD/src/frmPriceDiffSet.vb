@@ -1,5 +1,4 @@
 Imports VbLibrary.DataLayer
-Imports C1.Win.C1FlexGrid
 Imports System.Data.SqlClient
 
 Public Class frmPriceDiffSet

@@ -1,4 +1,3 @@
-Imports C1.Win.C1FlexGrid
 Imports VbLibrary.DataLayer
 Imports LordaTor
 Imports VbLibrary

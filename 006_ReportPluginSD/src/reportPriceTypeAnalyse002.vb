@@ -1,13 +1,11 @@
 Imports system.Data
 Imports System.Data.SqlClient
-Imports VBReport
 Imports ZalbeRex
 Imports VbLibrary
 Imports VbLibrary.DataLayer
 Imports ZalbeRex.PrjModule
 Imports ZalbeRex.DataAccess.PrjReport
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
-Imports ZalbeRex.CPI
 Imports ZalbeRex.Dialog.EngineePrice
 
 ''' <summary>

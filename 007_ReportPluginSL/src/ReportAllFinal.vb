@@ -1,5 +1,4 @@
 Imports System.Windows.Forms
-Imports AxCELL50Lib
 Imports ZalbeRex
 Imports VbLibrary
 Public Class ReportAllFinal

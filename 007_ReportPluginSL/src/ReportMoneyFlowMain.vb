@@ -1,8 +1,6 @@
 Imports VbLibrary
 Imports VbLibrary.DataLayer
 Imports ZalbeRex.DataAccess.PrjReport
-Imports ZalbeRex.FunctionInterface
-Imports vbBridge
 
 ''' <summary>
 ''' Report listing yearly investment rows from ProjMoneyFlowdetail, a yearly summary row and final

@@ -1,8 +1,6 @@
 Imports VbLibrary
 Imports VbLibrary.DataLayer
 Imports ZalbeRex.DataAccess.PrjReport
-Imports ZalbeRex.FunctionInterface
-Imports vbBridge
 
 ''' <summary>
 ''' Report listing yearly investment rows from ProjTableYear, including the sortid 90 rows, with one

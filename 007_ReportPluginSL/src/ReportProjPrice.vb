@@ -1,9 +1,6 @@
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
-Imports ZalbeRex.DataAccess.Prj
-Imports ReportCommon
 Imports ZalbeRex.Dialog
 Imports ZalbeRex.Static
-Imports ZalbeRex.DataAccess.Feature
 Imports VbLibrary.DataLayer
 Imports AxCELL50Lib
 Imports System.Data.SqlClient

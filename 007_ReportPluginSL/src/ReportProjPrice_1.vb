@@ -1,7 +1,6 @@
 Imports System.Windows.Forms
 Imports ZalbeRex.Dialog.EngineePrice
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
-Imports ReportPluginSL.ReportCommon
 Imports VbLibrary.DataLayer
 Imports ZalbeRex.PrjModule
 Imports ZalbeRex.Static

@@ -4,7 +4,6 @@ Imports ZalbeRex
 
 Imports ZalbeRex.DataAccess
 
-Imports ZalbeRex.DataAccess.ReportPrjModule
 Imports ZalbeRex.DataAccess.PrjReport
 
 Imports VbLibrary.DataLayer

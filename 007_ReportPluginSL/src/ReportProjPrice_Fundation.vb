@@ -1,7 +1,5 @@
-Imports AxCELL50Lib
 Imports System.Windows.Forms
 Imports ZalbeRex.PrjModule
-Imports ZalbeRex.Report
 Imports VbLibrary.DataLayer
 ''' <summary>
 ''' Fills the unit-price analysis appendix, placing dtprojPrice prices side by side on each page

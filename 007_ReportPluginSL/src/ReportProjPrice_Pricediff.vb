@@ -1,14 +1,11 @@
 Imports AxCELL50Lib
 Imports ZalbeRex
-Imports ZalbeRex.RptInfo
 Imports VbLibrary.DataLayer
-Imports ZalbeRex.Module.DataClass
 Imports ZalbeRex.Dialog
 Imports ZalbeRex.DataAccess
 
 Imports ZalbeRex.Dialog.EngineePrice
 Imports ZalbeRex.Static
-Imports ZalbeRex.DataAccess.PrjReport.Report.Sheet
 Imports ZalbeRex.DataAccess.PrjReport
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
 

@@ -5,7 +5,6 @@ Imports AxCELL50Lib
 Imports System.Data
 Imports System.Data.SqlClient
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
-Imports CommonCSharp
 Imports VbLibrary.DataLayer
 Imports option_report
 Imports ZalbeRex

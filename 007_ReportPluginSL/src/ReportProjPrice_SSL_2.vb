@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 Imports VB = Microsoft.VisualBasic
 Imports VbLibrary.DataLayer
-Imports ZalbeRex.Bd
 Imports ZalbeRex.Dialog
 Imports ZalbeRex.Static
 

@@ -1,10 +1,8 @@
 Imports System
 Imports System.Data
-Imports VBReport
 Imports VbLibrary.DataLayer
 Imports ZalbeRex
 Imports ZalbeRex.PrjModule
-Imports ZalbeRex.DataAccess.HmReport
 Imports option_report
 ''' <summary>
 ''' Writes the equipment and installation cost sheet for sort category 2 into its spreadsheet

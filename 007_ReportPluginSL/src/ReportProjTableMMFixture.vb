@@ -1,5 +1,4 @@
 Imports ZalbeRex
-Imports CommonCSharp
 Imports ZalbeRex.DataAccess.PrjReport
 Imports AxCELL50Lib
 Imports VbLibrary
