@@ -19,6 +19,10 @@ namespace Crownwood.Magic.Controls
 
 		private readonly TabPageCollection _tabPages;
 		private TabPage _selected;
+		// A page, or a position, asked to open while the control had no pages (the designer code sets
+		// SelectedIndex and SelectedTab before it adds the pages): it opens when it is added.
+		private TabPage _pendingTab;
+		private int _pendingIndex = -1;
 		private HideTabsModes _hideTabsMode = HideTabsModes.ShowAlways;
 		private bool _positionTop;
 		private bool _boldSelectedPage;
@@ -47,6 +51,7 @@ namespace Crownwood.Magic.Controls
 			set
 			{
 				if (value != null && _tabPages.Contains(value)) Select(value);
+				else if (_tabPages.Count == 0) _pendingTab = value;
 			}
 		}
 
@@ -56,6 +61,7 @@ namespace Crownwood.Magic.Controls
 			set
 			{
 				if (value >= 0 && value < _tabPages.Count) Select(_tabPages[value]);
+				else if (_tabPages.Count == 0) _pendingIndex = value;
 			}
 		}
 
@@ -118,8 +124,15 @@ namespace Crownwood.Magic.Controls
 		{
 			if (!Controls.Contains(page)) Controls.Add(page);
 			page.Visible = false;
-			// The first page, or a page marked Selected, opens as it comes in.
-			if (_selected == null || page.Selected) Select(page);
+			// The first page opens as it comes in, and so does a page (or position) asked for
+			// before it was added. Selected is true on every new page, so it does not choose.
+			bool pending = page == _pendingTab || (_pendingTab == null && _pendingIndex == _tabPages.IndexOf(page));
+			if (pending)
+			{
+				_pendingTab = null;
+				_pendingIndex = -1;
+			}
+			if (_selected == null || pending) Select(page);
 			else PagesChanged();
 		}
 
@@ -141,7 +154,6 @@ namespace Crownwood.Magic.Controls
 		{
 			foreach (TabPage page in pages)
 				if (Controls.Contains(page)) Controls.Remove(page);
-			// The pages keep their Selected mark, so the open one opens again when re-added.
 			ClearSelection();
 		}
 
@@ -254,8 +266,22 @@ namespace Crownwood.Magic.Controls
 			{
 				Rectangle r = tab.Value;
 				bool open = tab.Key == _selected;
-				e.Graphics.FillRectangle(open ? SystemBrushes.Control : SystemBrushes.ControlLight, r);
+				// The open tab stands 2 pixels taller, in its page's colour, and opens onto the page;
+				// the others are drawn lower (or higher, below the pages) and closed.
+				if (!open)
+				{
+					if (_positionTop) r.Y += 2;
+					r.Height -= 2;
+				}
+				using (Brush fill = new SolidBrush(open ? tab.Key.BackColor : SystemColors.Control))
+					e.Graphics.FillRectangle(fill, r);
 				e.Graphics.DrawRectangle(SystemPens.ControlDark, r.X, r.Y, r.Width - 1, r.Height - 1);
+				if (open)
+					using (Pen pen = new Pen(tab.Key.BackColor))
+					{
+						int y = _positionTop ? r.Bottom - 1 : r.Y;
+						e.Graphics.DrawLine(pen, r.X + 1, y, r.Right - 2, y);
+					}
 				int textLeft = r.X;
 				if (tab.Key.ImageList != null && tab.Key.ImageIndex >= 0 && tab.Key.ImageIndex < tab.Key.ImageList.Images.Count)
 				{

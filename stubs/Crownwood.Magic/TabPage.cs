@@ -5,8 +5,9 @@ using System.Windows.Forms;
 namespace Crownwood.Magic.Controls
 {
 	/// <summary>
-	/// A page of a Magic tab control; Title is the text on its tab. Selected marks the page a
-	/// tab control opens when the page is added; the control keeps it true on the open page only.
+	/// A page of a Magic tab control; Title is the text on its tab. Selected is true on a new page
+	/// (the designer code writes Selected = false on the pages that are not open); setting it
+	/// true opens the page.
 	/// </summary>
 	public class TabPage : Panel
 	{
