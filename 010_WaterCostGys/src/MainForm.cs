@@ -48,7 +48,13 @@ namespace WaterCost.Gys
 			Controls.Add(mainToolBar);
 			Controls.Add(menu);
 			Controls.Add(statusBar);
-			Shown += delegate { OpenProject(); };
+			// .NET raises Shown from its message loop, so an exception here reaches ThreadException;
+			// Mono raises it straight from Application.Run, where it would end the program.
+			Shown += delegate
+			{
+				try { OpenProject(); }
+				catch (Exception ex) { Application.OnThreadException(ex); }
+			};
 		}
 
 		/// <summary>

@@ -21,6 +21,13 @@ namespace WaterCost.Gys
 			{
 				running.WaitOne(TimeSpan.Zero, false);
 				Application.EnableVisualStyles();
+				// .NET shows this dialog for an exception that reaches the message loop and lets the
+				// user go on; Mono's default is to end the program.
+				Application.ThreadException += delegate(object sender, ThreadExceptionEventArgs e)
+				{
+					if (new ThreadExceptionDialog(e.Exception).ShowDialog() == DialogResult.Abort)
+						Application.Exit();
+				};
 				DlgLogin login = new DlgLogin((LoginConfig)ConfigManager.Read("LoginConfig"), true, false);
 				login.ShowDialog();
 				if (login.LoginSuccess)

@@ -1,3 +1,4 @@
+using System;
 using System.Windows.Forms;
 using VbLibrary;
 using ZalbeRex;
@@ -30,13 +31,21 @@ namespace WaterCost.Foundation
 			Controls.Add(menu);
 			Controls.Add(statusBar);
 
+			// .NET raises Shown from its message loop, so an exception here reaches ThreadException;
+			// Mono raises it straight from Application.Run, where it would end the program.
 			Shown += delegate
 			{
-				FormItemFoundation library = new FormItemFoundation(new PrjModuleFoundation());
-				library.MdiParent = this;
-				library.WindowState = FormWindowState.Maximized;
-				library.Show();
+				try { OpenLibrary(); }
+				catch (Exception ex) { Application.OnThreadException(ex); }
 			};
+		}
+
+		private void OpenLibrary()
+		{
+			FormItemFoundation library = new FormItemFoundation(new PrjModuleFoundation());
+			library.MdiParent = this;
+			library.WindowState = FormWindowState.Maximized;
+			library.Show();
 		}
 	}
 }

@@ -1,0 +1,130 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Reflection;
+using System.Threading;
+using System.Windows.Forms;
+using VbLibrary;
+using Xunit;
+using ZalbeRex.Dialog;
+using ZalbeRex.Struct;
+
+namespace WaterCost.Tests
+{
+    // The two programs' starts (issue 3) and the main shell's commands (issue 11).
+    [Collection("WinForms")]
+    public class StartTests
+    {
+        public StartTests()
+        {
+            // UIResource reads image.resources from the current folder, as the program does from its own.
+            Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory;
+        }
+
+        // Mono shows a message box as a form; its text is kept in a private field.
+        private static string Describe(Form form)
+        {
+            FieldInfo text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
+            return form.GetType().Name + ":" + form.Text + ":" + (text == null ? "" : text.GetValue(form));
+        }
+
+        // Runs body on an STA thread while a timer writes down each modal form other than main
+        // that opens, and closes it. Exceptions that Windows Forms hands to ThreadException are
+        // written down as well.
+        private static List<string> Run(Func<Form> main, Action<Form> body, int seconds)
+        {
+            var seen = new List<string>();
+            Exception failure = null;
+            var thread = new Thread(() =>
+            {
+                try
+                {
+                    Form form = main();
+                    var answer = new System.Windows.Forms.Timer { Interval = 100 };
+                    answer.Tick += delegate
+                    {
+                        foreach (Form open in Application.OpenForms.Cast<Form>().ToList())
+                            if (open != form && open.Modal && open.Visible)
+                            {
+                                seen.Add(Describe(open));
+                                open.DialogResult = DialogResult.Cancel;
+                            }
+                    };
+                    ThreadExceptionEventHandler thrown = (s, e) => seen.Add("exception:" + e.Exception.GetType().Name);
+                    Application.ThreadException += thrown;
+                    answer.Start();
+                    try { body(form); }
+                    finally
+                    {
+                        answer.Dispose();
+                        Application.ThreadException -= thrown;
+                    }
+                }
+                catch (Exception ex) { failure = ex; }
+            });
+            thread.SetApartmentState(ApartmentState.STA);
+            thread.Start();
+            Assert.True(thread.Join(seconds * 1000), "the forms did not close in time");
+            if (failure != null) throw new Exception("failed on the UI thread", failure);
+            return seen;
+        }
+
+        // Issue 3: DlgLogin as Program builds it; 登录 against this machine's server, which is not
+        // there, shows the code's own warning, the window stays and no login is made; 退出 ends it.
+        // Initial's connection string waits its own Connect Timeout (100 s) before it fails.
+        [Fact]
+        public void LoginAgainstAnAbsentServerWarnsAndStays()
+        {
+            bool stayed = false;
+            DlgLogin login = null;
+            List<string> seen = Run(() => login = new DlgLogin((LoginConfig)ConfigManager.Read("LoginConfig"), true, false), form =>
+            {
+                // Pressed from the dialog's own message loop, as a user would.
+                form.Shown += delegate
+                {
+                    form.BeginInvoke((MethodInvoker)delegate
+                    {
+                        ((Button)form.Controls["Button_Login"]).PerformClick();
+                        stayed = form.Visible && !login.LoginSuccess;
+                        ((Button)form.Controls["Button_Exit"]).PerformClick();
+                    });
+                };
+                form.ShowDialog();
+            }, 240);
+
+            Assert.True(stayed);
+            Assert.False(login.LoginSuccess);
+            Assert.Contains(seen, s => s.EndsWith(Resource.Items["KEY_CAPTION_WARNING"] + ":" + Resource.Items["UNKNOWN_SERIALERR"]));
+            Assert.DoesNotContain(seen, s => s.StartsWith("exception:"));
+        }
+
+        // Issue 11: each command of the main shell opens its screen; the screens that read SQL
+        // Server (here without a login, so without a connection) fail in their own load; the
+        // ration tool's 关于 opens AboutDlgF.
+        [Fact]
+        public void ShellCommandsOpenTheirScreens()
+        {
+            var failed = new List<string>();
+            Action<Form> clickAll = shell =>
+            {
+                foreach (ToolStripMenuItem top in shell.MainMenuStrip.Items)
+                    foreach (ToolStripItem item in top.DropDownItems)
+                        if (item is ToolStripMenuItem && !item.Text.StartsWith("退出"))
+                        {
+                            try { item.PerformClick(); }
+                            catch (Exception ex) { failed.Add(item.Text + ":" + ex.StackTrace.Contains("SysUserDlg")); }
+                        }
+            };
+            List<string> seen = Run(() => new WaterCost.Gys.MainForm(), clickAll, 60);
+            List<string> seenF = Run(() => new WaterCost.Foundation.MainForm(), clickAll, 60);
+
+            Assert.Equal(new[] { "DlgOpenPrj", "ItemManager", "ChangePassDlg", "AboutDlg" },
+                seen.Where(s => !s.StartsWith("exception:")).Select(s => s.Split(':')[0]));
+            // DlgOpenPrj and ItemManager read the project list in Load.
+            Assert.Equal(2, seen.Count(s => s == "exception:InvalidOperationException"));
+            // SysUserDlg reads the users while it is built.
+            Assert.Equal(new[] { "系统用户管理(&U):True" }, failed);
+            Assert.Equal(new[] { "AboutDlgF:关于 定额管理平台:" }, seenF);
+        }
+    }
+}
