@@ -216,8 +216,8 @@ namespace ZalbeRex
                 semiFee, otherConstantFees, gysManual, gysMaterial, gysMachine, gysOther, gysSemi, gysPriceDiff,
                 ref feeNames, ref fees, ref feeGys, ref gysFeeName, masterGiveFee);
 
-            string sql = "select '" + PriceFormulaName + "' AS Name, '' AS Unit, CalFormula AS CalBase,100 as Fee from ItemFetchFeeSort where FeeSortID=@FeeSortID";
-            DataSet ds = TheModule.ExecuteDataset(CommandType.Text, sql, new SqlParameter[] { new SqlParameter("@FeeSortID", feeSortID) });
+            string sql = "select @Name AS Name, '' AS Unit, CalFormula AS CalBase,100 as Fee from ItemFetchFeeSort where FeeSortID=@FeeSortID";
+            DataSet ds = TheModule.ExecuteDataset(CommandType.Text, sql, new SqlParameter[] { new SqlParameter("@Name", PriceFormulaName), new SqlParameter("@FeeSortID", feeSortID) });
             if (ds.Tables.Count <= 0 || ds.Tables[0].Rows.Count <= 0)
                 return 0;
             DataRow formulaRow = ds.Tables[0].Rows[0];

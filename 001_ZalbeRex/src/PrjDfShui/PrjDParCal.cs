@@ -206,8 +206,9 @@ namespace ZalbeRex.PrjDfShui
 
             // A machine unit of 台班 means the machine fee covers 8 hours.
             string strsqlHourNumber = "select top 1 case unit when '台班' then 8 else 1 end as unitnum "
-                + " from dbo.PriceMaterialDFSMachine where sort=" + DFSMachine.CYJ;
-            double dbHourNumber = CommonCSharp.Function.ToDouble(TheModule.ExecuteScalar(CommandType.Text, strsqlHourNumber), 1d, false);
+                + " from dbo.PriceMaterialDFSMachine where sort=@Sort";
+            double dbHourNumber = CommonCSharp.Function.ToDouble(TheModule.ExecuteScalar(CommandType.Text, strsqlHourNumber,
+                new SqlParameter("@Sort", DFSMachine.CYJ)), 1d, false);
 
             double k = getValue("_K", grid);
             // K is a divisor, so a zero or unreadable K becomes 0.8 and 0.8 is also written back
