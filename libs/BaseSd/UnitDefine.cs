@@ -6,7 +6,7 @@ namespace BaseSd.Grid
 	/// Unit lists for the unit columns of the grids, in C1FlexGrid ComboList form ("|" separated,
 	/// the leading "|" leaves an empty choice).
 	/// </summary>
-	public class UnitDefine
+	public static class UnitDefine
 	{
 		private static readonly UnitLists unitType = new UnitLists();
 

@@ -1,3 +1,5 @@
+// Part of the maker's library "CommonCSharp", written for this build from its callers in
+// 001_ZalbeRex (the ration-model prompt they open before choosing rations by model value).
 using System;
 using System.Drawing;
 using System.Windows.Forms;

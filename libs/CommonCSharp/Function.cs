@@ -1,3 +1,5 @@
+// Part of the maker's library "CommonCSharp", written for this build from its callers in
+// 001_ZalbeRex, 002_CustomFormula and 006_ReportPluginSD (conversions and arithmetic on cell values).
 using System;
 using System.Globalization;
 using System.Text.RegularExpressions;

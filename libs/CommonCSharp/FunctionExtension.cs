@@ -1,3 +1,5 @@
+// Part of the maker's library "CommonCSharp", written for this build from its callers in
+// 001_ZalbeRex (the extension-method form of Function's conversions and arithmetic).
 namespace CommonCSharp
 {
     /// <summary>

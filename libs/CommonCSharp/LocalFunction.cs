@@ -1,3 +1,5 @@
+// Part of the maker's library "CommonCSharp", written for this build from its callers in
+// 001_ZalbeRex (choosing rations by model value and copying data rows).
 using System;
 using System.Collections;
 using System.Data;

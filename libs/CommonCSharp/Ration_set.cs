@@ -1,3 +1,5 @@
+// Part of the maker's library "CommonCSharp", written for this build from its callers in
+// 001_ZalbeRex (fee rules that compare RationSortID with these codes).
 namespace CommonCSharp
 {
     /// <summary>

@@ -12,13 +12,9 @@ namespace C1.Win.C1Command
 
 	public class ClickEventArgs : EventArgs
 	{
-		internal ClickEventArgs(C1CommandLink callerLink)
+		internal ClickEventArgs()
 		{
-			CallerLink = callerLink;
 		}
-
-		/// <summary>The link that was used, or null when the shortcut fired the command.</summary>
-		internal C1CommandLink CallerLink { get; private set; }
 	}
 
 	public class C1Command : Component
@@ -100,12 +96,12 @@ namespace C1.Win.C1Command
 			get { return Click != null; }
 		}
 
-		/// <summary>Raises Click for a use of the command through the given link (null for a shortcut).</summary>
-		internal void Invoke(C1CommandLink link)
+		/// <summary>Raises Click for a use of the command through a link or its shortcut.</summary>
+		internal void Invoke()
 		{
 			if (!_enabled) return;
 			ClickEventHandler handler = Click;
-			if (handler != null) handler(this, new ClickEventArgs(link));
+			if (handler != null) handler(this, new ClickEventArgs());
 		}
 
 		internal void OnStateChanged()

@@ -94,7 +94,7 @@ namespace C1.Win.C1Command
 			if (command == null) return;
 			e.Handled = true;
 			e.SuppressKeyPress = true;
-			command.Invoke(null);
+			command.Invoke();
 		}
 
 		/// <summary>

@@ -47,7 +47,7 @@ namespace C1.Win.C1Command
 				split.ButtonClick += delegate
 				{
 					// A menu with its own Click handler runs it; otherwise the button opens the list.
-					if (menu.HasClickHandlers) menu.Invoke(link);
+					if (menu.HasClickHandlers) menu.Invoke();
 					else split.ShowDropDown();
 				};
 				item = split;
@@ -55,7 +55,7 @@ namespace C1.Win.C1Command
 			else
 			{
 				item = new ToolStripButton();
-				item.Click += delegate { link.Command.Invoke(link); };
+				item.Click += delegate { link.Command.Invoke(); };
 			}
 			if (!toolBar.Horizontal)
 			{
@@ -77,7 +77,7 @@ namespace C1.Win.C1Command
 			if (menu != null)
 				BindSubMenu(item, item.DropDownItems, menu);
 			else
-				item.Click += delegate { link.Command.Invoke(link); };
+				item.Click += delegate { link.Command.Invoke(); };
 			Bind(item, link, null);
 			return item;
 		}

@@ -21,11 +21,3 @@ namespace C1.Win.C1FlexGrid
         public C1AutoCalc(IContainer container) { container?.Add(this); }
     }
 }
-
-namespace C1.Win.C1FlexGrid.Classic
-{
-    /// <summary>The VSFlexGrid-style grid; it is the same grid here.</summary>
-    public class C1FlexGridClassic : C1.Win.C1FlexGrid.C1FlexGridBase
-    {
-    }
-}

@@ -43,9 +43,6 @@ namespace C1.Win.C1FlexGrid
             }
         }
 
-        /// <summary>The control editing the current cell, or null when no cell is being edited.</summary>
-        public Control Editor => _editor;
-
         internal bool CanEditCell(int row, int col)
         {
             if (!AllowEditing || row < _rows.Fixed || col < _cols.Fixed || row >= _rows.Count || col >= _cols.Count) return false;
@@ -64,7 +61,6 @@ namespace C1.Win.C1FlexGrid
             return new Rectangle(rc.Right - w - 1, rc.Top + 1, w, Math.Max(1, rc.Height - 3));
         }
 
-        public bool StartEditing() => StartEditing(_row, _col);
         public bool StartEditing(int row, int col) => StartEditingCore(row, col, '\0', false);
 
         private bool StartEditingCore(int row, int col, char first, bool dropDown)
@@ -83,9 +79,6 @@ namespace C1.Win.C1FlexGrid
             {
                 var cur = GetData(row, col);
                 bool b = cur is bool cb ? cb : (cur != null && !(cur is DBNull) && bool.TryParse(cur.ToString(), out var pb) && pb);
-                var ve = new ValidateEditEventArgs(row, col, !b);
-                OnValidateEdit(ve);
-                if (ve.Cancel) return false;
                 SetData(row, col, !b, true);
                 OnAfterEdit(new RowColEventArgs(row, col));
                 return true;
@@ -97,10 +90,6 @@ namespace C1.Win.C1FlexGrid
                 OnCellButtonClick(new RowColEventArgs(row, col));
                 return true;
             }
-
-            var se = new RowColEventArgs(row, col);
-            OnStartEdit(se);
-            if (se.Cancel) return false;
 
             _editRow = row; _editCol = col;
             object value = GetData(row, col);
@@ -158,11 +147,7 @@ namespace C1.Win.C1FlexGrid
             PlaceEditor();
             ed.Visible = true;
             ed.BringToFront();
-            OnSetupEditor(new RowColEventArgs(row, col));
-            if (_editor == null) return false;
             ed.KeyDown += Editor_KeyDown;
-            ed.KeyPress += Editor_KeyPress;
-            ed.TextChanged += Editor_TextChanged;
             ed.Leave += Editor_Leave;
             ed.Focus();
             if (ed is TextBox tb)
@@ -198,8 +183,7 @@ namespace C1.Win.C1FlexGrid
         public bool FinishEditing() => FinishEditing(false);
 
         /// <summary>
-        /// Ends editing: ValidateEdit (may cancel, the editor then stays), the value is stored, then
-        /// AfterEdit. With <paramref name="cancel"/> the editor closes and nothing is stored.
+        /// Ends editing: the value is stored, then AfterEdit. With <paramref name="cancel"/> the editor closes and nothing is stored.
         /// </summary>
         public bool FinishEditing(bool cancel)
         {
@@ -213,9 +197,6 @@ namespace C1.Win.C1FlexGrid
                 {
                     if (_editor is C1.Win.IC1EmbeddedEditor emb && !emb.C1EditorValueIsValid()) return false;
                     object value = EditorValue();
-                    var ve = new ValidateEditEventArgs(r, c, value);
-                    OnValidateEdit(ve);
-                    if (ve.Cancel) return false;
                     if (r < _rows.Count && c < _cols.Count)
                     {
                         object old = GetData(r, c);
@@ -232,7 +213,6 @@ namespace C1.Win.C1FlexGrid
                     else HideEditor();
                 }
                 else HideEditor();
-                OnLeaveEdit(new RowColEventArgs(r, c));
                 return true;
             }
             finally { _finishing = false; }
@@ -244,16 +224,12 @@ namespace C1.Win.C1FlexGrid
             if (ed == null) return;
             _editor = null;
             ed.KeyDown -= Editor_KeyDown;
-            ed.KeyPress -= Editor_KeyPress;
-            ed.TextChanged -= Editor_TextChanged;
             ed.Leave -= Editor_Leave;
             bool hadFocus = ed.ContainsFocus;
             ed.Visible = false;
             if (hadFocus && CanFocus) Focus();
             InvalidateGrid();
         }
-
-        private void Editor_TextChanged(object sender, EventArgs e) => OnChangeEdit(EventArgs.Empty);
 
         private void Editor_Leave(object sender, EventArgs e)
         {
@@ -275,18 +251,8 @@ namespace C1.Win.C1FlexGrid
             if (IsHandleCreated) BeginInvoke(a); else a();
         }
 
-        private void Editor_KeyPress(object sender, KeyPressEventArgs e)
-        {
-            var ke = new KeyPressEditEventArgs(_editRow, _editCol, e.KeyChar);
-            OnKeyPressEdit(ke);
-            if (ke.Handled) e.Handled = true;
-        }
-
         private void Editor_KeyDown(object sender, KeyEventArgs e)
         {
-            var ke = new KeyEditEventArgs(_editRow, _editCol, e.KeyData);
-            OnKeyDownEdit(ke);
-            if (ke.Handled) { e.Handled = true; return; }
             if (_editor is C1.Win.IC1EmbeddedEditor emb && !(e.KeyCode == Keys.Escape))
             {
                 if (!emb.C1EditorKeyDownFinishEdit(e)) return;
@@ -299,7 +265,7 @@ namespace C1.Win.C1FlexGrid
                     break;
                 case Keys.Enter:
                     e.Handled = true; e.SuppressKeyPress = true;
-                    if (FinishEditing(false)) MoveByAction(KeyActionEnter);
+                    if (FinishEditing(false)) MoveByAction(KeyActionEnum.MoveDown);
                     break;
                 case Keys.Tab:
                     e.Handled = true; e.SuppressKeyPress = true;
@@ -321,11 +287,9 @@ namespace C1.Win.C1FlexGrid
             {
                 case KeyActionEnum.MoveDown: MoveCursor(back ? -1 : 1, 0, false); break;
                 case KeyActionEnum.MoveAcross:
-                case KeyActionEnum.MoveAcrossOut:
                     if (!back && _col >= _cols.Count - 1)
                     {
                         if (_row < _rows.Count - 1) SetSelection(_row + 1, _cols.Fixed, _row + 1, _cols.Fixed, true);
-                        else if (action == KeyActionEnum.MoveAcrossOut) Parent?.SelectNextControl(this, true, true, true, true);
                     }
                     else if (back && _col <= _cols.Fixed)
                     {
@@ -364,8 +328,7 @@ namespace C1.Win.C1FlexGrid
             if (dCol != 0) c = NextShownCol(baseCol, dCol);
             if (r < _rows.Fixed) r = NextShownRow(_rows.Fixed - 1, 1);
             bool range = _selectionMode == SelectionModeEnum.Default || _selectionMode == SelectionModeEnum.CellRange
-                         || _selectionMode == SelectionModeEnum.RowRange || _selectionMode == SelectionModeEnum.ListBox
-                         || _selectionMode == SelectionModeEnum.ColumnRange;
+                         || _selectionMode == SelectionModeEnum.RowRange || _selectionMode == SelectionModeEnum.ListBox;
             if (extend && range) SetSelection(_row, _col, r, c, true);
             else SetSelection(r, c, r, c, true);
         }
@@ -379,7 +342,7 @@ namespace C1.Win.C1FlexGrid
                 case Keys.Up: case Keys.Down: case Keys.Left: case Keys.Right:
                 case Keys.PageUp: case Keys.PageDown: case Keys.Home: case Keys.End:
                     return true;
-                case Keys.Enter: return KeyActionEnter != KeyActionEnum.None;
+                case Keys.Enter: return true;
                 case Keys.Tab: return KeyActionTab != KeyActionEnum.None && (keyData & (Keys.Control | Keys.Alt)) == 0;
             }
             return base.IsInputKey(keyData);
@@ -414,7 +377,7 @@ namespace C1.Win.C1FlexGrid
                     else SetSelection(_row, _cols.Count - 1, _row, _cols.Count - 1, true);
                     e.Handled = true; break;
                 case Keys.Enter:
-                    if (KeyActionEnter != KeyActionEnum.None) { MoveByAction(KeyActionEnter); e.Handled = true; }
+                    MoveByAction(KeyActionEnum.MoveDown); e.Handled = true;
                     break;
                 case Keys.Tab:
                     if (KeyActionTab != KeyActionEnum.None) { MoveByAction(KeyActionTab, shift); e.Handled = true; }
@@ -469,7 +432,7 @@ namespace C1.Win.C1FlexGrid
 
         protected override void OnMouseDown(MouseEventArgs e)
         {
-            var bm = new BeforeMouseDownEventArgs(e.Button, e.Clicks, e.X, e.Y, e.Delta);
+            var bm = new BeforeMouseDownEventArgs(e.Button);
             OnBeforeMouseDown(bm);
             if (bm.Cancel) { base.OnMouseDown(e); return; }
             if (CanFocus && !Focused && (_editor == null || !_editor.ContainsFocus)) Focus();
@@ -480,16 +443,11 @@ namespace C1.Win.C1FlexGrid
                 int edge = ColResizeEdge(e.Location);
                 if (edge >= 0)
                 {
-                    var re = new RowColEventArgs(-1, edge);
-                    OnBeforeResizeColumn(re);
-                    if (!re.Cancel)
-                    {
-                        _resizingCol = edge;
-                        _resizeStartX = e.X;
-                        _resizeStartWidth = ColWidthDisplay(_cols[edge]);
-                        base.OnMouseDown(e);
-                        return;
-                    }
+                    _resizingCol = edge;
+                    _resizeStartX = e.X;
+                    _resizeStartWidth = ColWidthDisplay(_cols[edge]);
+                    base.OnMouseDown(e);
+                    return;
                 }
             }
 
@@ -501,13 +459,7 @@ namespace C1.Win.C1FlexGrid
                 if (e.Button == MouseButtons.Left && HitTreeGlyph(hi.Row, hi.Col, e.Location))
                 {
                     var node = _rows[hi.Row]._node;
-                    var ce = new RowColEventArgs(hi.Row, hi.Col);
-                    OnBeforeCollapse(ce);
-                    if (!ce.Cancel)
-                    {
-                        node.Collapsed = !node.Collapsed;
-                        OnAfterCollapse(new RowColEventArgs(hi.Row, hi.Col));
-                    }
+                    node.Collapsed = !node.Collapsed;
                 }
                 else if (hi.Row < _rows.Fixed && hi.Col >= _cols.Fixed)
                 {
@@ -521,12 +473,12 @@ namespace C1.Win.C1FlexGrid
                         bool rowHeader = c < _cols.Fixed;
                         if (r < _rows.Fixed) r = _row;
                         if (rowHeader) c = Math.Max(_col, _cols.Fixed);
-                        bool extend = (ModifierKeys & Keys.Shift) != 0 && _selectionMode != SelectionModeEnum.Cell && _selectionMode != SelectionModeEnum.Row;
+                        bool extend = (ModifierKeys & Keys.Shift) != 0 && _selectionMode != SelectionModeEnum.Row;
                         if (extend) SetSelection(_row, _col, r, rowHeader ? _cols.Count - 1 : c, false);
-                        else if (rowHeader && !IsRowSelectMode && _selectionMode != SelectionModeEnum.Cell)
+                        else if (rowHeader && !IsRowSelectMode)
                             SetSelection(r, _cols.Fixed, r, _cols.Count - 1, false);
                         else SetSelection(r, c, r, c, false);
-                        _mouseSelecting = _selectionMode != SelectionModeEnum.Cell && _selectionMode != SelectionModeEnum.Row;
+                        _mouseSelecting = _selectionMode != SelectionModeEnum.Row;
                         if (hi.Row >= _rows.Fixed && hi.Col >= _cols.Fixed) ShowCell(hi.Row, hi.Col);
                     }
                 }
@@ -572,9 +524,7 @@ namespace C1.Win.C1FlexGrid
                     && ColResizeEdge(e.Location) < 0)
                 {
                     var order = (_cols[c].Sort & SortFlags.Ascending) != 0 ? SortFlags.Descending : SortFlags.Ascending;
-                    var se = new SortColEventArgs(c, order);
-                    OnBeforeSort(se);
-                    if (!se.Cancel && !se.Handled) Sort(se.Order, c);
+                    Sort(order, c);
                 }
                 else if (r >= _rows.Fixed && c >= _cols.Fixed && r == _row && c == _col && !HitTreeGlyph(r, c, e.Location))
                 {
@@ -617,7 +567,6 @@ namespace C1.Win.C1FlexGrid
         public void AutoSizeCols() => AutoSizeCols(0, _cols.Count - 1, 0);
         public void AutoSizeCols(int extraSpace) => AutoSizeCols(0, _cols.Count - 1, extraSpace);
         public void AutoSizeCol(int col) => AutoSizeCols(col, col, 0);
-        public void AutoSizeCol(int col, int extraSpace) => AutoSizeCols(col, col, extraSpace);
 
         /// <summary>Sets the columns' widths to their widest text (all rows, header included).</summary>
         public void AutoSizeCols(int col1, int col2, int extraSpace)

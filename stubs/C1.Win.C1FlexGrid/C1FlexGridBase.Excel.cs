@@ -10,9 +10,6 @@ namespace C1.Win.C1FlexGrid
 {
     public partial class C1FlexGridBase
     {
-        public void SaveExcel(string fileName) => SaveExcel(fileName, "Sheet1", FileFlags.None);
-        public void SaveExcel(string fileName, FileFlags flags) => SaveExcel(fileName, "Sheet1", flags);
-
         /// <summary>
         /// Writes the grid's cells to an .xls (or, for an .xlsx name, .xlsx) workbook with one sheet.
         /// Fixed rows/columns are written only with <see cref="FileFlags.IncludeFixedCells"/>;
@@ -28,37 +25,29 @@ namespace C1.Win.C1FlexGrid
             if (name.Length > 31) name = name.Substring(0, 31);
             var sheet = wb.CreateSheet(name);
             bool withFixed = (flags & FileFlags.IncludeFixedCells) != 0;
-            bool visibleOnly = (flags & FileFlags.VisibleOnly) != 0;
-            bool skipEmpty = (flags & FileFlags.ExcludeEmptyRows) != 0;
-            bool asDisplayed = (flags & FileFlags.AsDisplayed) != 0;
             EnsureLayout();
             int outRow = 0;
             for (int r = withFixed ? 0 : _rows.Fixed; r < _rows.Count; r++)
             {
-                if (visibleOnly && !_rowShown[r]) continue;
-                bool any = false;
                 IRow xr = sheet.CreateRow(outRow);
                 int outCol = 0;
                 for (int c = withFixed ? 0 : _cols.Fixed; c < _cols.Count; c++)
                 {
-                    if (visibleOnly && !_cols[c].Visible) continue;
                     object v = GetData(r, c);
                     if (v != null && !(v is DBNull))
                     {
                         var cell = xr.CreateCell(outCol);
                         bool mapped = r >= _rows.Fixed && GetCellDataMap(r, c) != null;
-                        if (!asDisplayed && !mapped && (v is int || v is long || v is short || v is byte || v is decimal || v is double || v is float))
+                        if (!mapped && (v is int || v is long || v is short || v is byte || v is decimal || v is double || v is float))
                             cell.SetCellValue(Convert.ToDouble(v, System.Globalization.CultureInfo.InvariantCulture));
-                        else if (!asDisplayed && !mapped && v is bool b)
+                        else if (!mapped && v is bool b)
                             cell.SetCellValue(b);
                         else
                             cell.SetCellValue(GetDataDisplay(r, c));
-                        any = true;
                     }
                     if (r == 0 || outRow == 0) sheet.SetColumnWidth(outCol, Math.Min(255 * 256, Math.Max(1, ColWidthDisplay(_cols[c])) * 256 / 7));
                     outCol++;
                 }
-                if (skipEmpty && !any) { sheet.RemoveRow(xr); continue; }
                 outRow++;
             }
             using (var fs = new FileStream(fileName, FileMode.Create, FileAccess.Write))

@@ -3,7 +3,6 @@
 using System;
 using System.Collections.Generic;
 using System.Drawing;
-using System.Drawing.Drawing2D;
 using System.Windows.Forms;
 
 namespace C1.Win.C1FlexGrid
@@ -42,7 +41,7 @@ namespace C1.Win.C1FlexGrid
                 bool shown = byTree && r.Visible;
                 _rowShown[i] = shown;
                 _rowTops[i] = y;
-                if (shown) y += r.Height < 0 ? _rows.DefaultSize : r.Height;
+                if (shown) y += _rows.DefaultSize;
             }
             _rowTops[rc] = y;
             _colLefts = new int[cc + 1];
@@ -78,7 +77,6 @@ namespace C1.Win.C1FlexGrid
             {
                 switch (_borderStyle)
                 {
-                    case Util.BaseControls.BorderStyleEnum.None: return 0;
                     case Util.BaseControls.BorderStyleEnum.Fixed3D: return 2;
                     default: return 1;
                 }
@@ -158,45 +156,6 @@ namespace C1.Win.C1FlexGrid
             }
         }
 
-        public int LeftCol
-        {
-            get
-            {
-                EnsureLayout();
-                int target = FixedWidth + _scrollX;
-                for (int i = FixedColCount; i < _cols.Count; i++)
-                    if (_colLefts[i + 1] > target) return i;
-                return Math.Min(FixedColCount, _cols.Count - 1);
-            }
-            set
-            {
-                if (value < FixedColCount || value >= _cols.Count) return;
-                SetScroll(ColLeft(value) - FixedWidth, _scrollY);
-            }
-        }
-
-        public int RightCol
-        {
-            get
-            {
-                EnsureLayout();
-                int limit = _scrollX + DataArea.Width;
-                int last = LeftCol;
-                for (int i = LeftCol; i < _cols.Count; i++)
-                {
-                    if (_colLefts[i] >= limit) break;
-                    last = i;
-                }
-                return last;
-            }
-        }
-
-        public Point ScrollPosition
-        {
-            get => new Point(-_scrollX, -_scrollY);
-            set => SetScroll(-value.X, -value.Y);
-        }
-
         /// <summary>Scrolls so the cell is in view.</summary>
         public void ShowCell(int row, int col)
         {
@@ -229,15 +188,10 @@ namespace C1.Win.C1FlexGrid
             x = Clamp(x, 0, maxX);
             y = Clamp(y, 0, maxY);
             if (x == _scrollX && y == _scrollY) return;
-            var oldRange = GetCellRange(TopRow, LeftCol, BottomRow, RightCol);
-            var e = new RangeEventArgs(oldRange, oldRange);
-            OnBeforeScroll(e);
-            if (e.Cancel) return;
             _scrollX = x; _scrollY = y;
             SyncScrollBars();
             if (_editor != null) PlaceEditor();
             InvalidateGrid();
-            OnAfterScroll(new RangeEventArgs(oldRange, GetCellRange(TopRow, LeftCol, BottomRow, RightCol)));
         }
 
         #endregion
@@ -362,7 +316,6 @@ namespace C1.Win.C1FlexGrid
         /// <summary>Column whose right edge is under the point (for resizing), or -1.</summary>
         private int ColResizeEdge(Point p)
         {
-            if (!AllowResizing) return -1;
             var hi = HitTestCell(p);
             if (hi.Row < 0 || hi.Row >= _rows.Fixed) return -1;
             for (int c = 0; c < _cols.Count; c++)
@@ -400,14 +353,10 @@ namespace C1.Win.C1FlexGrid
             PaintRegion(g, topArea, 0, fr, fc, _cols.Count);
             PaintRegion(g, cornerArea, 0, fr, 0, fc);
 
-            if (_borderStyle != Util.BaseControls.BorderStyleEnum.None)
-            {
-                var rc = ClientRectangle;
-                if (_borderStyle == Util.BaseControls.BorderStyleEnum.Fixed3D)
-                    ControlPaint.DrawBorder3D(g, rc, Border3DStyle.Sunken);
-                else
-                    ControlPaint.DrawBorder(g, rc, SystemColors.ControlDark, ButtonBorderStyle.Solid);
-            }
+            if (_borderStyle == Util.BaseControls.BorderStyleEnum.Fixed3D)
+                ControlPaint.DrawBorder3D(g, ClientRectangle, Border3DStyle.Sunken);
+            else
+                ControlPaint.DrawBorder(g, ClientRectangle, SystemColors.ControlDark, ButtonBorderStyle.Solid);
             if (_vs.Visible && _hs.Visible)
             {
                 using (var b = new SolidBrush(SystemColors.Control))
@@ -521,9 +470,8 @@ namespace C1.Win.C1FlexGrid
             if (DrawMode == DrawModeEnum.OwnerDraw && OwnerDrawCell != null)
             {
                 var baseStyle = layers[0];
-                var e = new OwnerDrawCellEventArgs(this, g, r, c, baseStyle, rc, text, image);
+                var e = new OwnerDrawCellEventArgs(r, c, baseStyle, text, image);
                 OnOwnerDrawCell(e);
-                if (e.Handled) return;
                 if (e.Style != baseStyle && e.Style != null) layers.Insert(0, e.Style);
                 text = e.Text;
                 image = e.Image;
@@ -538,14 +486,6 @@ namespace C1.Win.C1FlexGrid
             DrawText(g, r, c, rc, layers, text, 0);
         }
 
-        internal void DrawCellContent(Graphics g, int r, int c, Rectangle rc, CellStyle style, string text, Image image)
-        {
-            var layers = StyleLayers(r, c, IsCellSelected(r, c));
-            if (style != null) layers.Insert(0, style);
-            bool isBool = r >= _rows.Fixed && c >= _cols.Fixed && GetCellDataType(r, c) == typeof(bool) && GetCellDataMap(r, c) == null;
-            DrawCellContent(g, r, c, rc, layers, text, image, isBool);
-        }
-
         private void DrawCellContent(Graphics g, int r, int c, Rectangle rc, List<CellStyle> layers, string text, Image image, bool isBool)
         {
             var back = (Color)Resolve(layers, "BackColor");
@@ -553,15 +493,10 @@ namespace C1.Win.C1FlexGrid
 
             // grid lines on the right and bottom edges
             var lineColor = (Color)Resolve(layers, "Border.Color");
-            var lineStyle = (CellBorderStyleEnum)Resolve(layers, "Border.Style");
-            if (lineStyle != CellBorderStyleEnum.None)
+            using (var pen = new Pen(lineColor))
             {
-                using (var pen = new Pen(lineColor))
-                {
-                    if (lineStyle == CellBorderStyleEnum.Dotted) pen.DashStyle = DashStyle.Dot;
-                    g.DrawLine(pen, rc.Right - 1, rc.Top, rc.Right - 1, rc.Bottom - 1);
-                    g.DrawLine(pen, rc.Left, rc.Bottom - 1, rc.Right - 1, rc.Bottom - 1);
-                }
+                g.DrawLine(pen, rc.Right - 1, rc.Top, rc.Right - 1, rc.Bottom - 1);
+                g.DrawLine(pen, rc.Left, rc.Bottom - 1, rc.Right - 1, rc.Bottom - 1);
             }
 
             int indent = 0;
@@ -609,7 +544,7 @@ namespace C1.Win.C1FlexGrid
             }
 
             // ellipsis button of the current cell
-            if (r == _row && c == _col && r >= _rows.Fixed && ShowButtons && HasCellButton(r, c) && CanEditCell(r, c))
+            if (r == _row && c == _col && r >= _rows.Fixed && HasCellButton(r, c) && CanEditCell(r, c))
             {
                 var br = CellButtonRect(rc);
                 ControlPaint.DrawButton(g, br, ButtonState.Normal);
@@ -621,8 +556,7 @@ namespace C1.Win.C1FlexGrid
             if (r == _row && c == _col && r >= _rows.Fixed && c >= _cols.Fixed && _focusRect != FocusRectEnum.None && !IsRowSelectMode && Focused)
             {
                 var fr = new Rectangle(rc.Left + 1, rc.Top + 1, rc.Width - 3, rc.Height - 3);
-                if (_focusRect == FocusRectEnum.Light) ControlPaint.DrawFocusRectangle(g, fr);
-                else using (var pen = new Pen(SystemColors.ControlText, _focusRect == FocusRectEnum.Heavy ? 2 : 1)) g.DrawRectangle(pen, fr);
+                ControlPaint.DrawFocusRectangle(g, fr);
             }
         }
 
@@ -631,13 +565,12 @@ namespace C1.Win.C1FlexGrid
             var fore = (Color)Resolve(layers, "ForeColor");
             var font = (Font)Resolve(layers, "Font") ?? Font;
             var align = ResolveAlign(r, c, layers, text);
-            bool wrap = (bool)Resolve(layers, "WordWrap");
             var tr = new Rectangle(rc.Left + 2 + indent, rc.Top + 1, Math.Max(0, rc.Width - 4 - indent), Math.Max(0, rc.Height - 2));
             using (var b = new SolidBrush(fore))
             using (var sf = new StringFormat())
             {
                 sf.Trimming = StringTrimming.None;
-                if (!wrap) sf.FormatFlags |= StringFormatFlags.NoWrap;
+                sf.FormatFlags |= StringFormatFlags.NoWrap;
                 string n = align.ToString();
                 sf.Alignment = n.StartsWith("Left") ? StringAlignment.Near : n.StartsWith("Center") ? StringAlignment.Center : StringAlignment.Far;
                 sf.LineAlignment = n.EndsWith("Top") ? StringAlignment.Near : n.EndsWith("Center") ? StringAlignment.Center : StringAlignment.Far;
@@ -663,15 +596,8 @@ namespace C1.Win.C1FlexGrid
                 else if (_styles.Normal.Has("TextAlign")) a = _styles.Normal.TextAlign;
             }
             var v = a ?? TextAlignEnum.GeneralCenter;
-            switch (v)
-            {
-                case TextAlignEnum.GeneralTop:
-                case TextAlignEnum.GeneralCenter:
-                case TextAlignEnum.GeneralBottom:
-                    bool numeric = !isFixed && IsNumericCell(r, c);
-                    string vpos = v == TextAlignEnum.GeneralTop ? "Top" : v == TextAlignEnum.GeneralBottom ? "Bottom" : "Center";
-                    return (TextAlignEnum)Enum.Parse(typeof(TextAlignEnum), (numeric ? "Right" : "Left") + vpos);
-            }
+            if (v == TextAlignEnum.GeneralCenter)
+                return !isFixed && IsNumericCell(r, c) ? TextAlignEnum.RightCenter : TextAlignEnum.LeftCenter;
             return v;
         }
 

@@ -63,13 +63,11 @@ namespace C1.Win.C1FlexGrid
 
         public bool AllowEditing { get; set; } = true;
         public bool AllowDelete { get; set; }
-        public bool AllowAddNew { get; set; }
         public AllowSortingEnum AllowSorting { get; set; } = AllowSortingEnum.SingleColumn;
-        public AllowDraggingEnum AllowDragging { get; set; } = AllowDraggingEnum.Columns;
+        public AllowDraggingEnum AllowDragging { get; set; }
         public AllowFreezingEnum AllowFreezing { get; set; }
         public AllowMergingEnum AllowMerging { get => _allowMerging; set { _allowMerging = value; InvalidateGrid(); } }
         private AllowMergingEnum _allowMerging;
-        public bool AllowResizing { get; set; } = true;
         public bool AutoResize { get; set; } = true;
         public AutoSearchEnum AutoSearch { get; set; }
         public DrawModeEnum DrawMode { get; set; }
@@ -79,18 +77,16 @@ namespace C1.Win.C1FlexGrid
             set { _dropMode = value; AllowDrop = value != DropModeEnum.None; }
         }
         private DropModeEnum _dropMode;
-        public EditFlags EditOptions { get; set; } = EditFlags.Default;
+        public EditFlags EditOptions { get; set; }
         public bool ExtendLastCol { get => _extendLastCol; set { _extendLastCol = value; LayoutChanged(); } }
         private bool _extendLastCol;
         public FocusRectEnum FocusRect { get => _focusRect; set { _focusRect = value; InvalidateGrid(); } }
         private FocusRectEnum _focusRect = FocusRectEnum.Light;
         public KeyActionEnum KeyActionTab { get; set; } = KeyActionEnum.None;
-        public KeyActionEnum KeyActionEnter { get; set; } = KeyActionEnum.MoveDown;
         public bool ScrollTips { get; set; }
         public bool ShowCursor { get => _showCursor; set { _showCursor = value; InvalidateGrid(); } }
         private bool _showCursor;
         public bool ShowSort { get; set; } = true;
-        public bool ShowButtons { get; set; } = true;
 
         public Util.BaseControls.BorderStyleEnum BorderStyle
         {
@@ -131,14 +127,12 @@ namespace C1.Win.C1FlexGrid
         /// </summary>
         public string ColumnInfo
         {
-            get => BuildColumnInfo();
             set => ParseColumnInfo(value);
         }
 
         /// <summary>Styles as the designer writes them: "Normal{Key:Value;…}\tFixed{…}".</summary>
         public string StyleInfo
         {
-            get => _styles.BuildString();
             set { _styles.Parse(value); InvalidateGrid(); }
         }
 
@@ -193,11 +187,9 @@ namespace C1.Win.C1FlexGrid
             return r.Cells.TryGetValue(c, out var v) ? v : null;
         }
 
-        public object GetData(int row, string colName) => GetData(row, ColIndexOf(colName));
 
         public bool SetData(int row, int col, object data) => SetData(row, col, data, true);
         public bool SetData(int row, string colName, object data) => SetData(row, ColIndexOf(colName), data, true);
-        public bool SetData(int row, string colName, object data, bool coerce) => SetData(row, ColIndexOf(colName), data, coerce);
 
         /// <summary>
         /// Stores a value; with <paramref name="coerce"/> it is first converted to the column's data type
@@ -224,7 +216,6 @@ namespace C1.Win.C1FlexGrid
             {
                 r.Cells[c] = data;
             }
-            OnCellChanged(new RowColEventArgs(row, col));
             InvalidateGrid();
             return true;
         }
@@ -320,23 +311,6 @@ namespace C1.Win.C1FlexGrid
             return _cols[col].ComboList;
         }
 
-        private readonly Dictionary<Row, Dictionary<Column, object>> _cellUserData = new Dictionary<Row, Dictionary<Column, object>>();
-
-        internal object GetCellUserData(int row, int col)
-        {
-            return _cellUserData.TryGetValue(_rows[row], out var d) && d.TryGetValue(_cols[col], out var v) ? v : null;
-        }
-
-        internal void SetCellUserData(int row, int col, object value)
-        {
-            var r = _rows[row];
-            if (!_cellUserData.TryGetValue(r, out var d)) _cellUserData[r] = d = new Dictionary<Column, object>();
-            d[_cols[col]] = value;
-        }
-
-        public object GetUserData(int row, int col) => GetCellUserData(row, col);
-        public void SetUserData(int row, int col, object value) => SetCellUserData(row, col, value);
-
         #endregion
 
         #region cell styles
@@ -359,8 +333,6 @@ namespace C1.Win.C1FlexGrid
             if (style == null) d.Remove(_cols[col]); else d[_cols[col]] = style;
             InvalidateGrid();
         }
-
-        public void SetCellStyle(int row, int col, string styleName) => SetCellStyle(row, col, _styles[styleName]);
 
         /// <summary>The layers a cell's attributes come from, most specific first.</summary>
         internal List<CellStyle> StyleLayers(int row, int col, bool selected)
@@ -398,7 +370,7 @@ namespace C1.Win.C1FlexGrid
         {
             var layers = StyleLayers(row, col, IsCellSelected(row, col));
             var s = new CellStyle(_styles, null);
-            foreach (var key in new[] { "BackColor", "ForeColor", "Font", "TextAlign", "Format", "WordWrap" })
+            foreach (var key in new[] { "BackColor", "ForeColor", "Font", "TextAlign", "Format" })
                 s.Values[key] = Resolve(layers, key);
             return s;
         }
@@ -420,23 +392,7 @@ namespace C1.Win.C1FlexGrid
             return row;
         }
 
-        public Row AddItem(object[] items) => AddItem(items, _rows.Count, _cols.Fixed);
-
-        /// <summary>Adds a row from a tab-separated text, starting at the first column.</summary>
-        public Row AddItem(string item)
-        {
-            var parts = (item ?? "").Split('\t');
-            return AddItem(parts, _rows.Count, 0);
-        }
-
-        public Row AddItem(string item, int index)
-        {
-            var parts = (item ?? "").Split('\t');
-            return AddItem(parts, index, 0);
-        }
-
         public void RemoveItem(int index) => _rows.Remove(index);
-        public void RemoveItem() => _rows.Remove(_rows.Count - 1);
 
         /// <summary>
         /// First row from <paramref name="rowStart"/> whose cell in <paramref name="col"/> matches
@@ -500,7 +456,7 @@ namespace C1.Win.C1FlexGrid
                 {
                     for (int c = Math.Min(col1, col2); c <= Math.Max(col1, col2); c++)
                     {
-                        int k = CompareValues(GetData(a.Value.Index, c), GetData(b.Value.Index, c), (order & SortFlags.IgnoreCase) != 0);
+                        int k = CompareValues(GetData(a.Value.Index, c), GetData(b.Value.Index, c));
                         if (k != 0) return desc ? -k : k;
                     }
                     return a.Key.CompareTo(b.Key);
@@ -511,17 +467,17 @@ namespace C1.Win.C1FlexGrid
             }
             for (int c = 0; c < _cols.Count; c++) _cols[c].Sort = SortFlags.None;
             _cols[col1].Sort = desc ? SortFlags.Descending : SortFlags.Ascending;
-            OnAfterSort(new SortColEventArgs(col1, order));
+            OnAfterSort(new SortColEventArgs());
         }
 
-        private static int CompareValues(object a, object b, bool ignoreCase)
+        private static int CompareValues(object a, object b)
         {
             if (a is DBNull) a = null;
             if (b is DBNull) b = null;
             if (a == null) return b == null ? 0 : -1;
             if (b == null) return 1;
             if (a is string sa && b is string sb)
-                return string.Compare(sa, sb, ignoreCase ? StringComparison.CurrentCultureIgnoreCase : StringComparison.CurrentCulture);
+                return string.Compare(sa, sb, StringComparison.CurrentCulture);
             if (a.GetType() == b.GetType() && a is IComparable ca) return ca.CompareTo(b);
             try { return Convert.ToDouble(a, CultureInfo.CurrentCulture).CompareTo(Convert.ToDouble(b, CultureInfo.CurrentCulture)); }
             catch (Exception) { return string.Compare(a.ToString(), b.ToString(), StringComparison.CurrentCulture); }
@@ -708,17 +664,7 @@ namespace C1.Win.C1FlexGrid
             }
         }
 
-        public int RowSel
-        {
-            get => _rowSel;
-            set => SetSelection(_row, _col, value, _colSel, false);
-        }
-
-        public int ColSel
-        {
-            get => _colSel;
-            set => SetSelection(_row, _col, _rowSel, value, false);
-        }
+        public int RowSel => _rowSel;
 
         /// <summary>The selected block (rows sorted top to bottom; whole rows in the row selection modes).</summary>
         public CellRange Selection
@@ -731,11 +677,7 @@ namespace C1.Win.C1FlexGrid
                     cr.c1 = _cols.Fixed < _cols.Count ? _cols.Fixed : 0;
                     cr.c2 = _cols.Count - 1;
                 }
-                if (_selectionMode == SelectionModeEnum.Cell || _selectionMode == SelectionModeEnum.Row)
-                {
-                    cr.r2 = cr.r1;
-                    if (_selectionMode == SelectionModeEnum.Cell) cr.c2 = cr.c1;
-                }
+                if (_selectionMode == SelectionModeEnum.Row) cr.r2 = cr.r1;
                 cr.Normalize();
                 return cr;
             }
@@ -750,12 +692,8 @@ namespace C1.Win.C1FlexGrid
             return true;
         }
 
-        public void Select(int row, int col) => SetSelection(row, col, row, col, true);
-        public void Select(int row, int col, bool show) => SetSelection(row, col, row, col, show);
         public void Select(int row1, int col1, int row2, int col2) => SetSelection(row1, col1, row2, col2, true);
-        public void Select(int row1, int col1, int row2, int col2, bool show) => SetSelection(row1, col1, row2, col2, show);
         public void Select(CellRange range) => SetSelection(range.r1, range.c1, range.r2, range.c2, true);
-        public void Select(CellRange range, bool show) => SetSelection(range.r1, range.c1, range.r2, range.c2, show);
 
         /// <summary>
         /// Moves the cursor and selection, raising BeforeRowColChange/BeforeSelChange (either may
@@ -768,8 +706,7 @@ namespace C1.Win.C1FlexGrid
             col = Clamp(col, -1, cc - 1); colSel = Clamp(colSel, -1, cc - 1);
             if (row < 0) rowSel = -1;
             if (col < 0) colSel = -1;
-            if (_selectionMode == SelectionModeEnum.Cell || _selectionMode == SelectionModeEnum.Row) rowSel = row;
-            if (_selectionMode == SelectionModeEnum.Cell) colSel = col;
+            if (_selectionMode == SelectionModeEnum.Row) rowSel = row;
             if (row == _row && col == _col && rowSel == _rowSel && colSel == _colSel) return true;
 
             var oldRange = Selection;
@@ -940,23 +877,6 @@ namespace C1.Win.C1FlexGrid
                 else if (attrs[i] == ';' && !quoted) { yield return attrs.Substring(start, i - start); start = i + 1; }
             }
             if (start < attrs.Length) yield return attrs.Substring(start);
-        }
-
-        private string BuildColumnInfo()
-        {
-            var sb = new System.Text.StringBuilder();
-            sb.Append(_cols.Count).Append(',').Append(_cols.Fixed).Append(",0,0,0,").Append(_cols.DefaultSize).Append(",Columns:");
-            for (int i = 0; i < _cols.Count; i++)
-            {
-                var c = _cols[i];
-                sb.Append(i).Append('{');
-                if (c.Width >= 0) sb.Append("Width:").Append(c.Width).Append(';');
-                if (!string.IsNullOrEmpty(c.Name)) sb.Append("Name:\"").Append(c.Name).Append("\";");
-                if (!string.IsNullOrEmpty(c.CaptionField)) sb.Append("Caption:\"").Append(c.CaptionField).Append("\";");
-                if (!c.Visible) sb.Append("Visible:False;");
-                sb.Append("}\t");
-            }
-            return sb.ToString();
         }
 
         #endregion

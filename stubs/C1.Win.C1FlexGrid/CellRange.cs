@@ -45,31 +45,6 @@ namespace C1.Win.C1FlexGrid
         public bool ContainsCol(int col) => col >= LeftCol && col <= RightCol;
         public bool Contains(int row, int col) => ContainsRow(row) && ContainsCol(col);
 
-        /// <summary>The value of the top-left cell; setting it writes every cell of the range.</summary>
-        public object Data
-        {
-            get => IsValid ? _grid[TopRow, LeftCol] : null;
-            set
-            {
-                if (!IsValid) return;
-                for (int r = TopRow; r <= BottomRow; r++)
-                    for (int c = LeftCol; c <= RightCol; c++)
-                        _grid[r, c] = value;
-            }
-        }
-
-        public object UserData
-        {
-            get => IsValid ? _grid.GetCellUserData(TopRow, LeftCol) : null;
-            set
-            {
-                if (!IsValid) return;
-                for (int r = TopRow; r <= BottomRow; r++)
-                    for (int c = LeftCol; c <= RightCol; c++)
-                        _grid.SetCellUserData(r, c, value);
-            }
-        }
-
         /// <summary>Display texts, columns separated by tabs and rows by line breaks.</summary>
         public string Clip
         {
@@ -87,17 +62,6 @@ namespace C1.Win.C1FlexGrid
                     }
                 }
                 return sb.ToString();
-            }
-            set
-            {
-                if (!IsValid || value == null) return;
-                var lines = value.Replace("\r\n", "\n").Split('\n');
-                for (int i = 0; i < lines.Length && TopRow + i <= BottomRow; i++)
-                {
-                    var cells = lines[i].Split('\t');
-                    for (int j = 0; j < cells.Length && LeftCol + j <= RightCol; j++)
-                        _grid.SetData(TopRow + i, LeftCol + j, cells[j], true);
-                }
             }
         }
 

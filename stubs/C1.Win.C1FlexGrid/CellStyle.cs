@@ -50,7 +50,6 @@ namespace C1.Win.C1FlexGrid
         public string Format { get => (string)Get("Format"); set => Set("Format", value); }
         public string ComboList { get => (string)Get("ComboList"); set => Set("ComboList", value); }
         public IDictionary DataMap { get => (IDictionary)Get("DataMap"); set => Set("DataMap", value); }
-        public bool WordWrap { get => (bool)Get("WordWrap"); set => Set("WordWrap", value); }
 
         public CellBorder Border => _border ?? (_border = new CellBorder(this));
 
@@ -87,13 +86,10 @@ namespace C1.Win.C1FlexGrid
                 case "Font": Font = ParseFont(val); break;
                 case "TextAlign": TextAlign = (TextAlignEnum)Enum.Parse(typeof(TextAlignEnum), val, true); break;
                 case "Format": Format = val.Trim('"'); break;
-                case "WordWrap": WordWrap = bool.Parse(val); break;
                 case "Border":
+                    // "Style,Width,Color,Direction": the stand-in draws every grid line flat and one pixel wide.
                     var p = val.Split(',');
-                    if (p.Length > 0) Border.Style = (CellBorderStyleEnum)Enum.Parse(typeof(CellBorderStyleEnum), p[0].Trim(), true);
-                    if (p.Length > 1) Border.Width = int.Parse(p[1].Trim(), CultureInfo.InvariantCulture);
                     if (p.Length > 2) Border.Color = ParseColor(p[2].Trim());
-                    if (p.Length > 3) Border.Direction = (BorderDirEnum)Enum.Parse(typeof(BorderDirEnum), p[3].Trim(), true);
                     break;
             }
         }
@@ -147,10 +143,7 @@ namespace C1.Win.C1FlexGrid
     {
         private readonly CellStyle _style;
         internal CellBorder(CellStyle style) { _style = style; }
-        public CellBorderStyleEnum Style { get => (CellBorderStyleEnum)_style.Get("Border.Style"); set => _style.Set("Border.Style", value); }
-        public int Width { get => (int)_style.Get("Border.Width"); set => _style.Set("Border.Width", value); }
         public Color Color { get => (Color)_style.Get("Border.Color"); set => _style.Set("Border.Color", value); }
-        public BorderDirEnum Direction { get => (BorderDirEnum)_style.Get("Border.Direction"); set => _style.Set("Border.Direction", value); }
     }
 
     /// <summary>
@@ -168,8 +161,6 @@ namespace C1.Win.C1FlexGrid
             "Normal", "Alternate", "Fixed", "Highlight", "Focus", "Editor", "Search", "Frozen",
             "NewRow", "EmptyArea", "GrandTotal", "Subtotal0", "Subtotal1", "Subtotal2", "Subtotal3", "Subtotal4", "Subtotal5"
         };
-
-        public CellStyleCollection() : this(null) { }
 
         /// <summary>Builds the built-in styles and reads a StyleInfo text (empty: defaults only).</summary>
         public CellStyleCollection(string styleInfo)
@@ -213,29 +204,19 @@ namespace C1.Win.C1FlexGrid
                 case "ForeColor": return SystemColors.WindowText;
                 case "Font": return owner?.Grid?.Font ?? System.Windows.Forms.Control.DefaultFont;
                 case "TextAlign": return TextAlignEnum.GeneralCenter;
-                case "WordWrap": return false;
-                case "Border.Style": return CellBorderStyleEnum.Flat;
-                case "Border.Width": return 1;
                 case "Border.Color": return SystemColors.ControlDark;
-                case "Border.Direction": return BorderDirEnum.Both;
                 default: return null;
             }
         }
 
-        public int Count => _list.Count;
-
         public CellStyle this[string name] => _byName.TryGetValue(name, out var s) ? s : null;
-        public CellStyle this[int index] => _list[index];
 
         public CellStyle Normal => this["Normal"];
         public CellStyle Alternate => this["Alternate"];
         public CellStyle Fixed => this["Fixed"];
         public CellStyle Highlight => this["Highlight"];
-        public CellStyle Focus => this["Focus"];
-        public CellStyle Editor => this["Editor"];
         public CellStyle Search => this["Search"];
         public CellStyle Frozen => this["Frozen"];
-        public CellStyle NewRow => this["NewRow"];
         public CellStyle EmptyArea => this["EmptyArea"];
         public CellStyle GrandTotal => this["GrandTotal"];
 
@@ -246,34 +227,12 @@ namespace C1.Win.C1FlexGrid
             return AddInternal(name);
         }
 
-        /// <summary>Adds a style that starts as a copy of <paramref name="basedOn"/>.</summary>
-        public CellStyle Add(string name, CellStyle basedOn)
-        {
-            var s = Add(name);
-            s.MergeWith(basedOn);
-            return s;
-        }
-
-        public CellStyle Add(string name, string basedOn) => Add(name, this[basedOn]);
-
         /// <summary>A style with no name (used for per-row, per-column and per-cell styles).</summary>
         internal CellStyle AddAnonymous()
         {
             var s = new CellStyle(this, "_" + (_anonymous++).ToString(CultureInfo.InvariantCulture));
             return s;
         }
-
-        public void Remove(string name)
-        {
-            if (_byName.TryGetValue(name, out var s) && Array.IndexOf(BuiltIn, s.Name) < 0)
-            {
-                _byName.Remove(name);
-                _list.Remove(s);
-                Changed();
-            }
-        }
-
-        public bool Contains(string name) => _byName.ContainsKey(name);
 
         public IEnumerator GetEnumerator() => _list.GetEnumerator();
 
@@ -329,25 +288,6 @@ namespace C1.Win.C1FlexGrid
                     catch (Exception) { /* unreadable attribute skipped */ }
                 }
             }
-        }
-
-        /// <summary>Writes the named styles back as StyleInfo text.</summary>
-        internal string BuildString()
-        {
-            var sb = new System.Text.StringBuilder();
-            foreach (var s in _list)
-            {
-                if (s.Name == null) continue;
-                sb.Append(s.Name).Append('{');
-                foreach (var kv in s.Values)
-                {
-                    if (kv.Value is Color c) sb.Append(kv.Key).Append(':').Append(c.IsNamedColor ? c.Name : c.R + "," + c.G + "," + c.B).Append(';');
-                    else if (kv.Value is Font f) sb.Append(kv.Key).Append(':').Append(f.Name).Append(", ").Append(f.SizeInPoints.ToString(CultureInfo.InvariantCulture)).Append("pt;");
-                    else if (kv.Value != null && !kv.Key.StartsWith("Border.", StringComparison.Ordinal)) sb.Append(kv.Key).Append(':').Append(kv.Value).Append(';');
-                }
-                sb.Append("}\t");
-            }
-            return sb.ToString();
         }
     }
 }

@@ -4,37 +4,32 @@ using System;
 
 namespace C1.Win.C1FlexGrid
 {
-    public enum AllowDraggingEnum { None, Columns, Rows, Both }
-    public enum AllowFreezingEnum { None, Columns, Rows, Both }
-    public enum AllowMergingEnum { None, Free, RestrictRows, RestrictCols, RestrictAll, FixedOnly, Spill, Nodes }
-    public enum AllowSortingEnum { None, SingleColumn, MoveDown, MultiColumn }
-    public enum AutoSearchEnum { None, FromTop, FromCursor }
+    public enum AllowDraggingEnum { None }
+    public enum AllowFreezingEnum { Columns = 1, Rows = 2 }
+    public enum AllowMergingEnum { None, FixedOnly, Spill }
+    public enum AllowSortingEnum { None, SingleColumn }
+    public enum AutoSearchEnum { None, FromCursor }
     public enum DrawModeEnum { Normal, OwnerDraw }
-    public enum DropModeEnum { None, Automatic, Manual }
-    public enum FocusRectEnum { None, Light, Heavy, Solid, Raised, Inset }
-    public enum KeyActionEnum { None, MoveDown, MoveAcross, MoveAcrossOut }
+    public enum DropModeEnum { None, Manual }
+    public enum FocusRectEnum { None, Light }
+    public enum KeyActionEnum { None, MoveDown, MoveAcross }
     public enum NodeTypeEnum { Root, Parent, FirstChild, LastChild, FirstSibling, LastSibling, NextSibling, PreviousSibling, Child }
-    public enum SelectionModeEnum { Default, Cell, CellRange, Row, RowRange, Column, ColumnRange, ListBox }
-    public enum TextAlignEnum
-    {
-        LeftTop, LeftCenter, LeftBottom, CenterTop, CenterCenter, CenterBottom,
-        RightTop, RightCenter, RightBottom, GeneralTop, GeneralCenter, GeneralBottom
-    }
-    public enum CellBorderStyleEnum { None, Flat, Double, Raised, Inset, Groove, Fillet, Dotted }
-    public enum BorderDirEnum { Both, Horizontal, Vertical }
+    public enum SelectionModeEnum { Default, CellRange, Row, RowRange, ListBox }
+    /// <summary>General puts numbers on the right and text on the left.</summary>
+    public enum TextAlignEnum { LeftCenter, CenterCenter, CenterBottom, RightCenter, GeneralCenter }
 
     [Flags]
-    public enum EditFlags { None = 0, AutoSearch = 1, MultiCheck = 2, CycleOnDoubleClick = 4, Default = 7 }
+    public enum EditFlags { None = 0 }
 
     [Flags]
-    public enum FileFlags { None = 0, IncludeFixedCells = 1, ExcludeEmptyRows = 2, AsDisplayed = 4, SaveMergedRanges = 8, VisibleOnly = 16, SelectedRowsOnly = 32 }
+    public enum FileFlags { IncludeFixedCells = 1 }
 
     [Flags]
-    public enum SortFlags { None = 0, Ascending = 1, Descending = 2, AsDisplayed = 4, IgnoreCase = 8, UseColSort = 16 }
+    public enum SortFlags { None = 0, Ascending = 1, Descending = 2 }
 }
 
 namespace C1.Win.C1FlexGrid.Util.BaseControls
 {
     /// <summary>Border drawn around the whole grid control.</summary>
-    public enum BorderStyleEnum { None, FixedSingle, Fixed3D, Light3D, XpThemes, Flat, Inset }
+    public enum BorderStyleEnum { FixedSingle, Fixed3D, Light3D, Flat, Inset }
 }

@@ -26,18 +26,12 @@ namespace C1.Win.C1FlexGrid
             set { if (Row._collapsed != value) { Row._collapsed = value; Grid?.LayoutChanged(); } }
         }
 
-        public bool Expanded { get => !Collapsed; set => Collapsed = !value; }
-
         /// <summary>The value in the tree column of the node row.</summary>
         public object Data
         {
             get => Grid[Index, Grid.TreeColumnIndex];
             set => Grid[Index, Grid.TreeColumnIndex] = value;
         }
-
-        public object Key { get => Row.UserData; set => Row.UserData = value; }
-
-        public int Children => DirectChildren().Count;
 
         public Node Parent => GetNode(NodeTypeEnum.Parent);
 
@@ -171,14 +165,6 @@ namespace C1.Win.C1FlexGrid
             if (data != null) row.Node.Data = data;
             return row.Node;
         }
-
-        public void Select() => Grid.Row = Index;
-
-        public void EnsureVisible()
-        {
-            for (var p = Parent; p != null; p = p.Parent) p.Collapsed = false;
-            Grid.ShowCell(Index, Math.Max(Grid.Cols.Fixed, Grid.TreeColumnIndex));
-        }
     }
 
     /// <summary>Tree settings of a grid.</summary>
@@ -191,8 +177,7 @@ namespace C1.Win.C1FlexGrid
         /// <summary>The column that shows the outline (indent, +/- glyphs); -1 for none.</summary>
         public int Column { get => _column; set { _column = value; _grid.InvalidateGrid(); } }
         public DashStyle LineStyle { get; set; } = DashStyle.Dot;
-        public System.Drawing.Color LineColor { get; set; } = System.Drawing.SystemColors.ControlDark;
-        public int Indent { get; set; } = 12;
+        public int Indent { get; } = 12;
 
         /// <summary>Expands the nodes above <paramref name="level"/> and collapses the others.</summary>
         public void Show(int level)

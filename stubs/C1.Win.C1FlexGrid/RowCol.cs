@@ -34,7 +34,6 @@ namespace C1.Win.C1FlexGrid
         public bool AllowEditing { get; set; } = true;
         public bool AllowMerging { get; set; }
         public bool AllowResizing { get; set; } = true;
-        public bool AllowDragging { get; set; } = true;
 
         public string Format { get => _format; set { _format = value; Grid?.InvalidateGrid(); } }
         public string ComboList { get => _comboList; set { _comboList = value; Grid?.InvalidateGrid(); } }
@@ -68,9 +67,6 @@ namespace C1.Win.C1FlexGrid
             }
         }
 
-        /// <summary>The style this row/column is displayed with (its own, or Normal).</summary>
-        public CellStyle StyleDisplay => _style ?? Grid?.Styles.Normal;
-
         public abstract object this[int index] { get; set; }
 
         public void Invalidate() => Grid?.InvalidateGrid();
@@ -83,7 +79,6 @@ namespace C1.Win.C1FlexGrid
         internal Node _node;
         internal int _level;
         internal bool _collapsed;
-        private int _height = -1;
 
         internal Row(C1FlexGridBase grid) : base(grid) { }
 
@@ -105,21 +100,16 @@ namespace C1.Win.C1FlexGrid
         /// <summary>The bound DataRowView, or null for an unbound row.</summary>
         public object DataSource => BoundView;
 
-        public int Height { get => _height; set { _height = value; Grid?.LayoutChanged(); } }
-
+        /// <summary>Every row is drawn at the collection's DefaultSize; a hidden row is 0 high.</summary>
         public int HeightDisplay
         {
             get
             {
-                if (Grid == null) return _height < 0 ? 18 : _height;
+                if (Grid == null) return 18;
                 if (!Grid.IsRowShown(this)) return 0;
-                return _height < 0 ? Grid.Rows.DefaultSize : _height;
+                return Grid.Rows.DefaultSize;
             }
-            set => Height = value;
         }
-
-        public int Top => Grid.RowTop(_index);
-        public int Bottom => Top + HeightDisplay;
 
         public bool IsNode
         {
@@ -134,11 +124,6 @@ namespace C1.Win.C1FlexGrid
 
         /// <summary>The row's node, or null when the row is no node.</summary>
         public Node Node => _node;
-
-        public bool Selected
-        {
-            get { var s = Grid.Selection; return s.ContainsRow(_index); }
-        }
     }
 
     public class Column : RowCol
@@ -193,7 +178,6 @@ namespace C1.Win.C1FlexGrid
                 if (Grid == null) return _width < 0 ? 75 : _width;
                 return Grid.ColWidthDisplay(this);
             }
-            set => Width = value;
         }
 
         public int Left => Grid.ColLeft(_index);
@@ -209,11 +193,6 @@ namespace C1.Win.C1FlexGrid
 
         /// <summary>A control used to edit the column's cells instead of the built-in editor.</summary>
         public Control Editor { get; set; }
-
-        public bool Selected
-        {
-            get { var s = Grid.Selection; return s.ContainsCol(_index); }
-        }
     }
 
     /// <summary>Common part of the row and column collections.</summary>
@@ -327,9 +306,6 @@ namespace C1.Win.C1FlexGrid
             Grid.StructureChanged();
         }
 
-        public bool Contains(T item) => List.Contains(item);
-        public int IndexOf(T item) => List.IndexOf(item);
-
         public IEnumerator GetEnumerator() => List.GetEnumerator();
     }
 
@@ -409,8 +385,5 @@ namespace C1.Win.C1FlexGrid
             for (int i = 0; i < List.Count; i++)
                 if (string.Equals(List[i].Name, name, StringComparison.OrdinalIgnoreCase)) return i;
             return -1;
-        }
-
-        public bool Contains(string name) => IndexOf(name) >= 0;
-    }
+        }    }
 }

@@ -24,16 +24,12 @@ namespace C1.Win.C1Input
                 _settingText = true;
                 try { Text = value == null || value is DBNull ? "" : value.ToString(); }
                 finally { _settingText = false; }
-                OnValueChanged(EventArgs.Empty);
             }
         }
 
-        public event EventHandler ValueChanged;
-        protected virtual void OnValueChanged(EventArgs e) => ValueChanged?.Invoke(this, e);
-
         protected override void OnTextChanged(EventArgs e)
         {
-            if (!_settingText) { _value = Text; OnValueChanged(EventArgs.Empty); }
+            if (!_settingText) _value = Text;
             base.OnTextChanged(e);
         }
 

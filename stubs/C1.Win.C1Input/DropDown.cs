@@ -8,7 +8,7 @@ using System.Windows.Forms;
 namespace C1.Win.C1Input
 {
     [Flags]
-    public enum DropDownControlButtonFlags { None = 0, UpDown = 1, DropDown = 2, Modal = 4 }
+    public enum DropDownControlButtonFlags { DropDown = 2 }
 
     /// <summary>Text box with a button that opens its <see cref="DropDownForm"/> under it.</summary>
     public class C1DropDownControl : C1TextBox
@@ -115,12 +115,10 @@ namespace C1.Win.C1Input
 
         public event EventHandler Open;
         public event EventHandler PostChanges;
-        public event EventHandler CancelChanges;
 
         internal void RaiseOpen() => OnOpen(EventArgs.Empty);
         protected virtual void OnOpen(EventArgs e) => Open?.Invoke(this, e);
         protected virtual void OnPostChanges(EventArgs e) => PostChanges?.Invoke(this, e);
-        protected virtual void OnCancelChanges(EventArgs e) => CancelChanges?.Invoke(this, e);
 
         /// <summary>Hides the form; with <paramref name="doPost"/> PostChanges is raised first.</summary>
         public void CloseDropDown(bool doPost)
@@ -129,14 +127,12 @@ namespace C1.Win.C1Input
             _closing = true;
             try
             {
-                if (doPost) OnPostChanges(EventArgs.Empty); else OnCancelChanges(EventArgs.Empty);
+                if (doPost) OnPostChanges(EventArgs.Empty);
                 Hide();
                 if (OwnerControl != null && OwnerControl.CanFocus) OwnerControl.Focus();
             }
             finally { _closing = false; }
         }
-
-        public void CloseDropDown() => CloseDropDown(true);
 
         protected override void OnDeactivate(EventArgs e)
         {

@@ -257,16 +257,6 @@ namespace CELL50Lib
 			ClampView();
 		}
 
-		/// <summary>Sets the row count (heading included): appends or deletes rows at the end.</summary>
-		public void SetRowCount(int rows)
-		{
-			rows = Math.Max(rows, 1);
-			if (rows > RowCount)
-				InsertRows(RowCount, rows - RowCount);
-			else if (rows < RowCount)
-				DeleteRows(rows, RowCount - rows);
-		}
-
 		/// <summary>Sets the column count (heading included): appends or deletes columns at the end.</summary>
 		public void SetColCount(int cols)
 		{

@@ -4,7 +4,6 @@ namespace Crownwood.Magic.Common
 	/// <summary>The border a Magic-styled control draws.</summary>
 	public enum BorderStyle
 	{
-		None,
 		FixedSingle
 	}
 }

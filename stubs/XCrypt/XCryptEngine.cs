@@ -17,8 +17,7 @@ namespace VbLibrary.XCrypt
     {
         public enum AlgorithmType
         {
-            None = 0,
-            Descrypt,
+            Descrypt = 1,
             TripleDES,
             AES_256_RFC2898
         }
@@ -27,12 +26,7 @@ namespace VbLibrary.XCrypt
         private static readonly byte[] Salt = Encoding.ASCII.GetBytes("XCryptSalt.2016");
         private const int Iterations = 1000;
 
-        private AlgorithmType _algorithm = AlgorithmType.None;
-
-        public AlgorithmType Algorithm
-        {
-            get { return _algorithm; }
-        }
+        private AlgorithmType _algorithm; // 0 until InitializeEngine
 
         public void InitializeEngine(AlgorithmType algorithm)
         {
