@@ -223,7 +223,7 @@ namespace ZalbeRex.Dialog.DlgInsertDetail.AssortChange
 				ChangeNum=CommonCSharp.Function.ToDouble(txtNum.Text,1,false);
 			}
 
-			this.Close();
+			this.DialogResult=DialogResult.OK;
 		}
 
 		private void ckbChange1_CheckedChanged(object sender, System.EventArgs e)
