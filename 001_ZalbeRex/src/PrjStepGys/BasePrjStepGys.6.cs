@@ -237,6 +237,11 @@ namespace ZalbeRex.PrjStepGys
             }
             codepre = newcode;
             Node thisNode = TheGrid.Rows[row].Node.GetNode(NodeTypeEnum.LastChild);
+            if (thisNode != null)
+            {
+                string[] strs = new string[] { thisNode.Row[TheGrid.ColFixed + PrjStepGysCols.colTreeCode].ToString() };
+                treecodei = int.Parse(strs[0].Substring(strs[0].Length - 4, 4)) + 1;
+            }
 
             OpenFileDialog ofd = new OpenFileDialog();
             ofd.Filter = "Excel表格(*.xls)|*.xls";
