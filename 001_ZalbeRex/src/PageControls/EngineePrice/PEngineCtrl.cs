@@ -154,8 +154,6 @@ namespace ZalbeRex.PageControls.EngineePrice
 			m_GridRationDetail.UserData4= updateCommand;//保存系数对应的命令；
 			#endregion
 
-			// This command gets a Click handler but is never added to a toolbar, so nothing in
-			// this control can invoke it.
 			C1Command NoFeeComment = new C1Command();//说明：该控件是用来统计未计价装材费用的；
 			NoFeeComment.Text="未计价装材";
 			NoFeeComment.ToolTipText = "未计价装材计算";
@@ -163,6 +161,7 @@ namespace ZalbeRex.PageControls.EngineePrice
 			fillMaterial2.ButtonLook  = ButtonLookFlags.TextAndImage;
             NoFeeComment.Image = UI.UIResource.ImageList.Images[UI.UIResourceIndex.Semi];
 			NoFeeComment.Click += new ClickEventHandler(RationDetail.NoFeeMaterial_Click);
+			theToolBar.CommandLinks.Add(fillMaterial2);
 			//---替换事件---
 			PrjPrice thePrice					= (PrjPrice)m_GridPrice.PrjDataAccess;
 			// Replacement is routed through the detail object of the price grid's data access, not
