@@ -442,7 +442,6 @@ namespace ZalbeRex.PageControls.StepGYS
             }
 
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
-            btnComputeHouseFee.Click += new EventHandler(m_ItemForm.m_PrjModule.m_PrjStepTempFee.btnComputeHouseFeeSL_Click);
 
         }
 
