@@ -637,7 +637,7 @@ namespace ZalbeRex
         /// 定额数量按调整公式计算：以运算符开头的公式接在定额数量之后，其他按乘数处理，空公式为定额数量本身。
         /// 例如 3 与 "*1.2+0.4" 为 4，3 与 "2" 为 6。
         /// </summary>
-        public static double NewAmountOf(double oldAmount, string formula)
+        internal static double NewAmountOf(double oldAmount, string formula)
         {
             string f = formula == null ? "" : formula.Trim();
             if (f.Length == 0)
@@ -653,7 +653,7 @@ namespace ZalbeRex
         /// <summary>
         /// 由计算数量反推调整公式：定额数量3、计算数量1 → "*0.3333"；定额数量0、计算数量5 → "+5"
         /// </summary>
-        public static string FormulaFor(double oldAmount, double newAmount)
+        internal static string FormulaFor(double oldAmount, double newAmount)
         {
             if (0.0 != oldAmount)
                 return "*" + Math.Round(newAmount / oldAmount, 4).ToString();

@@ -5,7 +5,6 @@ using System.Data.SqlClient;
 using System.Windows.Forms;
 using C1.Win.C1Command;
 using C1.Win.C1FlexGrid;
-using CustomFormula;
 using ZalbeRex.Dialog.DlgInsertDetail;
 using ZalbeRex.Function;
 using ZalbeRex.Static;
@@ -239,41 +238,18 @@ namespace ZalbeRex.PrjAssort
                 if (e.Col == colChange)
                 {
                     string formula = grid[e.Row, colChange] == null ? "" : grid[e.Row, colChange].ToString().Trim();
-                    grid[e.Row, colNew, true] = Math.Round(CalcluteNormalExpress.Calclute(ApplyFormula(oldAmount, formula)), 4);
+                    grid[e.Row, colNew, true] = PrjRationDetail.NewAmountOf(oldAmount, formula);
                 }
                 if (e.Col == colNew)
                 {
                     double newAmount = double.Parse(grid[e.Row, colNew].ToString());
-                    grid[e.Row, colChange, true] = FormulaFor(oldAmount, newAmount);
+                    grid[e.Row, colChange, true] = PrjRationDetail.FormulaFor(oldAmount, newAmount);
                 }
             }
             catch (Exception ex)
             {
                 ExceptionFinction.HandleOtherExption(ex, this);
             }
-        }
-
-        /// <summary>
-        /// "3" 与 "*1.5" → "3*1.5"；"3" 与 "2" → "3*2"；空公式为 "3*1"
-        /// </summary>
-        public static string ApplyFormula(double oldAmount, string formula)
-        {
-            string f = formula == null ? "" : formula.Trim();
-            if (f.Length == 0)
-                f = "1";
-            if (f.StartsWith("/") || f.StartsWith("*") || f.StartsWith("+") || f.StartsWith("-"))
-                return oldAmount.ToString() + f;
-            return oldAmount.ToString() + "*" + f;
-        }
-
-        /// <summary>
-        /// 由计算数量反推调整公式：定额数量3、计算数量1 → "*0.3333"；定额数量0、计算数量5 → "+5"
-        /// </summary>
-        public static string FormulaFor(double oldAmount, double newAmount)
-        {
-            if (0.0 != oldAmount)
-                return "*" + Math.Round(newAmount / oldAmount, 4).ToString();
-            return "+" + newAmount.ToString();
         }
 
         /// <summary>
@@ -465,7 +441,7 @@ namespace ZalbeRex.PrjAssort
                 string formula = (string)formulas[code];
                 double oldAmount = TreeFunction.ToDouble(detail[PrjAssortDetailCols.OldAmount]);
                 detail[PrjAssortDetailCols.ChangeFormula] = formula;
-                detail[PrjAssortDetailCols.NewAmount] = Math.Round(CalcluteNormalExpress.Calclute(ApplyFormula(oldAmount, formula)), 4);
+                detail[PrjAssortDetailCols.NewAmount] = PrjRationDetail.NewAmountOf(oldAmount, formula);
                 TheModule.ExecuteNonQuery(CommandType.StoredProcedure, "GS_AssortDetail_Update",
                     ParameterDefine.get_UPDATE_AssortDetail(detail));
             }
