@@ -629,6 +629,28 @@ namespace ZalbeRex
                 xs.Enabled = TheGrid.ParentGrid != null && TheGrid.ParentGrid.IsSelectionValid();
         }
 
+        /// <summary>
+        /// 查看：跳转到人材机所在的基础单价页面，机械到机械单价，其余同机械组成
+        /// </summary>
+        public override void OnAfterGotoDetailClicked()
+        {
+            base.OnAfterGotoDetailClicked();
+            if (!TheGrid.IsSelectionValid())
+                return;
+            string code = TheGrid[TheGrid.Row, TheGrid.ColFixed + PrjRationFetailCols.GljCode].ToString().Trim();
+            TheItemForm.tabControl.SelectedIndex = 1;
+            if (CommonCSharp.Function.ToInt(TheGrid[TheGrid.Row, TheGrid.ColFixed + PrjRationFetailCols.GljSort], -1, false) != GljType.Machine)
+            {
+                TheModule.m_PrjMachineDetail.GotoDetail(FeeKindDefine.TwoFee, code);
+                return;
+            }
+            TheItemForm.ctrlBasePrice.CrownBasePrice.SelectedIndex = 4;
+            BaseGrid grid = TheModule.m_PrjMachineSort.TheGrid;
+            grid.Row = grid.Rows.Fixed;
+            grid = TheModule.m_PrjMachineMain.TheGrid;
+            grid.Row = grid.FindRow(code, grid.Rows.Fixed, grid.ColFixed + PrjMachine.PrjMachineMainCols.ColGLjCode, true, true, false);
+        }
+
         #endregion
 
         #region 计算数量与调整公式

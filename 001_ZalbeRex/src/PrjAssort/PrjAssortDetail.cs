@@ -220,6 +220,18 @@ namespace ZalbeRex.PrjAssort
         {
             ComputeAssortSum(grid);
         }
+
+        /// <summary>
+        /// 跳转到材料所在的页面，同机械组成
+        /// </summary>
+        public override void OnAfterGotoDetailClicked()
+        {
+            base.OnAfterGotoDetailClicked();
+            if (!TheGrid.IsSelectionValid())
+                return;
+            TheModule.m_PrjMachineDetail.GotoDetail(FeeKindDefine.TwoFee,
+                TheGrid[TheGrid.Row, TheGrid.ColFixed + PrjAssortDetailCols.DetailCode].ToString().Trim());
+        }
         #endregion
 
         #region 计算

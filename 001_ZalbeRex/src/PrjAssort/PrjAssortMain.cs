@@ -261,6 +261,16 @@ namespace ZalbeRex.PrjAssort
         {
             return 9;
         }
+
+        public override void OnAfterGotoDetailClicked()
+        {
+            base.OnAfterGotoDetailClicked();
+            Object gljcode = TheGrid[TheGrid.Row, TheGrid.ColFixed + PrjAssortMainCols.GljCode];
+            string name = TheGrid[TheGrid.Row, TheGrid.ColFixed + PrjAssortMainCols.Name].ToString();
+            ZalbeRex.Dialog.dlgGljMate frm = new ZalbeRex.Dialog.dlgGljMate(TheModule.m_PrjStepFundation.GetListInGlj(gljcode),
+                TheModule.m_prjPriceFoundation.GetSelPrice(gljcode), TheModule, name);
+            frm.Show();
+        }
         #endregion
 
         #region 从定额导入

@@ -795,7 +795,14 @@ namespace ZalbeRex.PrjMachine
                 return;
             int _type = int.Parse(TheGrid[TheGrid.Row, TheGrid.ColFixed + PrjMachineDetailCols.ColType].ToString());
             string _detCode = TheGrid[TheGrid.Row, TheGrid.ColFixed + PrjMachineDetailCols.ColDetailCode].ToString().Trim();
+            GotoDetail(_type, _detCode);
+        }
 
+        /// <summary>
+        /// 跳转到人材机所在的页面(配合比与单价的人材机明细也经此跳转)
+        /// </summary>
+        internal void GotoDetail(int _type, string _detCode)
+        {
             BaseGrid grid = null;
             // Two-class codes starting with "A" open the manual price page. Which grid is searched
             // depends on the form's _type, which is 1, 2 or 4.
