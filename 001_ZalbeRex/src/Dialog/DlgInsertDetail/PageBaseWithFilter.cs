@@ -1,4 +1,3 @@
-using System;
 using System.Windows.Forms;
 
 namespace ZalbeRex.Dialog.DlgInsertDetail
@@ -9,23 +8,23 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
 	/// (each page filters its own list), and refreshes every page it shows through
 	/// UpdateData(true), which loads the page's grids again.
 	/// </summary>
-	public class PageBaseWithFilter : global::UI.PageBaseWithFilter
+	public class PageBaseWithFilter : UserControl
 	{
-		public PageBaseWithFilter()
+		/// <summary>
+		/// keyWord is the text searched for, ShowBig0 keeps only rows with a price above 0,
+		/// SoSoFind matches the keyword anywhere instead of the whole value. The base page has no list.
+		/// </summary>
+		public virtual void FilterGrid(string keyWord, bool ShowBig0, bool SoSoFind)
 		{
-		}
-
-		protected override void Dispose(bool disposing)
-		{
-			base.Dispose(disposing);
 		}
 
 		/// <summary>
-		/// Loads every grid of the page again with the parameters it was last loaded with.
+		/// read true loads every grid of the page again with the parameters it was last loaded with.
 		/// </summary>
-		protected override void DataFromSource2UI()
+		public void UpdateData(bool read)
 		{
-			UpdateGrids(this.Controls);
+			if (read)
+				UpdateGrids(this.Controls);
 		}
 
 		private static void UpdateGrids(Control.ControlCollection controls)

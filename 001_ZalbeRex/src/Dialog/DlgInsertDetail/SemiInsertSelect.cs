@@ -13,7 +13,7 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
 	/// <summary>
 	/// SemiInsertSelect 的摘要说明。
 	/// </summary>
-	public class SemiInsertSelect : UI.PageBaseWithFilter
+	public class SemiInsertSelect : PageBaseWithFilter
 	{/// <summary> 
 		/// 必需的设计器变量。
 		/// </summary>

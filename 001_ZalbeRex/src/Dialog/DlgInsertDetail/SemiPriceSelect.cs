@@ -11,7 +11,7 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
 	/// <summary>
 	/// SemiPriceSelect 的摘要说明。
 	/// </summary>
-	public class SemiPriceSelect : UI.PageBaseWithFilter
+	public class SemiPriceSelect : PageBaseWithFilter
 	{
 		/// <summary>
 		/// Public so the owning dialog can bind and read this grid directly.

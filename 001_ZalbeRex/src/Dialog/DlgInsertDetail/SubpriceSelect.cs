@@ -11,7 +11,7 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
 	/// <summary>
 	/// SubpriceSelect 的摘要说明。
 	/// </summary>
-	public class SubpriceSelect : UI.PageBaseWithFilter
+	public class SubpriceSelect : PageBaseWithFilter
 	{
 		public BaseGrid m_GridSubprice;
 		/// <summary>
