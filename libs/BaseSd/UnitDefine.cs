@@ -8,22 +8,12 @@ namespace BaseSd.Grid
 	/// </summary>
 	public static class UnitDefine
 	{
-		private static readonly UnitLists unitType = new UnitLists();
-
-		public static UnitLists UnitType
+		public static class UnitType
 		{
-			get { return unitType; }
-		}
-	}
-
-	public class UnitLists
-	{
-		/// <summary>
-		/// Units of a mix ratio (配合比): per cubic metre of concrete or mortar, or per tonne.
-		/// </summary>
-		public string Unit_Ratio
-		{
-			get { return "|m³|t"; }
+			/// <summary>
+			/// Units of a mix ratio (配合比): per cubic metre of concrete or mortar, or per tonne.
+			/// </summary>
+			public const string Unit_Ratio = "|m³|t";
 		}
 	}
 }

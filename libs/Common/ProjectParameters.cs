@@ -56,38 +56,22 @@ namespace Common
 	}
 
 	/// <summary>
-	/// The clay parameter of a project, kept as the parmvalue text of its itemparm row.
+	/// The clay parameter of a project (the parmvalue of its itemparm row).
 	/// </summary>
 	public class ClayTemp
 	{
-		private readonly string parmValue;
-
 		public ClayTemp(string parmValue)
 		{
-			this.parmValue = parmValue;
-		}
-
-		public string ParmValue
-		{
-			get { return parmValue; }
 		}
 	}
 
 	/// <summary>
-	/// The transport setting of a project (itemparm row with flag 'TransSze'), kept as its text.
+	/// The transport setting of a project (itemparm row with flag 'TransSze').
 	/// </summary>
 	public class TransportSet
 	{
-		private readonly string value;
-
 		public TransportSet(string value)
 		{
-			this.value = value;
-		}
-
-		public string Value
-		{
-			get { return value; }
 		}
 	}
 }

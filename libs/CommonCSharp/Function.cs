@@ -12,8 +12,8 @@ namespace CommonCSharp
     /// a number in it; the To* methods give the default for a value that holds no number.
     /// The trailing bool of the To* methods says whether such a value is an error
     /// (FormatException) instead of giving the default; the callers pass false.
-    /// The arithmetic methods (Add, Sub, Multi, Div) treat an empty value as 0 and work in
-    /// decimal, so sums and products of money amounts carry no binary rounding noise.
+    /// The arithmetic methods (Add, Multi, Div; Sub is FunctionExtension's) treat an empty value
+    /// as 0 and work in decimal, so sums and products of money amounts carry no binary rounding noise.
     /// FunctionExtension gives the same conversions and arithmetic as extension methods.
     /// </summary>
     public static class Function
