@@ -254,7 +254,7 @@ namespace ZalbeRex
 
         private static double ToDouble(object value)
         {
-            return TreeFunction.ToDouble(value);
+            return CommonCSharp.Function.ToDouble(value);
         }
 
         /// <summary>

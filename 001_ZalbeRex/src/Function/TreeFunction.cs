@@ -139,7 +139,7 @@ namespace ZalbeRex.Function
             if (_rows == null)
                 return sum;
             foreach (Node node in _rows)
-                sum += ToDouble(node.Row[col]);
+                sum += CommonCSharp.Function.ToDouble(node.Row[col]);
             return sum;
         }
 
@@ -152,7 +152,7 @@ namespace ZalbeRex.Function
             if (_rows == null)
                 return sum;
             foreach (Node node in _rows)
-                sum += ToDouble(node.Row[col]) * ToDouble(node.Row[colPercent]) / 100;
+                sum += CommonCSharp.Function.ToDouble(node.Row[col]) * CommonCSharp.Function.ToDouble(node.Row[colPercent]) / 100;
             return sum;
         }
 
@@ -586,32 +586,6 @@ namespace ZalbeRex.Function
         #region 数值
 
         /// <summary>
-        /// 单元格值转为数值，空或无法识别时为0
-        /// </summary>
-        public static double ToDouble(object value)
-        {
-            if (value == null || value is DBNull)
-                return 0;
-            if (value is double)
-                return (double)value;
-            if (value is IConvertible && !(value is string))
-            {
-                try
-                {
-                    return Convert.ToDouble(value, CultureInfo.InvariantCulture);
-                }
-                catch (Exception)
-                {
-                    return 0;
-                }
-            }
-            double d;
-            if (double.TryParse(value.ToString().Trim(), NumberStyles.Any, CultureInfo.CurrentCulture, out d))
-                return d;
-            return 0;
-        }
-
-        /// <summary>
         /// 值有变化时才通过表格的保存入口写回
         /// </summary>
         private static void SetCellValue(ZalbeRex.BaseGrid grid, int row, int col, double value)
@@ -619,7 +593,7 @@ namespace ZalbeRex.Function
             if (row < grid.Rows.Fixed || row >= grid.Rows.Count || col < 0 || col >= grid.Cols.Count)
                 return;
             object old = grid.Rows[row][col];
-            if (old != null && !(old is DBNull) && Math.Abs(ToDouble(old) - value) < 1e-9)
+            if (old != null && !(old is DBNull) && Math.Abs(CommonCSharp.Function.ToDouble(old) - value) < 1e-9)
                 return;
             grid[row, col, true] = value;
         }

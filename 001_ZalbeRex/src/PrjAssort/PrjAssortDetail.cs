@@ -289,9 +289,9 @@ namespace ZalbeRex.PrjAssort
                 double price = 0, limitPrice = 0;
                 for (int i = grid.Rows.Fixed; i < grid.Rows.Count; i++)
                 {
-                    double amount = TreeFunction.ToDouble(grid[i, grid.ColFixed + PrjAssortDetailCols.NewAmount]);
-                    price += amount * TreeFunction.ToDouble(grid[i, grid.ColFixed + PrjAssortDetailCols.Price]);
-                    limitPrice += amount * TreeFunction.ToDouble(grid[i, grid.ColFixed + PrjAssortDetailCols.LimitPrice]);
+                    double amount = CommonCSharp.Function.ToDouble(grid[i, grid.ColFixed + PrjAssortDetailCols.NewAmount]);
+                    price += amount * CommonCSharp.Function.ToDouble(grid[i, grid.ColFixed + PrjAssortDetailCols.Price]);
+                    limitPrice += amount * CommonCSharp.Function.ToDouble(grid[i, grid.ColFixed + PrjAssortDetailCols.LimitPrice]);
                 }
                 int row = parent.Row;
                 parent[row, parent.ColFixed + PrjAssortMainCols.Price, true] = Math.Round(price, 4);
@@ -463,7 +463,7 @@ namespace ZalbeRex.PrjAssort
                 if (!formulas.ContainsKey(code))
                     continue;
                 string formula = (string)formulas[code];
-                double oldAmount = TreeFunction.ToDouble(detail[PrjAssortDetailCols.OldAmount]);
+                double oldAmount = CommonCSharp.Function.ToDouble(detail[PrjAssortDetailCols.OldAmount]);
                 detail[PrjAssortDetailCols.ChangeFormula] = formula;
                 detail[PrjAssortDetailCols.NewAmount] = Math.Round(CalcluteNormalExpress.Calclute(ApplyFormula(oldAmount, formula)), 4);
                 TheModule.ExecuteNonQuery(CommandType.StoredProcedure, "GS_AssortDetail_Update",

@@ -345,8 +345,8 @@ namespace ZalbeRex.PrjMoneyYyear
                 return;
             try
             {
-                decimal total = Convert.ToDecimal(TreeFunction.ToDouble(grid[e.Row, base_Col + PrjMoneyYyearCols.coltotalMoney]));
-                decimal percent = Convert.ToDecimal(TreeFunction.ToDouble(grid[e.Row, e.Col]));
+                decimal total = Convert.ToDecimal(CommonCSharp.Function.ToDouble(grid[e.Row, base_Col + PrjMoneyYyearCols.coltotalMoney]));
+                decimal percent = Convert.ToDecimal(CommonCSharp.Function.ToDouble(grid[e.Row, e.Col]));
                 grid[e.Row, e.Col + 1, true] = YearAmount(total, percent);
                 Node top = TreeFunction.GetTopMostParent(grid.Rows[e.Row].Node);
                 ArrayList affected = new ArrayList();
@@ -409,7 +409,7 @@ namespace ZalbeRex.PrjMoneyYyear
                 int Base_Col = grid.ColFixed;
                 // Zero values in the total and year columns are drawn blank.
                 if (e.Col >= Base_Col + PrjMoneyYyearCols.coltotalMoney && e.Col <= Base_Col + PrjMoneyYyearCols.colYP25
-                    && Math.Abs(TreeFunction.ToDouble(grid[e.Row, e.Col])) < 0.00001)
+                    && Math.Abs(CommonCSharp.Function.ToDouble(grid[e.Row, e.Col])) < 0.00001)
                     e.Text = "";
             }
             catch (Exception)
