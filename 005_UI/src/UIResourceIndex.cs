@@ -108,8 +108,8 @@ namespace UI
         public static int PageSum = 84;
         public static int PageReport = 85;
         /// <summary>
-        /// Highest index is 86, so ImgName must hold at least 87 names; a shorter list makes this
-        /// index point past the end of the image list.
+        /// Highest index is 87 (综合流量), so ImgName must hold at least 88 names; a shorter list makes
+        /// the last indexes point past the end of the image list.
         /// </summary>
         public static int help00 = 86;
         public static int 综合流量 = 87;
