@@ -45,7 +45,7 @@ namespace ZalbeRex.Dialog.ChangeMachine
 		/// 按海拔高程查调整系数。Elevations up to 2000 m give 1 and 1; above 5000 m, where the table
 		/// ends, the last band is used.
 		/// </summary>
-		public static void GetHeightNum(double height, out decimal manual, out decimal machine)
+		private static void GetHeightNum(double height, out decimal manual, out decimal machine)
 		{
 			manual = 1m;
 			machine = 1m;

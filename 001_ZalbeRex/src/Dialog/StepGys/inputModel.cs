@@ -187,7 +187,7 @@ namespace ZalbeRex.Dialog.StepGys
 		/// The rows of the template the selected row belongs to: every row whose tree code starts
 		/// with the selected row's first four characters, in tree-code order.
 		/// </summary>
-		public static DataTable SelectModel(DataTable source, string selectedTreeCode)
+		protected static DataTable SelectModel(DataTable source, string selectedTreeCode)
 		{
 			DataTable result = source.Clone();
 			if (selectedTreeCode == null || selectedTreeCode.Length < 4)

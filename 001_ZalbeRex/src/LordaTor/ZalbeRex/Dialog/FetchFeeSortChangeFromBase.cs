@@ -135,7 +135,7 @@ namespace LordaTor.ZalbeRex.Dialog
 		/// <summary>
 		/// The ticked categories as "id,id,…", or "-1" when none is ticked.
 		/// </summary>
-		public static string SelectedIDs(DataTable dt)
+		private static string SelectedIDs(DataTable dt)
 		{
 			string ids = "";
 			foreach (DataRow row in dt.Rows)
