@@ -29,8 +29,12 @@ namespace WaterCost.Gys
 						Application.Exit();
 				};
 				DlgLogin login = new DlgLogin((LoginConfig)ConfigManager.Read("LoginConfig"), true, false);
+				// Application.Exit from the login (also after LoginSuccess, when its checks end the
+				// program) closes only the login here, before Application.Run: then the start ends.
+				bool exitAsked = false;
+				login.FormClosing += delegate(object sender, FormClosingEventArgs e) { exitAsked |= e.CloseReason == CloseReason.ApplicationExitCall; };
 				login.ShowDialog();
-				if (login.LoginSuccess)
+				if (login.LoginSuccess && !exitAsked)
 					Application.Run(new MainForm());
 			}
 		}

@@ -98,6 +98,75 @@ namespace WaterCost.Tests
             Assert.DoesNotContain(seen, s => s.StartsWith("exception:"));
         }
 
+        // Runs a start's own Main on an STA thread. A timer made on that thread acts once in the
+        // login window, then writes down each other form that opens and closes it, dialogs first,
+        // so that Main returns.
+        private static List<string> RunStart(Type shell, Action<DlgLogin> inLogin)
+        {
+            var seen = new List<string>();
+            Exception failure = null;
+            var thread = new Thread(() =>
+            {
+                // Mono keeps Main's continue/quit handler on a static event: it is taken off again.
+                FieldInfo handlers = typeof(Application).GetField("ThreadException", BindingFlags.NonPublic | BindingFlags.Static);
+                object before = handlers == null ? null : handlers.GetValue(null);
+                bool acted = false;
+                var answer = new System.Windows.Forms.Timer { Interval = 100 };
+                answer.Tick += delegate
+                {
+                    List<Form> open = Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToList();
+                    DlgLogin login = open.OfType<DlgLogin>().FirstOrDefault();
+                    if (login != null)
+                    {
+                        if (!acted) { acted = true; inLogin(login); }
+                        return;
+                    }
+                    bool dialog = open.Any(f => f.Modal);
+                    foreach (Form form in open)
+                    {
+                        if (!seen.Contains(form.GetType().Name)) seen.Add(form.GetType().Name);
+                        if (form.Modal) form.DialogResult = DialogResult.Cancel;
+                        else if (!dialog) form.Close();
+                    }
+                };
+                answer.Start();
+                try { shell.Assembly.EntryPoint.Invoke(null, null); }
+                catch (Exception ex) { failure = ex; }
+                finally
+                {
+                    answer.Dispose();
+                    if (handlers != null) handlers.SetValue(null, before);
+                }
+            });
+            thread.SetApartmentState(ApartmentState.STA);
+            thread.Start();
+            Assert.True(thread.Join(60000), "the start did not end in time");
+            if (failure != null) throw new Exception("failed on the UI thread", failure);
+            return seen;
+        }
+
+        // The login's licence check counts the login as made, then asks the application to exit:
+        // neither start opens its shell.
+        [Fact]
+        public void StartsEndWhenTheLoginAsksToExit()
+        {
+            Action<DlgLogin> exit = login => { login.LoginSuccess = true; Application.Exit(); };
+            Assert.Empty(RunStart(typeof(WaterCost.Gys.MainForm), exit));
+            Assert.Empty(RunStart(typeof(WaterCost.Foundation.MainForm), exit));
+        }
+
+        // A login that closes as made opens the shell; the main program's asks for a project.
+        [Fact]
+        public void StartsOpenTheShellAfterTheLogin()
+        {
+            Action<DlgLogin> close = login => { login.LoginSuccess = true; login.Close(); };
+            List<string> seen = RunStart(typeof(WaterCost.Gys.MainForm), close);
+            List<string> seenF = RunStart(typeof(WaterCost.Foundation.MainForm), close);
+
+            Assert.Equal(new[] { "MainForm", "DlgOpenPrj" }, seen.Take(2));
+            Assert.Equal("MainForm", seenF.First());
+        }
+
         // Issue 11: each command of the main shell opens its screen; the screens that read SQL
         // Server (here without a login, so without a connection) fail in their own load; the
         // ration tool's 关于 opens AboutDlgF.
