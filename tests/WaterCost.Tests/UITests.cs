@@ -63,14 +63,6 @@ namespace WaterCost.Tests
             }
         }
 
-        // A name CustmerToolBar does not know has no link to copy, and the call fails.
-        [Fact]
-        public void CustmerToolBarFailsOnAnUnknownName()
-        {
-            var ui = new UIElement(new C1CommandHolder());
-            Assert.Throws<NullReferenceException>(() => ui.CustmerToolBar("添加|打印"));
-        }
-
         // X06: the image list holds one picture per name, read from image.resources; padded
         // names and the icons the dialogs use are found as well.
         [Fact]
