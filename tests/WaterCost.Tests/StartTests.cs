@@ -11,7 +11,7 @@ using ZalbeRex.Struct;
 
 namespace WaterCost.Tests
 {
-    // The two programs' starts (issue 3) and the main shell's commands (issue 11).
+    // The two programs' starts, the login and the main shell's commands.
     [Collection("WinForms")]
     public class StartTests
     {
@@ -69,15 +69,15 @@ namespace WaterCost.Tests
             return seen;
         }
 
-        // Issue 3: DlgLogin as Program builds it; 登录 against this machine's server, which is not
-        // there, shows the code's own warning, the window stays and no login is made; 退出 ends it.
-        // Initial's connection string waits its own Connect Timeout (100 s) before it fails.
+        // DlgLogin as Program builds it, with a saved server setting that fails at once (SqlClient
+        // refuses a named-pipe server here); 登录 shows the code's own warning, the window stays
+        // and no login is made; 退出 ends it.
         [Fact]
         public void LoginAgainstAnAbsentServerWarnsAndStays()
         {
             bool stayed = false;
             DlgLogin login = null;
-            List<string> seen = Run(() => login = new DlgLogin((LoginConfig)ConfigManager.Read("LoginConfig"), true, false), form =>
+            List<string> seen = Run(() => login = new DlgLogin(new LoginConfig { m_SqlServName = "np:dbhost" }, true, false), form =>
             {
                 // Pressed from the dialog's own message loop, as a user would.
                 form.Shown += delegate
@@ -90,7 +90,7 @@ namespace WaterCost.Tests
                     });
                 };
                 form.ShowDialog();
-            }, 240);
+            }, 30);
 
             Assert.True(stayed);
             Assert.False(login.LoginSuccess);
@@ -167,7 +167,7 @@ namespace WaterCost.Tests
             Assert.Equal("MainForm", seenF.First());
         }
 
-        // Issue 11: each command of the main shell opens its screen; the screens that read SQL
+        // Each command of the main shell opens its screen; the screens that read SQL
         // Server (here without a login, so without a connection) fail in their own load; the
         // ration tool's 关于 opens AboutDlgF.
         [Fact]
