@@ -98,6 +98,57 @@ namespace WaterCost.Tests
             Assert.DoesNotContain(seen, s => s.StartsWith("exception:"));
         }
 
+        // 版本切换 puts the program's own named instance on the server name and takes it off again.
+        [Fact]
+        public void VersionSwitchAddsAndRemovesTheInstance()
+        {
+            var names = new List<string>();
+            Run(() => new DlgLogin(new LoginConfig { m_SqlServName = "dbhost", m_SoftS = false }, true, false), form =>
+            {
+                form.Shown += delegate
+                {
+                    form.BeginInvoke((MethodInvoker)delegate
+                    {
+                        var version = (CheckBox)form.Controls.Find("ckb2005", true)[0];
+                        Control server = form.Controls.Find("ComboBox_SqlServer", true)[0];
+                        names.Add(server.Text + ":" + version.Checked);
+                        version.Checked = true;
+                        names.Add(server.Text);
+                        version.Checked = false;
+                        names.Add(server.Text);
+                        form.Close();
+                    });
+                };
+                form.ShowDialog();
+            }, 30);
+
+            Assert.Equal("dbhost:False", names[0]);
+            Assert.Matches(@"^dbhost\\\w+$", names[1]);
+            Assert.Equal("dbhost", names[2]);
+        }
+
+        // 设置网络锁服务器IP地址, open once 网络版 is chosen, says so when the tool that sets the
+        // network key's server is not beside the program.
+        [Fact]
+        public void NetworkKeyButtonTellsTheToolIsMissing()
+        {
+            List<string> seen = Run(() => new DlgLogin(new LoginConfig(), true, false), form =>
+            {
+                form.Shown += delegate
+                {
+                    form.BeginInvoke((MethodInvoker)delegate
+                    {
+                        ((RadioButton)form.Controls.Find("RbtnNet", true)[0]).Checked = true;
+                        ((Button)form.Controls.Find("BtnTestNetRockey", true)[0]).PerformClick();
+                        form.Close();
+                    });
+                };
+                form.ShowDialog();
+            }, 30);
+
+            Assert.Contains(seen, s => s.EndsWith(":网络锁设置文件不存在!"));
+        }
+
         // Runs a start's own Main on an STA thread. A timer made on that thread acts once in the
         // login window, then writes down each other form that opens and closes it, dialogs first,
         // so that Main returns.
