@@ -1,11 +1,13 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using VbLibrary;
 using Xunit;
+using ZalbeRex;
 using ZalbeRex.Dialog;
 using ZalbeRex.Struct;
 
@@ -245,6 +247,48 @@ namespace WaterCost.Tests
             // SysUserDlg reads the users while it is built.
             Assert.Equal(new[] { "系统用户管理(&U):True" }, failed);
             Assert.Equal(new[] { "AboutDlgF:关于 定额管理平台:" }, seenF);
+        }
+
+        // 存档管理 lists the archive catalogue, ItemListConfig.xml in the archive folder, and an
+        // edit in its grid is written to the catalogue at once.
+        [Fact]
+        public void ArchiveCatalogueSavesAnEditAtOnce()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "archive-" + Guid.NewGuid().ToString("N"));
+            string file = dir + "\\ItemListConfig.xml";
+            // The dialog keeps its folder in the settings beside the program, here the test host's.
+            string settings = Path.Combine(Application.StartupPath, "ApplicationConfig.xml");
+            byte[] before = File.Exists(settings) ? File.ReadAllBytes(settings) : null;
+            Directory.CreateDirectory(dir);
+            try
+            {
+                ConfigManager.Write("ItemBackUpDir", dir);
+                ConfigManager.Write(file, "DataBaseNameList", new[] { "GS_Sample" }, false);
+                ConfigManager.Write(file, "GS_Sample", new ItemManagerSet { RiverRegion = "东江", ItemDatabaseName = "GS_Sample" }, false);
+                object shown = null;
+                Run(() => new ItemManagerSave(), form =>
+                {
+                    form.Shown += delegate
+                    {
+                        BaseGrid grid = ((ItemManagerSave)form).m_GridItemSave;
+                        shown = grid[1, GridItemSaveCols.RiverRegion + 1];
+                        grid.StartEditing(1, GridItemSaveCols.RiverRegion + 1);
+                        grid.Controls.OfType<TextBox>().First(t => t.Visible).Text = "西江";
+                        grid.FinishEditing();
+                        form.Close();
+                    };
+                    form.ShowDialog();
+                }, 30);
+
+                Assert.Equal("东江", shown);
+                Assert.Equal("西江", ((ItemManagerSet)ConfigManager.Read(file, "GS_Sample")).RiverRegion);
+            }
+            finally
+            {
+                if (before == null) File.Delete(settings);
+                else File.WriteAllBytes(settings, before);
+                Directory.Delete(dir, true);
+            }
         }
     }
 }
