@@ -1,7 +1,13 @@
 using System;
+using System.Collections.Generic;
+using System.Collections.Specialized;
+using System.Linq;
 using System.Text.RegularExpressions;
+using System.Windows.Forms;
 using CustomFormula;
+using VbLibrary;
 using Xunit;
+using ZalbeRex.Dialog.DlgFormula;
 
 namespace WaterCost.Tests
 {
@@ -43,15 +49,33 @@ namespace WaterCost.Tests
             Assert.Equal(4, codes.Count);
         }
 
-        // DlgFormula treats a null name list as an invalid formula.
+        // Z50: 确定 in the formula editor takes a formula only when it parses and names nothing but
+        // the items it was given; otherwise it shows FOMULA_VALID_ERROR and stays open.
         [Fact]
-        public void FormulaParser_RefusesMalformedFormula()
+        public void FormulaEditorChecksTheFormula()
         {
-            FormulaParser parser = new FormulaParser();
-            Assert.Null(parser.SetFormula("直接费+*费率"));
-            Assert.Null(parser.SetFormula("(直接费+间接费"));
-            Assert.Equal(new[] { "直接费", "{人工费}" }, parser.SetFormula("(直接费 + {人工费}) * 2 - 直接费"));
-            Assert.Equal(50.0, parser.GetResult(new double[] { 10, 20 }), 10);
+            DialogResult result = DialogResult.None;
+            DlgFormula editor = null;
+            List<string> seen = StartTests.Run(() => editor = new DlgFormula(), form =>
+            {
+                form.Shown += delegate
+                {
+                    form.BeginInvoke((MethodInvoker)delegate
+                    {
+                        Control text = form.Controls.Find("txtFormula", true)[0];
+                        foreach (string formula in new[] { "直接费+*费率", "(直接费+{人工费}", "直接费+利润", "(直接费 + {人工费}) * 2 - 直接费" })
+                        {
+                            text.Text = formula;
+                            ((Button)form.Controls.Find("btnok", true)[0]).PerformClick();
+                        }
+                    });
+                };
+                result = editor.ShowDialog(new StringCollection { "直接费", "{人工费}" }, "", false, false);
+            }, 30);
+
+            Assert.Equal(DialogResult.OK, result);
+            Assert.Equal("(直接费 + {人工费}) * 2 - 直接费", editor.m_Formula);
+            Assert.Equal(3, seen.Count(s => s.EndsWith(":" + Resource.Items["FOMULA_VALID_ERROR"])));
         }
 
         // InSpectiFeeCal/PrjFetchFeedetailCal mark the items of a fee table whose formulas refer back to themselves.

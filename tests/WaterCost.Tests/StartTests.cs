@@ -33,7 +33,7 @@ namespace WaterCost.Tests
         // Runs body on an STA thread while a timer writes down each modal form other than main
         // that opens, and closes it. Exceptions that Windows Forms hands to ThreadException are
         // written down as well.
-        private static List<string> Run(Func<Form> main, Action<Form> body, int seconds)
+        internal static List<string> Run(Func<Form> main, Action<Form> body, int seconds)
         {
             var seen = new List<string>();
             Exception failure = null;
