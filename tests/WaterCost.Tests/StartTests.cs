@@ -1,17 +1,19 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using VbLibrary;
 using Xunit;
+using ZalbeRex;
 using ZalbeRex.Dialog;
 using ZalbeRex.Struct;
 
 namespace WaterCost.Tests
 {
-    // The two programs' starts (issue 3) and the main shell's commands (issue 11).
+    // The two programs' starts, the login and the main shell's commands.
     [Collection("WinForms")]
     public class StartTests
     {
@@ -31,7 +33,7 @@ namespace WaterCost.Tests
         // Runs body on an STA thread while a timer writes down each modal form other than main
         // that opens, and closes it. Exceptions that Windows Forms hands to ThreadException are
         // written down as well.
-        private static List<string> Run(Func<Form> main, Action<Form> body, int seconds)
+        internal static List<string> Run(Func<Form> main, Action<Form> body, int seconds)
         {
             var seen = new List<string>();
             Exception failure = null;
@@ -69,15 +71,15 @@ namespace WaterCost.Tests
             return seen;
         }
 
-        // Issue 3: DlgLogin as Program builds it; 登录 against this machine's server, which is not
-        // there, shows the code's own warning, the window stays and no login is made; 退出 ends it.
-        // Initial's connection string waits its own Connect Timeout (100 s) before it fails.
+        // DlgLogin as Program builds it, with a saved server setting that fails at once (SqlClient
+        // refuses a named-pipe server here); 登录 shows the code's own warning, the window stays
+        // and no login is made; 退出 ends it.
         [Fact]
         public void LoginAgainstAnAbsentServerWarnsAndStays()
         {
             bool stayed = false;
             DlgLogin login = null;
-            List<string> seen = Run(() => login = new DlgLogin((LoginConfig)ConfigManager.Read("LoginConfig"), true, false), form =>
+            List<string> seen = Run(() => login = new DlgLogin(new LoginConfig { m_SqlServName = "np:dbhost" }, true, false), form =>
             {
                 // Pressed from the dialog's own message loop, as a user would.
                 form.Shown += delegate
@@ -90,7 +92,7 @@ namespace WaterCost.Tests
                     });
                 };
                 form.ShowDialog();
-            }, 240);
+            }, 30);
 
             Assert.True(stayed);
             Assert.False(login.LoginSuccess);
@@ -98,7 +100,127 @@ namespace WaterCost.Tests
             Assert.DoesNotContain(seen, s => s.StartsWith("exception:"));
         }
 
-        // Issue 11: each command of the main shell opens its screen; the screens that read SQL
+        // 版本切换 puts the program's own named instance on the server name and takes it off again.
+        [Fact]
+        public void VersionSwitchAddsAndRemovesTheInstance()
+        {
+            var names = new List<string>();
+            Run(() => new DlgLogin(new LoginConfig { m_SqlServName = "dbhost", m_SoftS = false }, true, false), form =>
+            {
+                form.Shown += delegate
+                {
+                    form.BeginInvoke((MethodInvoker)delegate
+                    {
+                        var version = (CheckBox)form.Controls.Find("ckb2005", true)[0];
+                        Control server = form.Controls.Find("ComboBox_SqlServer", true)[0];
+                        names.Add(server.Text + ":" + version.Checked);
+                        version.Checked = true;
+                        names.Add(server.Text);
+                        version.Checked = false;
+                        names.Add(server.Text);
+                        form.Close();
+                    });
+                };
+                form.ShowDialog();
+            }, 30);
+
+            Assert.Equal("dbhost:False", names[0]);
+            Assert.Matches(@"^dbhost\\\w+$", names[1]);
+            Assert.Equal("dbhost", names[2]);
+        }
+
+        // 设置网络锁服务器IP地址, open once 网络版 is chosen, says so when the tool that sets the
+        // network key's server is not beside the program.
+        [Fact]
+        public void NetworkKeyButtonTellsTheToolIsMissing()
+        {
+            List<string> seen = Run(() => new DlgLogin(new LoginConfig(), true, false), form =>
+            {
+                form.Shown += delegate
+                {
+                    form.BeginInvoke((MethodInvoker)delegate
+                    {
+                        ((RadioButton)form.Controls.Find("RbtnNet", true)[0]).Checked = true;
+                        ((Button)form.Controls.Find("BtnTestNetRockey", true)[0]).PerformClick();
+                        form.Close();
+                    });
+                };
+                form.ShowDialog();
+            }, 30);
+
+            Assert.Contains(seen, s => s.EndsWith(":网络锁设置文件不存在!"));
+        }
+
+        // Runs a start's own Main on an STA thread. A timer made on that thread acts once in the
+        // login window, then writes down each other form that opens and closes it, dialogs first,
+        // so that Main returns.
+        private static List<string> RunStart(Type shell, Action<DlgLogin> inLogin)
+        {
+            var seen = new List<string>();
+            Exception failure = null;
+            var thread = new Thread(() =>
+            {
+                // Mono keeps Main's continue/quit handler on a static event: it is taken off again.
+                FieldInfo handlers = typeof(Application).GetField("ThreadException", BindingFlags.NonPublic | BindingFlags.Static);
+                object before = handlers == null ? null : handlers.GetValue(null);
+                bool acted = false;
+                var answer = new System.Windows.Forms.Timer { Interval = 100 };
+                answer.Tick += delegate
+                {
+                    List<Form> open = Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToList();
+                    DlgLogin login = open.OfType<DlgLogin>().FirstOrDefault();
+                    if (login != null)
+                    {
+                        if (!acted) { acted = true; inLogin(login); }
+                        return;
+                    }
+                    bool dialog = open.Any(f => f.Modal);
+                    foreach (Form form in open)
+                    {
+                        if (!seen.Contains(form.GetType().Name)) seen.Add(form.GetType().Name);
+                        if (form.Modal) form.DialogResult = DialogResult.Cancel;
+                        else if (!dialog) form.Close();
+                    }
+                };
+                answer.Start();
+                try { shell.Assembly.EntryPoint.Invoke(null, null); }
+                catch (Exception ex) { failure = ex; }
+                finally
+                {
+                    answer.Dispose();
+                    if (handlers != null) handlers.SetValue(null, before);
+                }
+            });
+            thread.SetApartmentState(ApartmentState.STA);
+            thread.Start();
+            Assert.True(thread.Join(60000), "the start did not end in time");
+            if (failure != null) throw new Exception("failed on the UI thread", failure);
+            return seen;
+        }
+
+        // The login's licence check counts the login as made, then asks the application to exit:
+        // neither start opens its shell.
+        [Fact]
+        public void StartsEndWhenTheLoginAsksToExit()
+        {
+            Action<DlgLogin> exit = login => { login.LoginSuccess = true; Application.Exit(); };
+            Assert.Empty(RunStart(typeof(WaterCost.Gys.MainForm), exit));
+            Assert.Empty(RunStart(typeof(WaterCost.Foundation.MainForm), exit));
+        }
+
+        // A login that closes as made opens the shell; the main program's asks for a project.
+        [Fact]
+        public void StartsOpenTheShellAfterTheLogin()
+        {
+            Action<DlgLogin> close = login => { login.LoginSuccess = true; login.Close(); };
+            List<string> seen = RunStart(typeof(WaterCost.Gys.MainForm), close);
+            List<string> seenF = RunStart(typeof(WaterCost.Foundation.MainForm), close);
+
+            Assert.Equal(new[] { "MainForm", "DlgOpenPrj" }, seen.Take(2));
+            Assert.Equal("MainForm", seenF.First());
+        }
+
+        // Each command of the main shell opens its screen; the screens that read SQL
         // Server (here without a login, so without a connection) fail in their own load; the
         // ration tool's 关于 opens AboutDlgF.
         [Fact]
@@ -125,6 +247,48 @@ namespace WaterCost.Tests
             // SysUserDlg reads the users while it is built.
             Assert.Equal(new[] { "系统用户管理(&U):True" }, failed);
             Assert.Equal(new[] { "AboutDlgF:关于 定额管理平台:" }, seenF);
+        }
+
+        // 存档管理 lists the archive catalogue, ItemListConfig.xml in the archive folder, and an
+        // edit in its grid is written to the catalogue at once.
+        [Fact]
+        public void ArchiveCatalogueSavesAnEditAtOnce()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "archive-" + Guid.NewGuid().ToString("N"));
+            string file = dir + "\\ItemListConfig.xml";
+            // The dialog keeps its folder in the settings beside the program, here the test host's.
+            string settings = Path.Combine(Application.StartupPath, "ApplicationConfig.xml");
+            byte[] before = File.Exists(settings) ? File.ReadAllBytes(settings) : null;
+            Directory.CreateDirectory(dir);
+            try
+            {
+                ConfigManager.Write("ItemBackUpDir", dir);
+                ConfigManager.Write(file, "DataBaseNameList", new[] { "GS_Sample" }, false);
+                ConfigManager.Write(file, "GS_Sample", new ItemManagerSet { RiverRegion = "东江", ItemDatabaseName = "GS_Sample" }, false);
+                object shown = null;
+                Run(() => new ItemManagerSave(), form =>
+                {
+                    form.Shown += delegate
+                    {
+                        BaseGrid grid = ((ItemManagerSave)form).m_GridItemSave;
+                        shown = grid[1, GridItemSaveCols.RiverRegion + 1];
+                        grid.StartEditing(1, GridItemSaveCols.RiverRegion + 1);
+                        grid.Controls.OfType<TextBox>().First(t => t.Visible).Text = "西江";
+                        grid.FinishEditing();
+                        form.Close();
+                    };
+                    form.ShowDialog();
+                }, 30);
+
+                Assert.Equal("东江", shown);
+                Assert.Equal("西江", ((ItemManagerSet)ConfigManager.Read(file, "GS_Sample")).RiverRegion);
+            }
+            finally
+            {
+                if (before == null) File.Delete(settings);
+                else File.WriteAllBytes(settings, before);
+                Directory.Delete(dir, true);
+            }
         }
     }
 }
