@@ -25,16 +25,41 @@ namespace WaterCost.Tests
         [Fact]
         public void ElectricityPriceMixesGridAndGeneratorPricesByTheirShares()
         {
-            // 电网: 0.5 ÷ ((1-5%)×(1-3%)) + 0.02
-            double net = PrjDParCal.NetDFee(0.5, 5, 3, 0.02);
-            // 自发电: 1000 ÷ (2×0.8×8×(1-5%)×(1-3%)) + 0.1 + 0.05
-            double engine = PrjDParCal.EngineDFee(1000, 2, 0.8, 8, 5, 3, 0.1, 0.05);
+            // The 电价 page's parameter grid bound to its PrjDParCal, as LoadInitial does, with
+            // the page's total box and 手输 check box. The module has no database, so the hour
+            // number of the generators' unit reads nothing and stays 1, and the computed cells
+            // go back to their old values when their save fails; the total box shows the price.
+            PrjModule module = (PrjModule)FormatterServices.GetUninitializedObject(typeof(PrjModule));
+            module.TheDataAccessList = new ArrayList();
+            PrjDParCal dpar = new PrjDParCal();
+            dpar.TheModule = module;
+            BaseGrid grid = new BaseGrid();
+            grid.InitialBaseGrid(null, dpar);
+            TextBox total = new TextBox();
+            grid.UserData = total;
+            grid.UserData2 = new CheckBox();
+            grid.Cols.Count = grid.Cols.Fixed + PrjDParCalCols.Colsort + 1;
+            grid.Rows.Count = grid.Rows.Fixed;
+            string[] spells = { "_baseDFee", "_HighpressLineLost", "_Change35KVLost", "_RepareFeeWithoutChanged",
+                "_EngineTotalFee", "_EngineSelfNumber", "_K", "_FactoryUsedNum", "_ChangeLost", "_DfeeforCooling",
+                "_RepareFeeWithChanged", "_DnetFeeNum", "_EngineDFeeNum", "_DnetFee", "_EngineDfee", "_DFeeAll" };
+            double[] values = { 0.5, 5, 3, 0.02, 100, 2, 0, 5, 3, 0.1, 0.05, 80, 20, 0, 0, 0 };
+            for (int i = 0; i < spells.Length; i++)
+            {
+                Row r = grid.Rows.Add();
+                r[grid.Cols.Fixed + PrjDParCalCols.ColFldEle_SPell] = spells[i];
+                r[grid.Cols.Fixed + PrjDParCalCols.ColFldEle_Num] = values[i];
+            }
 
-            Assert.Equal(0.562594, net, 6);
-            Assert.Equal(84.93025, engine, 5);
-            Assert.Equal(net * 0.8 + engine * 0.2, PrjDParCal.AllDFee(net, 80, engine, 20), 9);
-            // Without generators the generator price is 0, not a division by zero.
-            Assert.Equal(0d, PrjDParCal.EngineDFee(1000, 0, 0.8, 8, 5, 3, 0.1, 0.05));
+            // 电网 0.5÷((1-5%)×(1-3%))+0.02 = 0.562594; K 0 counts as 0.8, so 自发电
+            // 100÷(2×0.8×1×(1-5%)×(1-3%))+0.1+0.05 = 67.97421; 80% and 20% of them give 14.045.
+            dpar.ComputeDfee(grid);
+            Assert.Equal("14.045", total.Text);
+
+            // Without generators their price is 0 and only the grid's share remains.
+            grid[dpar.getRow("_EngineSelfNumber", grid), grid.Cols.Fixed + PrjDParCalCols.ColFldEle_Num] = 0;
+            dpar.ComputeDfee(grid);
+            Assert.Equal("0.45", total.Text);
         }
     }
 

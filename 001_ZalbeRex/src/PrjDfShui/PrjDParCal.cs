@@ -166,7 +166,7 @@ namespace ZalbeRex.PrjDfShui
         /// 电网供电价格。损耗率为百分数，达到或超过100时按无损耗计算。
         /// 例如 0.5÷((1-5%)×(1-3%))+0.02 = 0.5626
         /// </summary>
-        public static double NetDFee(double baseDFee, double highpressLineLost, double change35KVLost, double repareFee)
+        private static double NetDFee(double baseDFee, double highpressLineLost, double change35KVLost, double repareFee)
         {
             if (highpressLineLost >= 100) highpressLineLost = 0;
             if (change35KVLost >= 100) change35KVLost = 0;
@@ -177,7 +177,7 @@ namespace ZalbeRex.PrjDfShui
         /// 柴油发电机供电价格。hour 为台班折算的小时数(台班为8，否则为1)；额定容量之和为0时电价为0。
         /// 例如 1000÷(2×0.8×8×(1-5%)×(1-3%))+0.1+0.05 = 84.93
         /// </summary>
-        public static double EngineDFee(double engineTotalFee, double engineSelfNumber, double k, double hour,
+        private static double EngineDFee(double engineTotalFee, double engineSelfNumber, double k, double hour,
             double factoryUsed, double changeLost, double coolingFee, double repareFee)
         {
             if (Math.Abs(engineSelfNumber) <= 0.0000001)
@@ -191,7 +191,7 @@ namespace ZalbeRex.PrjDfShui
         /// <summary>
         /// 综合电价 = 电网供电价格×电网供电比例% + 柴油发电机供电价格×自发电比例%
         /// </summary>
-        public static double AllDFee(double netDFee, double netPercent, double engineDFee, double enginePercent)
+        private static double AllDFee(double netDFee, double netPercent, double engineDFee, double enginePercent)
         {
             return netDFee * netPercent / 100 + engineDFee * enginePercent / 100;
         }
