@@ -1,6 +1,5 @@
 Imports System.Data.SqlClient
 Imports System.Threading
-Imports System.Windows.Forms
 Imports VbLibrary.EFunctionReport
 
 ' The library module as DlgInsertRation reaches it (late-bound): the selected ration book and the

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Threading
-Imports System.Windows.Forms
 Imports Microsoft.Win32
 
 ' X04: the updater backs up an installed copy under Version<old>\, writes the files it carries and

@@ -1,6 +1,5 @@
 Imports System.IO
 Imports System.Threading
-Imports System.Windows.Forms
 Imports C1.Win.C1FlexGrid
 Imports VbLibrary
 
