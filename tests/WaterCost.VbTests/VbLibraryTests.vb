@@ -186,6 +186,23 @@ Public Class VbLibraryTests
         Assert.Equal("关于 凯云水利水电工程造价管理系统(水利概估算版)", caption)
     End Sub
 
+    ' Z21: the Excel link of the project window's toolbar: CreateObject("Excel.Application") makes
+    ' the Excel host of the program, which shows its window with a new workbook.
+    <Fact>
+    Public Sub OpenExcelShowsExcelWithANewWorkbook()
+        Dim captions As New List(Of String)
+        RunUi(Sub()
+                  WordExcel.OpenOffice.OpenExcel()
+                  For Each open As Form In Application.OpenForms.Cast(Of Form).ToList()
+                      captions.Add(open.Text)
+                      open.Close()
+                  Next
+              End Sub,
+              Sub(f)
+              End Sub)
+        Assert.Equal(New String() {"工作簿1 - Excel"}, captions.ToArray())
+    End Sub
+
     ' V13: RoundEx rounds half away from zero, unlike Math.Round's default.
     <Fact>
     Public Sub RoundExRoundsHalfAwayFromZero()
