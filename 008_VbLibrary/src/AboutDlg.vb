@@ -33,7 +33,7 @@ Public Class AboutDlg
         Me.Labeltype.Text = "凯云水利水电工程造价管理系统(水利概估算版) " & ItemVer
         Me.lblItemVerInfo.Text = CStr(ConstString.softVersion)
     End Sub
-    Private Sub LinkLabelWeb_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs)
+    Private Sub LinkLabelWeb_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         Try
             Process.Start("http://www.talrelia.com")
         Catch ex As Exception
