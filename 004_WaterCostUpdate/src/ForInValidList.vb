@@ -8,10 +8,12 @@ Public Class ForInValidList
     Private m_codeRight As Boolean = False
     Private WithEvents TextIds As New TextBox()
     Private WithEvents TextCode As New TextBox()
+    Private TextVersion As New TextBox()
     Private WithEvents ButtonOk As New Button()
     Private WithEvents ButtonCancel As New Button()
     Private LabelIds As New Label()
     Private LabelCode As New Label()
+    Private LabelVersion As New Label()
 
     Public Sub New()
         Text = "升级注册"
@@ -19,7 +21,7 @@ Public Class ForInValidList
         MaximizeBox = False
         MinimizeBox = False
         StartPosition = FormStartPosition.CenterScreen
-        ClientSize = New Size(360, 130)
+        ClientSize = New Size(360, 163)
         LabelIds.SetBounds(12, 15, 80, 20)
         LabelIds.Text = "机器码："
         TextIds.SetBounds(95, 12, 250, 21)
@@ -27,14 +29,18 @@ Public Class ForInValidList
         LabelCode.SetBounds(12, 48, 80, 20)
         LabelCode.Text = "注册码："
         TextCode.SetBounds(95, 45, 250, 21)
-        ButtonOk.SetBounds(170, 90, 80, 25)
+        LabelVersion.SetBounds(12, 81, 80, 20)
+        LabelVersion.Text = "升级版本："
+        TextVersion.SetBounds(95, 78, 250, 21)
+        TextVersion.ReadOnly = True
+        ButtonOk.SetBounds(170, 123, 80, 25)
         ButtonOk.Text = "确定"
-        ButtonCancel.SetBounds(265, 90, 80, 25)
+        ButtonCancel.SetBounds(265, 123, 80, 25)
         ButtonCancel.Text = "取消"
         ButtonCancel.DialogResult = DialogResult.Cancel
         AcceptButton = ButtonOk
         CancelButton = ButtonCancel
-        Controls.AddRange(New Control() {LabelIds, TextIds, LabelCode, TextCode, ButtonOk, ButtonCancel})
+        Controls.AddRange(New Control() {LabelIds, TextIds, LabelCode, TextCode, LabelVersion, TextVersion, ButtonOk, ButtonCancel})
     End Sub
 
     ''' <summary>
@@ -53,6 +59,13 @@ Public Class ForInValidList
     ''' The version to register for, without the dot (e.g. "201606").
     ''' </summary>
     Public Property Version() As String
+        Get
+            Return TextVersion.Text
+        End Get
+        Set(ByVal value As String)
+            TextVersion.Text = value
+        End Set
+    End Property
 
     ''' <summary>
     ''' True once the key has accepted the registration code.
