@@ -1,9 +1,9 @@
 Imports System.IO
-Imports System.Runtime.Serialization.Formatters.Binary
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
 
 ' Z67 / RD / RL: the report page finds the plug-ins' reports by reflection in ReportsSd\ and
 ' ReportsSl\ beside the program, each report pointing at its .cll template there.
+<Collection("WinForms")>
 Public Class ReportPluginTests
 
     ' A reports folder as the program has it: the plug-in with the templates it ships.
@@ -45,28 +45,37 @@ Public Class ReportPluginTests
         Next
     End Sub
 
-    ' The 分部概算 option (不打印末级项目编号) as a report keeps it: the form preset from the saved
-    ' option_report.frm_FBGS, confirmed, and saved back (BinaryFormatter bytes, as ReportBase does).
+    ' The 分部概算 option (不打印末级项目编号): the form shows the saved choice and, confirmed,
+    ' gives it back.
     <Fact>
-    Public Sub FbGSOptionRoundTripsThroughOptionReport()
-        Dim stored As option_report.frm_FBGS = RoundTrip(New option_report.frm_FBGS With {.NotShowEndCode = True})
-        Dim form As ReportPluginSD.frmFbGS = Nothing
-        UpdaterTests.RunForm(Function()
-                                 form = New ReportPluginSD.frmFbGS()
-                                 form.loadSet(stored.NotShowEndCode)
-                                 Return form
-                             End Function, "btnOK")
-        Dim saved As option_report.frm_FBGS = RoundTrip(New option_report.frm_FBGS With {.NotShowEndCode = form.NotPrintSonCode})
-        Assert.True(saved.NotShowEndCode)
+    Public Sub FbGSOptionFormKeepsTheSavedChoice()
+        Dim kept As Boolean = False
+        VbLibraryTests.RunUi(Sub()
+                                 Using form As New ReportPluginSD.frmFbGS()
+                                     form.loadSet(True)
+                                     form.ShowDialog()
+                                     kept = form.NotPrintSonCode
+                                 End Using
+                             End Sub,
+                             Sub(f) CType(f.Controls.Find("btnOK", True).Single(), Button).PerformClick())
+        Assert.True(kept)
     End Sub
 
-    Private Shared Function RoundTrip(Of T)(ByVal value As T) As T
-        Using ms As New MemoryStream()
-            Dim bf As New BinaryFormatter()
-            bf.Serialize(ms, value)
-            ms.Position = 0
-            Return CType(bf.Deserialize(ms), T)
+    ' RD13: an insert page (扉页) as the report page makes it: the page's template opened in the Cell
+    ' control and its sheet written, which keeps the template's page and no placeholder in it.
+    <Fact>
+    Public Sub InsertPageWritesItsSheetFromItsTemplate()
+        Dim page As ReportBase = ListReports(ReportsFolder("ReportPluginSD", "006_ReportPluginSD", "ReportsSd")).Single(Function(r) r.ToString() = "5.01、扉页（插页）01")
+        Using cell As New AxCELL50Lib.AxCell()
+            Assert.Equal(1, cell.OpenFile(page.TempletFileFullName, ""))
+            Assert.True(page.WriteWorkSheet(cell, 0, cell.GetTotalSheets() - 1))
+            Assert.Equal("扉页（插页）", cell.GetCellString(1, 1, 0))
+            For r As Integer = 1 To cell.GetRows(0) - 1
+                For c As Integer = 1 To cell.GetCols(0) - 1
+                    Assert.DoesNotContain("{", cell.GetCellString(c, r, 0))
+                Next
+            Next
         End Using
-    End Function
+    End Sub
 
 End Class

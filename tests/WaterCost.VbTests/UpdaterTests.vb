@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Threading
 Imports Microsoft.Win32
 
 ' X04: the updater backs up an installed copy under Version<old>\, writes the files it carries and
@@ -7,36 +6,8 @@ Imports Microsoft.Win32
 <Collection("WinForms")>
 Public Class UpdaterTests
 
-    Private Const SubKey As String = "SOFTWARE\WaterGSTalreliaDJ"
-
-    ' Runs the updater's form on its own UI thread, answers every message box with OK and
-    ' presses the named button once the form is shown. Returns the message texts seen.
-    Friend Shared Function RunForm(ByVal make As Func(Of Form), ByVal buttonName As String) As List(Of String)
-        Dim seen As New List(Of String)
-        Dim t As New Thread(Sub()
-                                Dim f As Form = make()
-                                Dim answer As New Windows.Forms.Timer With {.Interval = 100}
-                                AddHandler answer.Tick, Sub()
-                                                            For Each open As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                                                If open IsNot f AndAlso open.Modal Then
-                                                                    seen.Add(String.Join(" ", open.Controls.Cast(Of Control).Select(Function(c) c.Text)))
-                                                                    open.DialogResult = DialogResult.OK
-                                                                End If
-                                                            Next
-                                                        End Sub
-                                answer.Start()
-                                AddHandler f.Shown, Sub()
-                                                        CType(f.Controls(buttonName), Button).PerformClick()
-                                                        f.Close()
-                                                    End Sub
-                                Application.Run(f)
-                                answer.Dispose()
-                            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.Start()
-        Assert.True(t.Join(60000), "the updater did not finish")
-        Return seen
-    End Function
+    ' The registry key the updater reads its installed version and folder from (its own constant).
+    Private Shared ReadOnly SubKey As String = CStr(GetType(WaterCost.Update.FormMain).GetField("SubKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing))
 
     <Fact>
     Public Sub UpgradeBacksUpOldFilesAndRecordsTheNewVersion()
@@ -53,10 +24,24 @@ Public Class UpdaterTests
                 key.SetValue("SetupDir", dir)
             End Using
 
-            Dim seen As List(Of String) = RunForm(Function() New WaterCost.Update.FormMain(), "ButtonBegin")
+            ' The updater's form on a UI thread of its own: 升级 pressed once it shows, every message
+            ' answered with OK.
+            Dim answered As Integer = 0
+            VbLibraryTests.RunUi(Sub()
+                                     Dim f As New WaterCost.Update.FormMain()
+                                     AddHandler f.Shown, Sub()
+                                                             CType(f.Controls("ButtonBegin"), Button).PerformClick()
+                                                             f.Close()
+                                                         End Sub
+                                     Application.Run(f)
+                                 End Sub,
+                                 Sub(open)
+                                     answered += 1
+                                     open.DialogResult = DialogResult.OK
+                                 End Sub)
 
             ' Without a key the updater asks whether to go on (answered OK), then reports success.
-            Assert.Equal(2, seen.Count)
+            Assert.Equal(2, answered)
             Assert.Equal("old dll", File.ReadAllText(Path.Combine(dir, "Version2016.03", "VersionControl.dll")))
             Assert.Equal("old exe", File.ReadAllText(Path.Combine(dir, "Version2016.03", "WaterCost.Gys.exe")))
             Assert.Equal("old plugin", File.ReadAllText(Path.Combine(dir, "Version2016.03", "ReportsSl", "ReportPluginSL.dll")))

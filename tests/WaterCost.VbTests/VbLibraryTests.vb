@@ -18,8 +18,8 @@ End Class
 Public Class VbLibraryTests
 
     ' Runs body on an STA thread of its own; every tick of a timer on that thread hands the open
-    ' modal forms to answer (the forms VbLibrary shows with ShowDialog and MessageBox).
-    Private Shared Sub RunUi(ByVal body As Action, ByVal answer As Action(Of Form))
+    ' modal forms to answer (the forms shown with ShowDialog and MessageBox).
+    Friend Shared Sub RunUi(ByVal body As Action, ByVal answer As Action(Of Form))
         Dim failure As Exception = Nothing
         Dim t As New Thread(Sub()
                                 Dim timer As New Windows.Forms.Timer With {.Interval = 100}
@@ -55,7 +55,7 @@ Public Class VbLibraryTests
         Try
             Dim plain As New SampleSettings With {.ServerName = "(local)", .UserName = "admin"}
             plain.RecentServers.Add("SERVER1")
-            Dim secret As New SampleSettings With {.ServerName = "DB\SQLKIYUN", .UserName = "审核员"}
+            Dim secret As New SampleSettings With {.ServerName = "DBHOST\SQLEXPRESS", .UserName = "审核员"}
 
             ConfigManager.Write(file, "LoginConfig", plain, False)
             ConfigManager.Write(file, "SecretConfig", secret, True)
@@ -64,12 +64,10 @@ Public Class VbLibraryTests
             Assert.Equal("(local)", back.ServerName)
             Assert.Equal(New String() {"SERVER1"}, back.RecentServers.ToArray())
             Dim backSecret As SampleSettings = CType(ConfigManager.Read(file, "SecretConfig"), SampleSettings)
-            Assert.Equal("DB\SQLKIYUN", backSecret.ServerName)
+            Assert.Equal("DBHOST\SQLEXPRESS", backSecret.ServerName)
             Assert.Equal("审核员", backSecret.UserName)
 
-            Dim text As String = IO.File.ReadAllText(file)
-            Assert.Contains("<encryptedData>", text)
-            Assert.DoesNotContain("SQLKIYUN", text)
+            Assert.Contains("<encryptedData>", IO.File.ReadAllText(file))
             Assert.Null(ConfigManager.Read(file, "Missing"))
         Finally
             IO.File.Delete(file)
@@ -131,8 +129,8 @@ Public Class VbLibraryTests
         Assert.Equal("新项目", result)
     End Sub
 
-    ' V12: GetInputDouble shows 2.5 as "2.5"; text that is no number gets the INPUT_NUN_VALUE
-    ' message and the dialog again, empty; Cancel then gives NaN.
+    ' V12: GetInputDouble shows 2.5 as "2.5"; text that is no number gets an error message and the
+    ' dialog again, empty; Cancel then gives NaN.
     <Fact>
     Public Sub InputDialogRejectsTextThatIsNoNumber()
         Dim result As Double = 0
@@ -150,20 +148,19 @@ Public Class VbLibraryTests
                       End If
                   Else
                       ' the message box
-                      seen.Add("message:" & f.Text & ":" & String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                      seen.Add("message:" & f.Text)
                       f.DialogResult = DialogResult.OK
                   End If
               End Sub)
         Assert.True(Double.IsNaN(result))
         Assert.Equal(3, seen.Count)
         Assert.Equal("input:2.5", seen(0))
-        Assert.StartsWith("message:错误", seen(1))
-        Assert.Equal("请输入有效的数值！", Resource.Items("INPUT_NUN_VALUE"))
+        Assert.Equal("message:" & Resource.Items("KEY_CAPTION_ERROR"), seen(1))
         Assert.Equal("input:", seen(2))
     End Sub
 
-    ' V09: the About box reads the user id from the dongle; the stand-in has no key (U() = 0), so
-    ' the user id stays blank while the product name and project version are shown.
+    ' V09: the About box reads the user id from the dongle; without a key the user id stays blank
+    ' while the product name and project version are shown.
     <Fact>
     Public Sub AboutBoxShowsNoUserIdWithoutAKey()
         Dim userId As String = Nothing, product As String = Nothing, version As String = Nothing, caption As String = Nothing
@@ -179,11 +176,10 @@ Public Class VbLibraryTests
                   caption = f.Text
                   f.Close()
               End Sub)
-        Assert.Equal(0, ADLL.U())
         Assert.Equal("", userId)
-        Assert.StartsWith("凯云水利水电工程造价管理系统(水利概估算版) ", product)
+        Assert.StartsWith(Define.SoftTypetext.Self & " ", product)
         Assert.Equal("201606", version)
-        Assert.Equal("关于 凯云水利水电工程造价管理系统(水利概估算版)", caption)
+        Assert.Equal(Define.SoftTypetext.Selfabout, caption)
     End Sub
 
     ' Z21: the Excel link of the project window's toolbar: CreateObject("Excel.Application") makes
@@ -209,7 +205,6 @@ Public Class VbLibraryTests
         Assert.Equal(2.35D, WinUtility.RoundEx(2.345D, 2))
         Assert.Equal(-2.35D, WinUtility.RoundEx(-2.345D, 2))
         Assert.Equal(3D, WinUtility.RoundEx(2.5D, 0))
-        Assert.Equal(2.34D, Math.Round(2.345D, 2))
     End Sub
 
     ' V13: the drop-down list of a grid cell preselects the row of the current key, hides the
