@@ -11,7 +11,9 @@ namespace C1.Win.C1FlexGrid
     public partial class C1FlexGridBase
     {
         /// <summary>
-        /// Writes the grid's cells to an .xls (or, for an .xlsx name, .xlsx) workbook with one sheet.
+        /// Writes the grid's cells to a sheet of an .xls (or, for an .xlsx name, .xlsx) workbook.
+        /// With a sheet name an existing workbook keeps its other sheets and that sheet is added or
+        /// replaced in place; without one the file becomes a new workbook of one sheet.
         /// Fixed rows/columns are written only with <see cref="FileFlags.IncludeFixedCells"/>;
         /// numbers stay numbers, other values are written as their displayed text.
         /// </summary>
@@ -19,11 +21,18 @@ namespace C1.Win.C1FlexGrid
         {
             FinishEditing();
             bool xlsx = string.Equals(Path.GetExtension(fileName), ".xlsx", StringComparison.OrdinalIgnoreCase);
-            IWorkbook wb = xlsx ? (IWorkbook)new XSSFWorkbook() : new HSSFWorkbook();
+            IWorkbook wb;
+            if (!string.IsNullOrEmpty(sheetName) && File.Exists(fileName))
+                using (var fs = new FileStream(fileName, FileMode.Open, FileAccess.Read)) wb = WorkbookFactory.Create(fs);
+            else
+                wb = xlsx ? (IWorkbook)new XSSFWorkbook() : new HSSFWorkbook();
             string name = string.IsNullOrEmpty(sheetName) ? "Sheet1" : sheetName;
             foreach (var ch in new[] { '\\', '/', '?', '*', '[', ']', ':' }) name = name.Replace(ch, '_');
             if (name.Length > 31) name = name.Substring(0, 31);
+            int old = wb.GetSheetIndex(name);
+            if (old >= 0) wb.RemoveSheetAt(old);
             var sheet = wb.CreateSheet(name);
+            if (old >= 0) wb.SetSheetOrder(name, old);
             bool withFixed = (flags & FileFlags.IncludeFixedCells) != 0;
             EnsureLayout();
             int outRow = 0;
