@@ -4,24 +4,14 @@
  * loads for DllImport("A0"/"A1"/"A"). It answers every call as if no key is plugged in:
  * no key found, no user id, no version, no licence, nothing written.
  */
-#include <stdlib.h>
-
 #define NO_KEY (-2)
 
-int I(void *serv, void *user, void *pass) { return 0; }                 /* keys found */
-int A(int ability, void *login, void *item, void *db, void *dir, int sort, void *step) { return NO_KEY; }
 int G(void *db) { return 0; }                                           /* licensed ration sets */
 int M(void *db) { return NO_KEY; }                                      /* key check */
 int WriteCount(int i) { return NO_KEY; }
 unsigned int H(void) { return 0; }                                      /* hardware id */
 int R(void) { return 0; }                                               /* registered version */
 int W(void *version) { return 0; }                                      /* false: nothing written */
-int WU(int userId) { return 0; }
-double C(void *formula) { return 0.0; }
 int T(void *db) { return NO_KEY; }
 int U(void) { return 0; }                                               /* user id */
-char *RDE(void) { char *s = malloc(1); s[0] = 0; return s; }            /* freed by the caller's marshaller */
-int WDE(int i1, int i2, int i3, int i4, int i5, int i6, int i7, int i8) { return NO_KEY; }
 int N(void *db) { return 0; }                                           /* false: no standalone key */
-void CL(void) { }
-void SetVersion(int ver) { }

@@ -65,7 +65,6 @@ namespace C1.Win.C1FlexGrid
         public bool AllowDelete { get; set; }
         public AllowSortingEnum AllowSorting { get; set; } = AllowSortingEnum.SingleColumn;
         public AllowDraggingEnum AllowDragging { get; set; }
-        public AllowFreezingEnum AllowFreezing { get; set; }
         public AllowMergingEnum AllowMerging { get => _allowMerging; set { _allowMerging = value; InvalidateGrid(); } }
         private AllowMergingEnum _allowMerging;
         public bool AutoResize { get; set; } = true;

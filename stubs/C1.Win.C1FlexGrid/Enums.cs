@@ -5,7 +5,6 @@ using System;
 namespace C1.Win.C1FlexGrid
 {
     public enum AllowDraggingEnum { None }
-    public enum AllowFreezingEnum { Columns = 1, Rows = 2 }
     public enum AllowMergingEnum { None, FixedOnly, Spill }
     public enum AllowSortingEnum { None, SingleColumn }
     public enum AutoSearchEnum { None, FromCursor }
