@@ -159,23 +159,6 @@ namespace AxCELL50Lib
 			return list;
 		}
 
-		private static Rectangle AreaRect(CllArea a, List<Band> rows, List<Band> cols)
-		{
-			Rectangle rc = Rectangle.Empty;
-			foreach (Band rb in rows)
-			{
-				if (rb.Index < a.R1 || rb.Index > a.R2)
-					continue;
-				foreach (Band cb in cols)
-					if (cb.Index >= a.C1 && cb.Index <= a.C2)
-					{
-						Rectangle one = new Rectangle(cb.Pos, rb.Pos, cb.Size, rb.Size);
-						rc = rc.IsEmpty ? one : Rectangle.Union(rc, one);
-					}
-			}
-			return rc;
-		}
-
 		private static int Find(List<Band> bands, int pos)
 		{
 			foreach (Band b in bands)
@@ -250,12 +233,12 @@ namespace AxCELL50Lib
 
 			g.SetClip(area);
 			SheetPainter.Paint(g, s, rows, cols, true);
-			Rectangle sel = AreaRect(s.Selection, rows, cols);
+			Rectangle sel = SheetPainter.AreaRect(s.Selection, rows, cols);
 			CllArea activeArea = s.GetMergeArea(s.ActiveCol, s.ActiveRow);
 			if (!sel.IsEmpty && !(activeArea.Contains(s.Selection.C1, s.Selection.R1) && activeArea.Contains(s.Selection.C2, s.Selection.R2)))
 				using (SolidBrush b = new SolidBrush(Color.FromArgb(60, 51, 153, 255)))
 					g.FillRectangle(b, sel);
-			Rectangle act = AreaRect(activeArea, rows, cols);
+			Rectangle act = SheetPainter.AreaRect(activeArea, rows, cols);
 			if (!act.IsEmpty)
 				using (Pen p = new Pen(Color.Black, 2f))
 					g.DrawRectangle(p, act.X, act.Y, act.Width - 1, act.Height - 1);
@@ -698,7 +681,7 @@ namespace AxCELL50Lib
 		{
 			CllSheet s = Cur;
 			EnsureVisible(s.ActiveCol, s.ActiveRow);
-			Rectangle rc = AreaRect(s.GetMergeArea(s.ActiveCol, s.ActiveRow), RowBands(), ColBands());
+			Rectangle rc = SheetPainter.AreaRect(s.GetMergeArea(s.ActiveCol, s.ActiveRow), RowBands(), ColBands());
 			if (rc.IsEmpty)
 				return;
 			CllCell cell = s.GetCell(s.ActiveCol, s.ActiveRow);

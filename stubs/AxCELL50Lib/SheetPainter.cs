@@ -128,21 +128,7 @@ namespace AxCELL50Lib
 					}
 				// Merged cells, drawn as one over the part in view.
 				foreach (CllArea m in merges)
-				{
-					Rectangle rc = Rectangle.Empty;
-					foreach (Band rb in rows)
-					{
-						if (rb.Index < m.R1 || rb.Index > m.R2)
-							continue;
-						foreach (Band cb in cols)
-							if (cb.Index >= m.C1 && cb.Index <= m.C2)
-							{
-								Rectangle one = new Rectangle(cb.Pos, rb.Pos, cb.Size, rb.Size);
-								rc = rc.IsEmpty ? one : Rectangle.Union(rc, one);
-							}
-					}
-					PaintCell(g, s.GetCell(m.C1, m.R1), rc, grid ? gridPen : null);
-				}
+					PaintCell(g, s.GetCell(m.C1, m.R1), AreaRect(m, rows, cols), grid ? gridPen : null);
 			}
 
 			// Borders, edge by edge; inside a merge only its outer edges count.
@@ -164,6 +150,24 @@ namespace AxCELL50Lib
 					if (cb.Index == m.C2) Line(g, f.Right, x2, y1, x2, y2);
 					if (rb.Index == m.R2) Line(g, f.Bottom, x1, y2, x2, y2);
 				}
+		}
+
+		/// <summary>The rectangle the part of the area in view covers; empty when none of it is.</summary>
+		public static Rectangle AreaRect(CllArea a, List<Band> rows, List<Band> cols)
+		{
+			Rectangle rc = Rectangle.Empty;
+			foreach (Band rb in rows)
+			{
+				if (rb.Index < a.R1 || rb.Index > a.R2)
+					continue;
+				foreach (Band cb in cols)
+					if (cb.Index >= a.C1 && cb.Index <= a.C2)
+					{
+						Rectangle one = new Rectangle(cb.Pos, rb.Pos, cb.Size, rb.Size);
+						rc = rc.IsEmpty ? one : Rectangle.Union(rc, one);
+					}
+			}
+			return rc;
 		}
 
 		private static long Key(int col, int row)

@@ -140,7 +140,7 @@ namespace C1.Win.C1FlexGrid
         }
 
         /// <summary>Last row (partly) shown.</summary>
-        public int BottomRow
+        internal int BottomRow
         {
             get
             {
@@ -157,7 +157,7 @@ namespace C1.Win.C1FlexGrid
         }
 
         /// <summary>Scrolls so the cell is in view.</summary>
-        public void ShowCell(int row, int col)
+        internal void ShowCell(int row, int col)
         {
             EnsureLayout();
             var area = DataArea;

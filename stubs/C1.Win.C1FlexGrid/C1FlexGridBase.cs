@@ -141,8 +141,6 @@ namespace C1.Win.C1FlexGrid
             set => Bind(value);
         }
 
-        public int TreeColumnIndex => _tree.Column;
-
         #endregion
 
         #region ISupportInitialize
@@ -221,10 +219,6 @@ namespace C1.Win.C1FlexGrid
 
         internal Type GetCellDataType(int row, int col)
         {
-            var cs = GetCellStyle(row, col);
-            if (cs != null && cs.Has("DataType")) return cs.DataType;
-            var rs = _rows[row].Style;
-            if (rs != null && rs.Has("DataType")) return rs.DataType;
             var c = _cols[col];
             if (c.DataType != null) return c.DataType;
             if (c.BoundName != null && _view != null && _view.Table.Columns.Contains(c.BoundName))
@@ -294,8 +288,6 @@ namespace C1.Win.C1FlexGrid
 
         internal IDictionary GetCellDataMap(int row, int col)
         {
-            var cs = GetCellStyle(row, col);
-            if (cs != null && cs.Has("DataMap")) return cs.DataMap;
             if (_rows[row].DataMap != null) return _rows[row].DataMap;
             return _cols[col].DataMap;
         }
@@ -316,12 +308,12 @@ namespace C1.Win.C1FlexGrid
 
         private readonly Dictionary<Row, Dictionary<Column, CellStyle>> _cellStyles = new Dictionary<Row, Dictionary<Column, CellStyle>>();
 
-        public CellStyle GetCellStyle(int row, int col)
+        internal CellStyle GetCellStyle(int row, int col)
         {
             return _cellStyles.TryGetValue(_rows[row], out var d) && d.TryGetValue(_cols[col], out var s) ? s : null;
         }
 
-        public void SetCellStyle(int row, int col, CellStyle style)
+        internal void SetCellStyle(int row, int col, CellStyle style)
         {
             var r = _rows[row];
             if (!_cellStyles.TryGetValue(r, out var d))
@@ -431,19 +423,14 @@ namespace C1.Win.C1FlexGrid
 
         public int FindRow(string value, int rowStart, int col, bool wrap) => FindRow(value, rowStart, col, false, true, wrap);
 
-        public void Sort(SortFlags order, int col) => Sort(order, col, col);
-
-        /// <summary>Sorts the scrollable rows by the given columns (bound: the view's Sort).</summary>
-        public void Sort(SortFlags order, int col1, int col2)
+        /// <summary>Sorts the scrollable rows by the column (bound: the view's Sort).</summary>
+        public void Sort(SortFlags order, int col)
         {
             FinishEditing();
             bool desc = (order & SortFlags.Descending) != 0;
             if (IsBound)
             {
-                var parts = new List<string>();
-                for (int c = Math.Min(col1, col2); c <= Math.Max(col1, col2); c++)
-                    if (_cols[c].BoundName != null) parts.Add("[" + _cols[c].BoundName + "]" + (desc ? " DESC" : " ASC"));
-                if (parts.Count > 0) _view.Sort = string.Join(",", parts.ToArray());
+                if (_cols[col].BoundName != null) _view.Sort = "[" + _cols[col].BoundName + "]" + (desc ? " DESC" : " ASC");
             }
             else
             {
@@ -453,11 +440,8 @@ namespace C1.Win.C1FlexGrid
                 for (int i = 0; i < items.Count; i++) keyed.Add(new KeyValuePair<int, Row>(i, items[i]));
                 keyed.Sort((a, b) =>
                 {
-                    for (int c = Math.Min(col1, col2); c <= Math.Max(col1, col2); c++)
-                    {
-                        int k = CompareValues(GetData(a.Value.Index, c), GetData(b.Value.Index, c));
-                        if (k != 0) return desc ? -k : k;
-                    }
+                    int k = CompareValues(GetData(a.Value.Index, col), GetData(b.Value.Index, col));
+                    if (k != 0) return desc ? -k : k;
                     return a.Key.CompareTo(b.Key);
                 });
                 for (int i = 0; i < keyed.Count; i++) _rows.List[from + i] = keyed[i].Value;
@@ -465,7 +449,7 @@ namespace C1.Win.C1FlexGrid
                 StructureChanged();
             }
             for (int c = 0; c < _cols.Count; c++) _cols[c].Sort = SortFlags.None;
-            _cols[col1].Sort = desc ? SortFlags.Descending : SortFlags.Ascending;
+            _cols[col].Sort = desc ? SortFlags.Descending : SortFlags.Ascending;
             OnAfterSort(new SortColEventArgs());
         }
 

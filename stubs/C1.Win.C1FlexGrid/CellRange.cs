@@ -20,10 +20,10 @@ namespace C1.Win.C1FlexGrid
 
         public int TopRow => Math.Min(r1, r2);
         public int BottomRow => Math.Max(r1, r2);
-        public int LeftCol => Math.Min(c1, c2);
-        public int RightCol => Math.Max(c1, c2);
+        internal int LeftCol => Math.Min(c1, c2);
+        internal int RightCol => Math.Max(c1, c2);
 
-        public bool IsSingleCell => r1 == r2 && c1 == c2;
+        internal bool IsSingleCell => r1 == r2 && c1 == c2;
 
         public bool IsValid
         {
@@ -35,7 +35,7 @@ namespace C1.Win.C1FlexGrid
             }
         }
 
-        public void Normalize()
+        internal void Normalize()
         {
             if (r1 > r2) { int t = r1; r1 = r2; r2 = t; }
             if (c1 > c2) { int t = c1; c1 = c2; c2 = t; }
@@ -66,7 +66,7 @@ namespace C1.Win.C1FlexGrid
         }
 
         /// <summary>The style of the top-left cell (null if it has none); setting it styles every cell.</summary>
-        public CellStyle Style
+        internal CellStyle Style
         {
             get => IsValid ? _grid.GetCellStyle(TopRow, LeftCol) : null;
             set
@@ -102,7 +102,5 @@ namespace C1.Win.C1FlexGrid
 
         /// <summary>The resolved attributes the top-left cell is drawn with.</summary>
         public CellStyle StyleDisplay => IsValid ? _grid.GetDisplayStyle(TopRow, LeftCol) : null;
-
-        public override string ToString() => string.Format("({0},{1})-({2},{3})", r1, c1, r2, c2);
     }
 }

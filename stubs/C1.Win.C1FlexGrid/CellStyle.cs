@@ -1,7 +1,6 @@
 // Stand-in for ComponentOne C1FlexGrid written for this project (not the vendor's code):
 // named cell styles, their collection and the StyleInfo text format.
 using System;
-using System.Collections;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Globalization;
@@ -24,7 +23,7 @@ namespace C1.Win.C1FlexGrid
             Name = name;
         }
 
-        public string Name { get; internal set; }
+        internal string Name { get; set; }
 
         internal bool Has(string key) => Values.ContainsKey(key);
 
@@ -44,19 +43,15 @@ namespace C1.Win.C1FlexGrid
 
         public Color BackColor { get => (Color)Get("BackColor"); set => Set("BackColor", value); }
         public Color ForeColor { get => (Color)Get("ForeColor"); set => Set("ForeColor", value); }
-        public Font Font { get => (Font)Get("Font"); set => Set("Font", value); }
+        internal Font Font { get => (Font)Get("Font"); set => Set("Font", value); }
         public TextAlignEnum TextAlign { get => (TextAlignEnum)Get("TextAlign"); set => Set("TextAlign", value); }
-        public Type DataType { get => (Type)Get("DataType"); set => Set("DataType", value); }
-        public string Format { get => (string)Get("Format"); set => Set("Format", value); }
+        internal string Format { get => (string)Get("Format"); set => Set("Format", value); }
         public string ComboList { get => (string)Get("ComboList"); set => Set("ComboList", value); }
-        public IDictionary DataMap { get => (IDictionary)Get("DataMap"); set => Set("DataMap", value); }
 
         public CellBorder Border => _border ?? (_border = new CellBorder(this));
 
-        public override string ToString() => Name;
-
         /// <summary>Copies every attribute set on <paramref name="source"/> into this style.</summary>
-        public void MergeWith(CellStyle source)
+        internal void MergeWith(CellStyle source)
         {
             if (source == null) return;
             foreach (var kv in source.Values) Values[kv.Key] = kv.Value;
@@ -64,7 +59,7 @@ namespace C1.Win.C1FlexGrid
         }
 
         /// <summary>Parses "Key:Value;Key:Value;" as written in StyleInfo.</summary>
-        public void ParseString(string text)
+        internal void ParseString(string text)
         {
             if (string.IsNullOrEmpty(text)) return;
             foreach (var part in text.Split(';'))
@@ -147,20 +142,16 @@ namespace C1.Win.C1FlexGrid
     }
 
     /// <summary>
-    /// The grid's named styles: the built-in ones (Normal, Fixed, Highlight, …) and those the code adds.
+    /// The grid's named styles: the built-in ones the grid draws with (Normal, Fixed, Highlight, …)
+    /// and those the code adds.
     /// </summary>
-    public class CellStyleCollection : IEnumerable
+    public class CellStyleCollection
     {
-        private readonly List<CellStyle> _list = new List<CellStyle>();
         private readonly Dictionary<string, CellStyle> _byName = new Dictionary<string, CellStyle>(StringComparer.OrdinalIgnoreCase);
         internal C1FlexGridBase Grid;
         private int _anonymous;
 
-        internal static readonly string[] BuiltIn =
-        {
-            "Normal", "Alternate", "Fixed", "Highlight", "Focus", "Editor", "Search", "Frozen",
-            "NewRow", "EmptyArea", "GrandTotal", "Subtotal0", "Subtotal1", "Subtotal2", "Subtotal3", "Subtotal4", "Subtotal5"
-        };
+        internal static readonly string[] BuiltIn = { "Normal", "Alternate", "Fixed", "Highlight", "Frozen", "EmptyArea" };
 
         /// <summary>Builds the built-in styles and reads a StyleInfo text (empty: defaults only).</summary>
         public CellStyleCollection(string styleInfo)
@@ -170,24 +161,14 @@ namespace C1.Win.C1FlexGrid
             Fixed.ForeColor = SystemColors.ControlText;
             Highlight.BackColor = SystemColors.Highlight;
             Highlight.ForeColor = SystemColors.HighlightText;
-            Search.BackColor = SystemColors.Highlight;
-            Search.ForeColor = SystemColors.HighlightText;
             Frozen.BackColor = Color.Beige;
             EmptyArea.BackColor = SystemColors.AppWorkspace;
-            GrandTotal.BackColor = Color.Black;
-            GrandTotal.ForeColor = Color.White;
-            for (int i = 0; i <= 5; i++)
-            {
-                this["Subtotal" + i].BackColor = SystemColors.ControlDarkDark;
-                this["Subtotal" + i].ForeColor = Color.White;
-            }
             Parse(styleInfo);
         }
 
         private CellStyle AddInternal(string name)
         {
             var s = new CellStyle(this, name);
-            _list.Add(s);
             if (name != null) _byName[name] = s;
             return s;
         }
@@ -214,11 +195,9 @@ namespace C1.Win.C1FlexGrid
         public CellStyle Normal => this["Normal"];
         public CellStyle Alternate => this["Alternate"];
         public CellStyle Fixed => this["Fixed"];
-        public CellStyle Highlight => this["Highlight"];
-        public CellStyle Search => this["Search"];
-        public CellStyle Frozen => this["Frozen"];
-        public CellStyle EmptyArea => this["EmptyArea"];
-        public CellStyle GrandTotal => this["GrandTotal"];
+        internal CellStyle Highlight => this["Highlight"];
+        internal CellStyle Frozen => this["Frozen"];
+        internal CellStyle EmptyArea => this["EmptyArea"];
 
         /// <summary>Adds a style based on Normal; a name already present returns that style.</summary>
         public CellStyle Add(string name)
@@ -233,8 +212,6 @@ namespace C1.Win.C1FlexGrid
             var s = new CellStyle(this, "_" + (_anonymous++).ToString(CultureInfo.InvariantCulture));
             return s;
         }
-
-        public IEnumerator GetEnumerator() => _list.GetEnumerator();
 
         /// <summary>Reads "Name{Key:Value;…}\tName{…}" text into the styles, adding unknown names.</summary>
         internal void Parse(string styleInfo)

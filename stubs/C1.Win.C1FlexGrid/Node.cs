@@ -20,20 +20,13 @@ namespace C1.Win.C1FlexGrid
             set { Row._level = value; Grid?.LayoutChanged(); }
         }
 
-        public bool Collapsed
+        internal bool Collapsed
         {
             get => Row._collapsed;
             set { if (Row._collapsed != value) { Row._collapsed = value; Grid?.LayoutChanged(); } }
         }
 
-        /// <summary>The value in the tree column of the node row.</summary>
-        public object Data
-        {
-            get => Grid[Index, Grid.TreeColumnIndex];
-            set => Grid[Index, Grid.TreeColumnIndex] = value;
-        }
-
-        public Node Parent => GetNode(NodeTypeEnum.Parent);
+        internal Node Parent => GetNode(NodeTypeEnum.Parent);
 
         private Node NodeAt(int i) => Grid.Rows[i]._node;
 
@@ -161,8 +154,10 @@ namespace C1.Win.C1FlexGrid
                 default: // NextSibling
                     index = SubtreeEnd(); level = Level; break;
             }
-            var row = Grid.Rows.InsertNode(index, level);
-            if (data != null) row.Node.Data = data;
+            var row = Grid.Rows.Insert(index);
+            row.IsNode = true;
+            row.Node.Level = level;
+            if (data != null) Grid[index, Grid.Tree.Column] = data;
             return row.Node;
         }
     }
@@ -177,7 +172,7 @@ namespace C1.Win.C1FlexGrid
         /// <summary>The column that shows the outline (indent, +/- glyphs); -1 for none.</summary>
         public int Column { get => _column; set { _column = value; _grid.InvalidateGrid(); } }
         public DashStyle LineStyle { get; set; } = DashStyle.Dot;
-        public int Indent { get; } = 12;
+        internal int Indent { get; } = 12;
 
         /// <summary>Expands the nodes above <paramref name="level"/> and collapses the others.</summary>
         public void Show(int level)

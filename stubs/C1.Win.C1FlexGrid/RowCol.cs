@@ -180,7 +180,7 @@ namespace C1.Win.C1FlexGrid
             }
         }
 
-        public int Left => Grid.ColLeft(_index);
+        internal int Left => Grid.ColLeft(_index);
         public int Right => Left + WidthDisplay;
 
         /// <summary>Index of the bound field in the data source, -1 for an unbound column.</summary>
@@ -188,7 +188,7 @@ namespace C1.Win.C1FlexGrid
 
         public SortFlags Sort { get; set; }
         public AllowSortingEnum AllowSorting { get; set; } = AllowSortingEnum.SingleColumn;
-        public TextAlignEnum TextAlignFixed { get; set; } = TextAlignEnum.GeneralCenter;
+        internal TextAlignEnum TextAlignFixed { get; set; } = TextAlignEnum.GeneralCenter;
         internal bool HasTextAlignFixed;
 
         /// <summary>A control used to edit the column's cells instead of the built-in editor.</summary>
@@ -264,7 +264,7 @@ namespace C1.Win.C1FlexGrid
             return t;
         }
 
-        public T Insert(int index)
+        internal T Insert(int index)
         {
             Grid.BeforeStructureChange();
             var t = Create();
@@ -296,7 +296,7 @@ namespace C1.Win.C1FlexGrid
 
         internal virtual void RemoveItems(int index, int count) => List.RemoveRange(index, count);
 
-        public void Move(int from, int to)
+        internal void Move(int from, int to)
         {
             Grid.BeforeStructureChange();
             var t = List[from];
@@ -342,15 +342,6 @@ namespace C1.Win.C1FlexGrid
             }
             base.RemoveItems(index, count);
         }
-
-        /// <summary>Inserts a node row at the given level.</summary>
-        public Row InsertNode(int index, int level)
-        {
-            var r = Insert(index);
-            r.IsNode = true;
-            r.Node.Level = level;
-            return r;
-        }
     }
 
     public class ColumnCollection : RowColCollection<Column>
@@ -380,7 +371,7 @@ namespace C1.Win.C1FlexGrid
             }
         }
 
-        public int IndexOf(string name)
+        internal int IndexOf(string name)
         {
             for (int i = 0; i < List.Count; i++)
                 if (string.Equals(List[i].Name, name, StringComparison.OrdinalIgnoreCase)) return i;

@@ -42,10 +42,10 @@ namespace C1.Win.C1Input
             set { _buttons = value; _button.Visible = (value & DropDownControlButtonFlags.DropDown) != 0; }
         }
 
-        public bool DroppedDown => _form != null && _form.Visible;
+        private bool DroppedDown => _form != null && _form.Visible;
 
         /// <summary>Shows the drop-down form below the control (raising its Open event first).</summary>
-        public void OpenDropDown()
+        private void OpenDropDown()
         {
             if (_form == null || DroppedDown) return;
             _form.OwnerControl = this;
@@ -62,7 +62,7 @@ namespace C1.Win.C1Input
             _form.FocusControl?.Focus();
         }
 
-        public void CloseDropDown() => _form?.CloseDropDown(true);
+        private void CloseDropDown() => _form?.CloseDropDown(true);
 
         protected override bool IsInputKey(Keys keyData)
         {
