@@ -61,7 +61,7 @@ namespace C1.Win.C1FlexGrid
             return new Rectangle(rc.Right - w - 1, rc.Top + 1, w, Math.Max(1, rc.Height - 3));
         }
 
-        internal bool StartEditing(int row, int col) => StartEditingCore(row, col, '\0', false);
+        public bool StartEditing(int row, int col) => StartEditingCore(row, col, '\0', false);
 
         private bool StartEditingCore(int row, int col, char first, bool dropDown)
         {
