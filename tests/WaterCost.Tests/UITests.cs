@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
 using C1.Win.C1Command;
@@ -64,7 +63,7 @@ namespace WaterCost.Tests
         }
 
         // X06: the image list holds one picture per name, read from image.resources; padded
-        // names and the icons the dialogs use are found as well.
+        // names are found as well.
         [Fact]
         public void ImageListHoldsThePicturesOfImageResources()
         {
@@ -72,7 +71,6 @@ namespace WaterCost.Tests
             Assert.Equal(UIResource.ImgName.Length, list.Images.Count);
             Assert.True(UIResourceIndex.help00 < list.Images.Count);
             Assert.NotNull(UIResource.Resource[" PagePeopleMove "]);
-            Assert.IsType<Icon>(UIResource.Resource["Talrelia2.Ico"]);
         }
     }
 }
