@@ -639,16 +639,10 @@ namespace ZalbeRex
                 return;
             string code = TheGrid[TheGrid.Row, TheGrid.ColFixed + PrjRationFetailCols.GljCode].ToString().Trim();
             TheItemForm.tabControl.SelectedIndex = 1;
-            if (CommonCSharp.Function.ToInt(TheGrid[TheGrid.Row, TheGrid.ColFixed + PrjRationFetailCols.GljSort], -1, false) != GljType.Machine)
-            {
+            if (CommonCSharp.Function.ToInt(TheGrid[TheGrid.Row, TheGrid.ColFixed + PrjRationFetailCols.GljSort], -1, false) == GljType.Machine)
+                TheModule.m_PrjMachineDetail.GotoMachine(code);
+            else
                 TheModule.m_PrjMachineDetail.GotoDetail(FeeKindDefine.TwoFee, code);
-                return;
-            }
-            TheItemForm.ctrlBasePrice.CrownBasePrice.SelectedIndex = 4;
-            BaseGrid grid = TheModule.m_PrjMachineSort.TheGrid;
-            grid.Row = grid.Rows.Fixed;
-            grid = TheModule.m_PrjMachineMain.TheGrid;
-            grid.Row = grid.FindRow(code, grid.Rows.Fixed, grid.ColFixed + PrjMachine.PrjMachineMainCols.ColGLjCode, true, true, false);
         }
 
         #endregion

@@ -2,7 +2,6 @@ using System;
 using System.Data;
 using System.Data.SqlClient;
 using C1.Win.C1FlexGrid;
-using ZalbeRex.PrjMachine;
 using ZalbeRex.Static;
 using ZalbeRex.Function;
 using System.Windows.Forms;
@@ -209,23 +208,14 @@ namespace ZalbeRex.PrjDfShui
         }
 
         /// <summary>
-        /// Switches to the machine tab of the base-price page, resets the machine sort grid to its
-        /// first data row, then selects the machine with this code.
+        /// Selects the machine with this code on the machine tab of the base-price page.
         /// </summary>
         public override void OnAfterGotoDetailClicked()
         {
             base.OnAfterGotoDetailClicked();
             if (!this.TheGrid.IsSelectionValid()) return;
-            string code = this.TheGrid[this.TheGrid.Row,
-                this.TheGrid.ColFixed + PrjDMachineCalCols.ColMachineCode].ToString().Trim();
-            BaseGrid gridJS = null;
-            TheItemForm.ctrlBasePrice.CrownBasePrice.SelectedIndex = 4;
-            gridJS = TheModule.m_PrjMachineSort.TheGrid;
-            gridJS.Row = gridJS.Rows.Fixed;
-            gridJS = TheModule.m_PrjMachineMain.TheGrid;
-            gridJS.Row = gridJS.FindRow(code, gridJS.Rows.Fixed,
-                gridJS.ColFixed + PrjMachineMainCols.ColGLjCode,
-                true, true, false);
+            TheModule.m_PrjMachineDetail.GotoMachine(this.TheGrid[this.TheGrid.Row,
+                this.TheGrid.ColFixed + PrjDMachineCalCols.ColMachineCode].ToString().Trim());
         }
     }
 

@@ -872,5 +872,17 @@ namespace ZalbeRex.PrjMachine
                 grid.Row = grid.FindRow(_detCode, grid.Rows.Fixed, grid.ColFixed + PrjMaterialCal.PrjMaterialDetailCols.ColGLjCode, true, true, false);
             }
         }
+
+        /// <summary>
+        /// 跳转到机械单价页面：机械分类回到第一行，再选中该编号的机械
+        /// </summary>
+        internal void GotoMachine(string code)
+        {
+            TheItemForm.ctrlBasePrice.CrownBasePrice.SelectedIndex = 4;
+            BaseGrid grid = TheModule.m_PrjMachineSort.TheGrid;
+            grid.Row = grid.Rows.Fixed;
+            grid = TheModule.m_PrjMachineMain.TheGrid;
+            grid.Row = grid.FindRow(code, grid.Rows.Fixed, grid.ColFixed + PrjMachineMainCols.ColGLjCode, true, true, false);
+        }
     }
 }
