@@ -239,8 +239,8 @@ namespace ZalbeRex.PrjStepGys
             Node thisNode = TheGrid.Rows[row].Node.GetNode(NodeTypeEnum.LastChild);
             if (thisNode != null)
             {
-                string[] strs = new string[] { thisNode.Row[TheGrid.ColFixed + PrjStepGysCols.colTreeCode].ToString() };
-                treecodei = int.Parse(strs[0].Substring(strs[0].Length - 4, 4)) + 1;
+                string lastCode = thisNode.Row[TheGrid.ColFixed + PrjStepGysCols.colTreeCode].ToString();
+                treecodei = int.Parse(lastCode.Substring(lastCode.Length - 4, 4)) + 1;
             }
 
             OpenFileDialog ofd = new OpenFileDialog();
