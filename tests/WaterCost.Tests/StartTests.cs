@@ -30,44 +30,48 @@ namespace WaterCost.Tests
             return form.GetType().Name + ":" + form.Text + ":" + (text == null ? "" : text.GetValue(form));
         }
 
-        // Runs body on an STA thread while a timer writes down each modal form other than main
-        // that opens, and closes it. Exceptions that Windows Forms hands to ThreadException are
-        // written down as well.
-        internal static List<string> Run(Func<Form> main, Action<Form> body, int seconds)
+        // Runs body on an STA thread with a timer that calls tick from its message loops.
+        internal static void OnUiThread(Action body, Action tick, int seconds)
         {
-            var seen = new List<string>();
             Exception failure = null;
             var thread = new Thread(() =>
             {
-                try
-                {
-                    Form form = main();
-                    var answer = new System.Windows.Forms.Timer { Interval = 100 };
-                    answer.Tick += delegate
-                    {
-                        foreach (Form open in Application.OpenForms.Cast<Form>().ToList())
-                            if (open != form && open.Modal && open.Visible)
-                            {
-                                seen.Add(Describe(open));
-                                open.DialogResult = DialogResult.Cancel;
-                            }
-                    };
-                    ThreadExceptionEventHandler thrown = (s, e) => seen.Add("exception:" + e.Exception.GetType().Name);
-                    Application.ThreadException += thrown;
-                    answer.Start();
-                    try { body(form); }
-                    finally
-                    {
-                        answer.Dispose();
-                        Application.ThreadException -= thrown;
-                    }
-                }
+                var timer = new System.Windows.Forms.Timer { Interval = 100 };
+                timer.Tick += delegate { tick(); };
+                timer.Start();
+                try { body(); }
                 catch (Exception ex) { failure = ex; }
+                finally { timer.Dispose(); }
             });
             thread.SetApartmentState(ApartmentState.STA);
             thread.Start();
             Assert.True(thread.Join(seconds * 1000), "the forms did not close in time");
             if (failure != null) throw new Exception("failed on the UI thread", failure);
+        }
+
+        // Runs body on an STA thread while the timer writes down each modal form other than main
+        // that opens, and closes it. Exceptions that Windows Forms hands to ThreadException are
+        // written down as well.
+        internal static List<string> Run(Func<Form> main, Action<Form> body, int seconds)
+        {
+            var seen = new List<string>();
+            Form form = null;
+            ThreadExceptionEventHandler thrown = (s, e) => seen.Add("exception:" + e.Exception.GetType().Name);
+            OnUiThread(() =>
+            {
+                form = main();
+                Application.ThreadException += thrown;
+                try { body(form); }
+                finally { Application.ThreadException -= thrown; }
+            }, () =>
+            {
+                foreach (Form open in Application.OpenForms.Cast<Form>().ToList())
+                    if (open != form && open.Modal && open.Visible)
+                    {
+                        seen.Add(Describe(open));
+                        open.DialogResult = DialogResult.Cancel;
+                    }
+            }, seconds);
             return seen;
         }
 
@@ -151,50 +155,36 @@ namespace WaterCost.Tests
             Assert.Contains(seen, s => s.EndsWith(":网络锁设置文件不存在!"));
         }
 
-        // Runs a start's own Main on an STA thread. A timer made on that thread acts once in the
-        // login window, then writes down each other form that opens and closes it, dialogs first,
-        // so that Main returns.
+        // Runs a start's own Main on an STA thread. The timer acts once in the login window, then
+        // writes down each other form that opens and closes it, dialogs first, so that Main returns.
         private static List<string> RunStart(Type shell, Action<DlgLogin> inLogin)
         {
             var seen = new List<string>();
-            Exception failure = null;
-            var thread = new Thread(() =>
+            bool acted = false;
+            // Mono keeps Main's continue/quit handler on a static event: it is taken off again.
+            FieldInfo handlers = typeof(Application).GetField("ThreadException", BindingFlags.NonPublic | BindingFlags.Static);
+            object before = handlers == null ? null : handlers.GetValue(null);
+            OnUiThread(() =>
             {
-                // Mono keeps Main's continue/quit handler on a static event: it is taken off again.
-                FieldInfo handlers = typeof(Application).GetField("ThreadException", BindingFlags.NonPublic | BindingFlags.Static);
-                object before = handlers == null ? null : handlers.GetValue(null);
-                bool acted = false;
-                var answer = new System.Windows.Forms.Timer { Interval = 100 };
-                answer.Tick += delegate
-                {
-                    List<Form> open = Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToList();
-                    DlgLogin login = open.OfType<DlgLogin>().FirstOrDefault();
-                    if (login != null)
-                    {
-                        if (!acted) { acted = true; inLogin(login); }
-                        return;
-                    }
-                    bool dialog = open.Any(f => f.Modal);
-                    foreach (Form form in open)
-                    {
-                        if (!seen.Contains(form.GetType().Name)) seen.Add(form.GetType().Name);
-                        if (form.Modal) form.DialogResult = DialogResult.Cancel;
-                        else if (!dialog) form.Close();
-                    }
-                };
-                answer.Start();
                 try { shell.Assembly.EntryPoint.Invoke(null, null); }
-                catch (Exception ex) { failure = ex; }
-                finally
+                finally { if (handlers != null) handlers.SetValue(null, before); }
+            }, () =>
+            {
+                List<Form> open = Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToList();
+                DlgLogin login = open.OfType<DlgLogin>().FirstOrDefault();
+                if (login != null)
                 {
-                    answer.Dispose();
-                    if (handlers != null) handlers.SetValue(null, before);
+                    if (!acted) { acted = true; inLogin(login); }
+                    return;
                 }
-            });
-            thread.SetApartmentState(ApartmentState.STA);
-            thread.Start();
-            Assert.True(thread.Join(60000), "the start did not end in time");
-            if (failure != null) throw new Exception("failed on the UI thread", failure);
+                bool dialog = open.Any(f => f.Modal);
+                foreach (Form form in open)
+                {
+                    if (!seen.Contains(form.GetType().Name)) seen.Add(form.GetType().Name);
+                    if (form.Modal) form.DialogResult = DialogResult.Cancel;
+                    else if (!dialog) form.Close();
+                }
+            }, 60);
             return seen;
         }
 

@@ -4,7 +4,6 @@ using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Runtime.Serialization;
-using System.Threading;
 using System.Windows.Forms;
 using C1.Win.C1FlexGrid;
 using Xunit;
@@ -73,25 +72,12 @@ namespace WaterCost.Tests
         // Runs command on an STA thread; a timer hands each modal window that opens to answer.
         private static void Run(Action command, Action<Form> answer)
         {
-            Exception failure = null;
-            Thread thread = new Thread(() =>
+            StartTests.OnUiThread(command, () =>
             {
-                System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 100 };
-                timer.Tick += delegate
-                {
-                    foreach (Form open in Application.OpenForms.Cast<Form>().ToList())
-                        if (open.Modal && open.Visible)
-                            answer(open);
-                };
-                timer.Start();
-                try { command(); }
-                catch (Exception ex) { failure = ex; }
-                finally { timer.Dispose(); }
-            });
-            thread.SetApartmentState(ApartmentState.STA);
-            thread.Start();
-            Assert.True(thread.Join(60000), "the dialogs did not close in time");
-            if (failure != null) throw new Exception("failed on the UI thread", failure);
+                foreach (Form open in Application.OpenForms.Cast<Form>().ToList())
+                    if (open.Modal && open.Visible)
+                        answer(open);
+            }, 60);
         }
 
         [Fact]
