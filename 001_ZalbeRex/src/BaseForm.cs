@@ -69,20 +69,20 @@ namespace ZalbeRex
 			{
 				try
 				{
-					pnl.Visible = true;
+					pnl.Invoke(new MethodInvoker(delegate { pnl.Visible = true; }));
 					// The shared mutex makes concurrent tips wait, so only one flashes at a time.
 					mtx.WaitOne();
-					pnl.Text = message;
-					Color normalColor = pnl.BackColor;
+					Color normalColor = Color.Empty;
+					pnl.Invoke(new MethodInvoker(delegate { pnl.Text = message; normalColor = pnl.BackColor; }));
 					Boolean red = true;
 					// 24 toggles of 100 ms flash red and green for about 2.4 seconds.
 					for(int i=0;i<24;i++)
 					{
-						pnl.ForeColor =red?Color.Red:Color.Green;
+						pnl.Invoke(new MethodInvoker(delegate { pnl.ForeColor =red?Color.Red:Color.Green; }));
 						red = !red;
 						Thread.Sleep(100);
 					}
-					pnl.BackColor = normalColor;
+					pnl.Invoke(new MethodInvoker(delegate { pnl.BackColor = normalColor; }));
 
 				}
 				catch(Exception)
@@ -91,8 +91,8 @@ namespace ZalbeRex
 				}
 				finally
 				{
-					pnl.Visible = false;
-					// Runs even after an exception; the panel is touched from this worker thread.
+					pnl.Invoke(new MethodInvoker(delegate { pnl.Visible = false; }));
+					// Runs even after an exception; the panel is updated on its UI thread.
 					mtx.ReleaseMutex();
 				}
 			}
