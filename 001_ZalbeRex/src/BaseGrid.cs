@@ -244,7 +244,7 @@ namespace ZalbeRex
             {
                 EventHandler _eventHandler = new EventHandler(_ParentGrid_SelChange);
 
-                this.SelChange -= _eventHandler;
+                _ParentGrid.SelChange -= _eventHandler;
             }
             catch (Exception ee)
             {
@@ -257,7 +257,7 @@ namespace ZalbeRex
             {
                 EventHandler _eventHandler = new EventHandler(_ParentGrid_SelChange);
 
-                this.SelChange += _eventHandler;
+                _ParentGrid.SelChange += _eventHandler;
 
             }
             catch (Exception ee)
@@ -666,6 +666,8 @@ namespace ZalbeRex
 
         protected override void Dispose(bool disposing)
         {
+            if (disposing) Application.Idle -= Application_Idle;
+            base.Dispose(disposing);
         }
 
         private void BaseGrid_Disposed(object sender, EventArgs e)
@@ -1085,6 +1087,11 @@ namespace ZalbeRex
                     var bf = new BinaryFormatter();
                     bf.Binder = new ImportBinder();
                     ds = (DataSet) bf.Deserialize(fs);
+                }
+                catch (Exception ee)
+                {
+                    ExceptionFinction.HandleBaseGridExption(this, ee);
+                    return;
                 }
                 finally
                 {
@@ -1847,7 +1854,7 @@ namespace ZalbeRex
                     }
                     finally
                     {
-                        _PrjDataAccess.OnAfterBatchInserted(this, BatchTable.Rows);
+                        if (BatchTable != null) _PrjDataAccess.OnAfterBatchInserted(this, BatchTable.Rows);
                     }
                 }
             }
