@@ -136,6 +136,7 @@ namespace ZalbeRex
                 Column newColumn = this.Cols.Add();
 
                 newColumn.DataType = dataColumn.DataType;
+                newColumn.Caption = dataColumn.Ordinal < captions.Length ? captions[dataColumn.Ordinal] : "";
 
             }
 
