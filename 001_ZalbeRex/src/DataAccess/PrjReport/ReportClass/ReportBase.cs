@@ -130,7 +130,7 @@ namespace ZalbeRex.DataAccess.PrjReport.ReportClass
 			}
 			catch(Exception ex)
 			{
-
+				throw;
 			}
 		}
 		public byte[] OpenReport()
