@@ -27,7 +27,7 @@ namespace ZalbeRex.DataAccess.PrjReport.ReportClass
 						Type target=Type.GetType("ZalbeRex.DataAccess.PrjReport.ReportClass.ReportBase");
 						foreach(Type t in tt)
 						{
-							if(t.BaseType.ToString().Equals(target.ToString()))
+							if(t.BaseType!=null && t.BaseType.ToString().Equals(target.ToString()))
 							{
 								try
 								{
