@@ -49,6 +49,7 @@ namespace ZalbeRex.Dialog.DlgDic
         {
             if (disposing)
             {
+                Application.Idle -= new EventHandler(Application_Idle);
                 if (components != null)
                 {
                     components.Dispose();
@@ -219,8 +220,9 @@ namespace ZalbeRex.Dialog.DlgDic
                 ExceptionFinction.HandleOtherExption(ex, dialog);
             }
             dialog.ShowDialog();
-            if (dialog.DialogResult == DialogResult.OK)
+            if (dialog.DialogResult == DialogResult.OK && dialog.c1FlexGrid.Row >= dialog.c1FlexGrid.Rows.Fixed)
                 retureValue = dialog.c1FlexGrid[dialog.c1FlexGrid.Row, IdName];
+            dialog.Dispose();
         }
         private DataSet RefreshData()
         {
