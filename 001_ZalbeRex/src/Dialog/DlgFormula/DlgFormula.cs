@@ -273,6 +273,8 @@ namespace ZalbeRex.Dialog.DlgFormula
 				// them as names. The item list box was filled earlier, so constants do not appear
 				// there.
 				string[] ssTemp = GetConstList(ConstnFormula.ConstFormula);
+				if (this.m_StringList == null)
+					this.m_StringList = new StringCollection();
 				int i,j = ssTemp.Length;
 				for (i=0; i<=j-1; i++)
 				{
