@@ -99,8 +99,9 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
 			{
 				spares = keyWord.Trim();
 				// Percent and quote characters are stripped so the keyword cannot break the quoted
-				// LIKE literal or add its own wildcards.
-				spares = spares.Replace("%","").Replace("'","");
+				// LIKE literal or add its own wildcards. [ and * are bracketed, so LIKE matches them
+				// as plain characters.
+				spares = spares.Replace("%","").Replace("'","").Replace("[","[[]").Replace("*","[*]");
 
 				// Without SoSoFind, LIKE has no wildcards and only exact matches on code, spelling
 				// or name pass.
