@@ -116,6 +116,6 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
         /// <summary>
         /// 其他
         /// </summary>
-        public static readonly int Other = 16;
+        public static readonly int Other = 256;
     }
 }
