@@ -328,21 +328,23 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
                             updateValue = (double[])ie.Value;
                         else if (type1 == 3)
                             matValue = (string[])ie.Value;
-                        ie.MoveNext();
-                        for (int i1 = index + 1; i1 < MainChange.Count; i1++)
+                        bool more = ie.MoveNext();
+                        bool found = false;
+                        for (int i1 = index + 1; more && i1 < MainChange.Count; i1++)
                         {
                             string keywayid = ie.Key.ToString();
                             if (!keywayid.Remove(keywayid.Length - 2, 2).Equals(wayid))
                             {
-                                ie.MoveNext();
+                                more = ie.MoveNext();
                             }
                             else
                             {
                                 index = i1;
+                                found = true;
                                 break;
                             }
                         }
-                        int type2 = CommonCSharp.Function.ToInt(ie.Key.ToString().Remove(0, ie.Key.ToString().Length - 1), -1, false);
+                        int type2 = found ? CommonCSharp.Function.ToInt(ie.Key.ToString().Remove(0, ie.Key.ToString().Length - 1), -1, false) : -1;
                         if (type2 == 1)
                         {
                             fieldValue = (string[])ie.Value;
@@ -352,20 +354,22 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
                             updateValue = (double[])ie.Value;
                         else if (type2 == 3)
                             matValue = (string[])ie.Value;
-                        ie.MoveNext();
-                        for (int i1 = index + 1; i1 < MainChange.Count; i1++)
+                        more = found && ie.MoveNext();
+                        found = false;
+                        for (int i1 = index + 1; more && i1 < MainChange.Count; i1++)
                         {
                             string keywayid = ie.Key.ToString();
                             if (!keywayid.Remove(keywayid.Length - 2, 2).Equals(wayid))
                             {
-                                ie.MoveNext();
+                                more = ie.MoveNext();
                             }
                             else
                             {
+                                found = true;
                                 break;
                             }
                         }
-                        int type3 = CommonCSharp.Function.ToInt(ie.Key.ToString().Remove(0, ie.Key.ToString().Length - 1), -1, false);
+                        int type3 = found ? CommonCSharp.Function.ToInt(ie.Key.ToString().Remove(0, ie.Key.ToString().Length - 1), -1, false) : -1;
                         if (type3 == 1)
                         {
                             fieldValue = (string[])ie.Value;
