@@ -95,6 +95,8 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
 					DlgInputModel.labelCaption.Text += NumberSort;
 					DlgInputModel.txtModel.Text = dModel;
 					DlgInputModel.ShowDialog();
+					if(System.Windows.Forms.DialogResult.OK != DlgInputModel.DialogResult)
+						return null;
 					// The factor is the entered model divided by the row's model. For example, an
 					// input of 20 on a row with model 10 gives 2.0. A NaN result cancels the
 					// insert.
