@@ -683,7 +683,7 @@ namespace ZalbeRex.Dialog
                  this.ckb2005.Checked = false;
 
             //-added on 2016.5.17
-            BtnTestNetRockey.Enabled = RbtnNet.Checked;
+            BtnTestNetRockey.Enabled = !loginCfg.m_SoftS;
             // The same three-way choice of RockeType is made in RbtnS_CheckedChanged and should
             // stay in step with it. There the first branch sets "(LOCAL)" instead of sqlSer.
             if (loginCfg.m_SoftS == true)
