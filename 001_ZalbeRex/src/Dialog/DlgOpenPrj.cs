@@ -135,6 +135,7 @@ namespace ZalbeRex.Dialog
 			this.ButtonOk.Location = new System.Drawing.Point(0, 0);
 			this.ButtonOk.Name = "ButtonOk";
 			this.ButtonOk.TabIndex = 8;
+			this.ButtonOk.Click += new System.EventHandler(this.ButtonOk_Click);
 			// 
 			// tabControl1
 			// 
