@@ -337,8 +337,9 @@ namespace ZalbeRex.Dialog.EngineePrice
 			{
 				string name = dr["name"].ToString();
 				// Rows whose name has no entry get null, and rows still holding a DataRow because
-				// evaluation failed would not convert to a decimal total.
-				dr["total"] = fee[name];
+				// evaluation failed get 0, as calcluteFee returns on failure.
+				object val = fee[name];
+				dr["total"] = (val is DataRow) ? (object)0d : val;
 			}
 		}
 
