@@ -187,6 +187,13 @@ namespace ZalbeRex.Dialog.EngineePrice
 		private void RationXsSetup_Load(object sender, System.EventArgs e)
 		{
 			Application.Idle+=new EventHandler(Application_Idle);
+			this.Closed+=new EventHandler(RationXsSetup_Closed);
+		}
+
+		private void RationXsSetup_Closed(object sender, System.EventArgs e)
+		{
+			Application.Idle-=new EventHandler(Application_Idle);
+			this.Closed-=new EventHandler(RationXsSetup_Closed);
 		}
 
 		/// <summary>
