@@ -450,7 +450,7 @@ namespace ZalbeRex.Dialog
                                                             "ItemIsmainType=0", dbName);
                         SqlHelper.ExecuteNonQuery(FoundationConnstr.ConnStr, CommandType.Text,strUpdateItemMain);
 
-                        string strSql = string.Format("if exists (SELECT * FROM {0}..sysobjects where id = object_id(N'[DBO].[ItemCompare]')) Begin DELETE FROM ItemCompare END ", dbName,dbName);
+                        string strSql = string.Format("if exists (SELECT * FROM {0}..sysobjects where id = object_id(N'{0}.[DBO].[ItemCompare]')) Begin DELETE FROM {1}..ItemCompare END ", dbName,dbName);
 						SqlHelper.ExecuteNonQuery(FoundationConnstr.ConnStr, CommandType.Text,strSql);
 					}
 				}
@@ -571,6 +571,14 @@ namespace ZalbeRex.Dialog
 					Row row =m_GridItems.Rows.Add();
 					row[2]=(itemDt==null?"":itemDt.Rows[0][0].ToString());
 					row[4]=(object)dbName;
+					((RowCol)row).UserData=(object)dbName;
+					row[1]=FoundationConnstr.UserName;
+					if(dbName.Trim().StartsWith("SD"))
+						row[3]="水电概算";
+					if(dbName.Trim().StartsWith("SJ"))
+						row[3]="风电场、光伏发电工程概算";
+					if(dbName.Trim().StartsWith("GS"))
+						row[3] = "水利概算";
 					int ration=(itemDt==null?-1:(int)itemDt.Rows[0][1]);
 
 					//项目建立，更新用户项目表
@@ -779,12 +787,16 @@ namespace ZalbeRex.Dialog
             }
             //输入项目名称
             string itemName = GetInput.GetInputString(Resource.Items["INPUT"],
-                Resource.Items["ITEM_NAME_SAVEAS"], "") + "(2007)";
+                Resource.Items["ITEM_NAME_SAVEAS"], "");
+            if (itemName.Length > 0)
+                itemName += "(2007)";
             while (itemName.Length > 0 && DBUtility.ExistsItemName(itemName, ""))
             {
                 Resource.ShowMessage("ITEM_NAME_EXIT");
                 itemName = GetInput.GetInputString(Resource.Items["INPUT"],
-                    Resource.Items["ITEM_NAME_SAVEAS"], "") + "(2007)";
+                    Resource.Items["ITEM_NAME_SAVEAS"], "");
+                if (itemName.Length > 0)
+                    itemName += "(2007)";
             }
             if (itemName.Length == 0)
                 return;
