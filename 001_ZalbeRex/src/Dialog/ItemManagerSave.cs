@@ -344,6 +344,7 @@ namespace ZalbeRex.Dialog
             // Writes every row under its database name, not just edited ones, before closing.
             for ( int i = this.m_GridItemSave.Rows.Fixed; i < this.m_GridItemSave.Rows.Count; i++)
             {
+                if (m_GridItemSave[i,( GridItemSaveCols.ItemDatabaseName+1 )] == null) continue;
                 string  name = m_GridItemSave[i,( GridItemSaveCols.ItemDatabaseName+1 )].ToString(); 
                 ConfigManager.Write(getFilePath(), name , GetItemSet(i), false);
             }
@@ -477,6 +478,7 @@ namespace ZalbeRex.Dialog
         /// </summary>
         private void Copyfiles(string filePath,string SourceFilePath)
         {
+            if (string.Compare(System.IO.Path.GetFullPath(filePath), System.IO.Path.GetFullPath(SourceFilePath), true) == 0) return;
             if(System.IO.File.Exists(filePath))  System.IO.File.Delete(filePath); 
             System.IO.File.Copy(SourceFilePath, filePath ,true);
         }
