@@ -457,16 +457,16 @@ namespace ZalbeRex.Dialog.ManualConst
             // rows.
             if (this.ckbEngieerType.SelectedIndex == 2)
             {
-                string delete = "delete from PriceManualCAL where Memo like '%[工资附加费计算]%' and len(treecode)<>4 ";
+                string delete = "delete from PriceManualCAL where Memo like '%[[]工资附加费计算]%' and len(treecode)<>4 ";
                 string update = "update   PriceManualCAL  set Formula='(基本工资+辅助工资)*田间工程综合费率'" +
-                                "where Memo like '%[工资附加费计算]%' and len(treecode)=4 ";
+                                "where Memo like '%[[]工资附加费计算]%' and len(treecode)=4 ";
                 this.TheModule.ExecuteNonQuery(CommandType.Text, delete);
                 this.TheModule.ExecuteNonQuery(CommandType.Text, update);
             }
             else
             {
                 #region 工资附加费计算设置
-                string delete = "delete from PriceManualCAL where Memo like '%[工资附加费计算]%'   ";
+                string delete = "delete from PriceManualCAL where Memo like '%[[]工资附加费计算]%'   ";
                 string insertOther = "insert into  dbo.PriceManualCAL " +
                     "( TreeCode, GLjCode, UserCode, Name, Unit, Formula,  Price, IsPrice, Memo) " +
                     "select TreeCode, GLjCode, UserCode, Name, Unit, Formula,  Price, IsPrice, Memo from sdfoundation.dbo.PriceManulCalFoundation  " +
