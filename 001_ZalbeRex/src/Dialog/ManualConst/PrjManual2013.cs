@@ -161,7 +161,10 @@ namespace ZalbeRex.Dialog.ManualConst
                 // The cell holds a fraction and only the drawn text changes, so 0.125 is shown as
                 // "12.5%" while the stored value stays 0.125. Fixed rows were skipped above, so
                 // header captions never reach this parse.
-                double result = double.Parse(grid[e.Row, e.Col].ToString());
+                object cell = grid[e.Row, e.Col];
+                if (cell == null || cell.ToString().Trim() == "")
+                    return;
+                double result = double.Parse(cell.ToString());
                 string str_result = (result * 100) + "%";
                 e.Text = str_result;
             }
