@@ -148,7 +148,7 @@ namespace ZalbeRex.Dialog
 			
 			double price = 0;					//价格
 			double usedOldPercent = 0;			// 残值率  
-			int yearUsed = 0;					// 使用年限
+			double yearUsed = 0;				// 使用年限
 			double WorkTimePerYear = 0;			// 年工作台时
 			double LifeWorkTime = 0;			// 寿命台时  = 年工作台时 * 使用年限
 			double BaseUsedOldFee = 0;			// 基本折旧费  = 价格 * (1- 残值率(%))/寿命台时
@@ -163,25 +163,25 @@ namespace ZalbeRex.Dialog
 			double FirstFee = 0;				// 一类费用  = 基本折旧费 + 修理费+ 安拆费 + 替换设备费
 
 
-			// Each read parses the cell text, so an empty or non-numeric cell in any of these
-			// columns throws. Nothing in this method catches it.
-			price					= double.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.price].ToString() );
-			usedOldPercent			= double.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.usedOldPercent].ToString() )  ;
-			// Service years are parsed as an integer, so a value with decimals makes int.Parse
-			// throw.
-			yearUsed				= int.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.yearUsed].ToString() );
-			WorkTimePerYear			= double.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.WorkTimePerYear].ToString() );
-			LifeWorkTime			= double.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.LifeWorkTime].ToString() );
-			BaseUsedOldFee			= double.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.BaseUsedOldFee].ToString() );
-			RepariFee				= double.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.RepariFee].ToString() );
-			BigRepairTimes			= double.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.BigRepairTimes].ToString() );
-			RepairFeePercentOnetime	= double.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.RepairFeePercentOnetime].ToString() );
-			RepairFeePercentAllTime	= double.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.RepairFeePercentAllTime].ToString() );
-			ChangeMachineFee		= double.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.ChangeMachineFee].ToString() );
-			ChangeMachineFeePercent = double.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.ChangeMachineFeePercent].ToString() );
-			FixAndUnFixFee			= double.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.FixAndUnFixFee].ToString() );
-			FixAndUnFixFeePercent	= double.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.FixAndUnFixFeePercent].ToString() );
-			FirstFee				= double.Parse(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.FirstFee].ToString() );
+			// Each read parses the cell text; an empty or non-numeric cell in any of these
+			// columns is read as 0.
+			price					= ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.price]);
+			usedOldPercent			= ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.usedOldPercent])  ;
+			// Service years are parsed as a number, so a value with decimals is kept as
+			// entered.
+			yearUsed				= ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.yearUsed]);
+			WorkTimePerYear			= ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.WorkTimePerYear]);
+			LifeWorkTime			= ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.LifeWorkTime]);
+			BaseUsedOldFee			= ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.BaseUsedOldFee]);
+			RepariFee				= ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.RepariFee]);
+			BigRepairTimes			= ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.BigRepairTimes]);
+			RepairFeePercentOnetime	= ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.RepairFeePercentOnetime]);
+			RepairFeePercentAllTime	= ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.RepairFeePercentAllTime]);
+			ChangeMachineFee		= ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.ChangeMachineFee]);
+			ChangeMachineFeePercent = ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.ChangeMachineFeePercent]);
+			FixAndUnFixFee			= ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.FixAndUnFixFee]);
+			FixAndUnFixFeePercent	= ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.FixAndUnFixFeePercent]);
+			FirstFee				= ParseCell(grid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.FirstFee]);
 
 			// Derived first because every fee below divides by it. Example: 2000 hours a year × 10
 			// years gives 20000 hours.
@@ -217,6 +217,14 @@ namespace ZalbeRex.Dialog
 			TheGrid[e.Row, grid.ColFixed+PrjComputeMachineFeeCol.LifeWorkTime, true] = LifeWorkTime;
 		}
 		
+		private static double ParseCell(object value)
+		{
+			double result;
+			if (value != null && double.TryParse(value.ToString(), out result))
+				return result;
+			return 0;
+		}
+
 		/// <summary>
 		/// showsing the filter
 		/// </summary>
