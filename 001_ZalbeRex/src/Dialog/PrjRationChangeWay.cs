@@ -702,10 +702,10 @@ namespace ZalbeRex.Dialog
 		{
 			BaseGrid mainGrid = this.TheGrid.ParentGrid;
 			string wayIDSring ="(";
+			if(mainGrid.Rows.Count <= mainGrid.Rows.Fixed)	return "";
 			for(int i = mainGrid.Rows.Fixed ; i< mainGrid.Rows.Count ; i++)
 				wayIDSring =wayIDSring+mainGrid[i , mainGrid.Cols.Fixed +(int) PrjRationChangeMainCol.CalMainID].ToString()+",";
-			// Drops the trailing comma; with no main rows only "(" remains and becomes "()", which
-			// is not a valid IN list.
+			// Drops the trailing comma.
 			wayIDSring =wayIDSring.Remove(wayIDSring.Length -1 ,1);
 			wayIDSring = wayIDSring +")";
 			
