@@ -152,6 +152,9 @@ namespace ZalbeRex.Dialog.RationChange
 			}
 			catch(Exception ce)
 			{
+				System.Windows.Forms.MessageBox.Show(ce.Message,"提示",
+					System.Windows.Forms.MessageBoxButtons.OK,System.Windows.Forms.MessageBoxIcon.Error);
+				this.btnOK.Enabled=false;
 			}
 			this.m_GridItems.AutoSizeCols();
 			// Column 0 is the fixed row-header column, so data columns start at 1.
