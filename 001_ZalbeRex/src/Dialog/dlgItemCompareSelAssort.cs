@@ -222,7 +222,7 @@ namespace ZalbeRex.Dialog
 		}
 		private void m_Grid_BeforeEdit(object sender, C1.Win.C1FlexGrid.RowColEventArgs e)
 		{
-			if(e.Row>m_Grid.Rows.Fixed)
+			if(e.Row>=m_Grid.Rows.Fixed)
 			{
 				// Only the IsSel check box column is editable.
 				if(e.Col!=1 )
