@@ -217,20 +217,22 @@ namespace ZalbeRex.Dialog
             // Prices scale by the leading numbers of both units: 2500 per 100m3 on an item in m3
             // gives 2500/(100/1) = 25.
             double  constunit = GetPreNumberUnit(sbUnit);
-            double curunit=GetPreNumberUnit(_unit);
+            double curunit = _unit == null ? 1 : GetPreNumberUnit(_unit);
             SelPrice = double.Parse(m_Grid [rowIndex ,7].ToString())/(constunit/curunit);
             // Values at or below 1 keep four decimals (0.12345 becomes 0.1235); larger ones keep
             // two.
             SelPrice = SelPrice <= 1 ? Math.Round(SelPrice, 4) : Math.Round(SelPrice, 2);
             // A rate price (unit %) fits only a % item, and the next check enforces the reverse.
-            // The output fields above are already written when either check rejects.
+            // The output fields above are reset when either check rejects.
             if (_unit!=null&&sbUnit.Trim().Equals("%") && !_unit.ToString().Trim().Equals("%"))
                {
+                SelPriceID = -2; SelCode = ""; SelPrice = 0.0;
                 MessageBox.Show("不能在该清单项套入费率表示的单价！", "警告！", MessageBoxButtons.OK);
                 return;
                }
             if (_unit != null && !sbUnit.Trim().Equals("%") && _unit.ToString().Trim().Equals("%"))
             {
+                SelPriceID = -2; SelCode = ""; SelPrice = 0.0;
                 MessageBox.Show("不能替换清单中的比例项！", "警告！", MessageBoxButtons.OK);
                 return;
             }
