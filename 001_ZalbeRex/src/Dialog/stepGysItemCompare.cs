@@ -725,16 +725,22 @@ namespace ZalbeRex.Dialog
 			// procedures in whichever database the connection currently uses.
 			if (_PMoudle.m_PrjProperty.RationSortID==100) //2007
 				StrSql="PR_Report_totalGys_2007";
-			for(int i=0;i<=this._CompareDataBaseName.Length-1;i++)
+			try
 			{
-				// The shared connection is switched to each scheme's database in turn, because the
-				// procedure runs in the current database.
-				_PMoudle.Connection.ChangeDatabase(_CompareDataBaseName[i]);
-				_DtCompareDataBaseName[i]=_PMoudle.ExecuteDataset(CommandType.StoredProcedure,StrSql).Tables[0];
+				for(int i=0;i<=this._CompareDataBaseName.Length-1;i++)
+				{
+					// The shared connection is switched to each scheme's database in turn, because the
+					// procedure runs in the current database.
+					_PMoudle.Connection.ChangeDatabase(_CompareDataBaseName[i]);
+					_DtCompareDataBaseName[i]=_PMoudle.ExecuteDataset(CommandType.StoredProcedure,StrSql).Tables[0];
+				}
 			}
-			// The connection is switched back to the first scheme so the template query and later
-			// calls run there.
-			_PMoudle.Connection.ChangeDatabase(_CompareDataBaseName[0]);
+			finally
+			{
+				// The connection is switched back to the first scheme so the template query and later
+				// calls run there.
+				_PMoudle.Connection.ChangeDatabase(_CompareDataBaseName[0]);
+			}
              
 			string strSql="SELECT  '' as Code,'' as Name " +     
 				",cast(0 as decimal(18,2)) as Total" ;
@@ -772,12 +778,18 @@ namespace ZalbeRex.Dialog
 			if (_PMoudle.m_PrjProperty.RationSortID>=500) //2007
 				StrSql="PR_Report_FinalAll";
 
-			for(int i=0;i<=this._CompareDataBaseName.Length-1;i++)
+			try
 			{
-				_PMoudle.Connection.ChangeDatabase(_CompareDataBaseName[i]);
-				_DtCompareDataBaseName[i]=_PMoudle.ExecuteDataset(CommandType.StoredProcedure,StrSql).Tables[0];
+				for(int i=0;i<=this._CompareDataBaseName.Length-1;i++)
+				{
+					_PMoudle.Connection.ChangeDatabase(_CompareDataBaseName[i]);
+					_DtCompareDataBaseName[i]=_PMoudle.ExecuteDataset(CommandType.StoredProcedure,StrSql).Tables[0];
+				}
 			}
-			_PMoudle.Connection.ChangeDatabase(_CompareDataBaseName[0]);
+			finally
+			{
+				_PMoudle.Connection.ChangeDatabase(_CompareDataBaseName[0]);
+			}
 			string strSql="SELECT  '' as Code,'' as Name " +     
 				",cast(0 as decimal(18,2)) as Total" +
 				",cast(0 as decimal(18,2)) as FixtureTotal" +
