@@ -238,8 +238,9 @@ namespace ZalbeRex.FetchFee
 
 
                 }
-                catch (System.Exception)
+                catch (System.Exception ex)
                 {
+                    MessageBox.Show(ex.Message);
 
                 }
             }
@@ -443,13 +444,13 @@ namespace ZalbeRex.FetchFee
                     gridRow[colFixed + PrjFetchFeedetailCols.ColUnit] = "元";
                 if (gridRow[colFixed + PrjFetchFeedetailCols.ColName] == null)
                     gridRow[colFixed + PrjFetchFeedetailCols.ColName] = "未命名";
+                // New items are printed by default.
+                gridRow[PrjFetchFeedetailCols.ColIsShow + colFixed] = 1;
                 MapC1Row2DataRow(gridRow, dRow, colFixed);
             }
             // The item is tied to the group currently selected in the parent grid; parentGridRow
             // must not be null.
             dRow[PrjFetchFeedetailCols.ColFeeSortID] = parentGridRow[parentColFixed + PrjFetchFeeCols.ColFeeSortID];
-            // New items are printed by default.
-            gridRow[PrjFetchFeedetailCols.ColIsShow + colFixed] = 1;
         }
         /// <summary>
         /// 删除行后重新检查取费公式
