@@ -40,7 +40,7 @@ namespace ZalbeRex
 		
 		public override int GetHashCode()
 		{
-			return base.GetHashCode ();
+			return form != null ? form.GetHashCode () : base.GetHashCode ();
 		}
 
         
