@@ -650,16 +650,16 @@ namespace ZalbeRex.Foundation.Dialog.DlgInsertDetail
         {
             set
             {
-                // Indexes 2 to 8 follow the column order built in Connection, shifted by the fixed
+                // Indexes 2 to 9 follow the column order built in Connection, shifted by the fixed
                 // column 0. Columns are hidden by width 0, and passing true later does not widen
                 // them again.
                 if (!value.ShowID) m_SelectedGrid.Cols[2].Width = 0;
                 if (!value.ShowName) m_SelectedGrid.Cols[3].Width = 0;
                 if (!value.ShowUnit) m_SelectedGrid.Cols[4].Width = 0;
                 if (!value.ShowPrice) m_SelectedGrid.Cols[5].Width = 0;
-                if (!value.ShowAmount) m_SelectedGrid.Cols[6].Width = 0;
-                if (!value.ShowType) m_SelectedGrid.Cols[7].Width = 0;
-                if (!value.ShowEdrl) m_SelectedGrid.Cols[8].Width = 0;
+                if (!value.ShowAmount) m_SelectedGrid.Cols[7].Width = 0;
+                if (!value.ShowType) m_SelectedGrid.Cols[8].Width = 0;
+                if (!value.ShowEdrl) m_SelectedGrid.Cols[9].Width = 0;
             }
         }
 
@@ -958,10 +958,10 @@ namespace ZalbeRex.Foundation.Dialog.DlgInsertDetail
         {
             try
             {
-                // The edit is blocked only when the cell's current value parses to 0. A null or
-                // non-numeric cell throws, the exception goes to the handler, and the edit goes
+                // The edit is blocked only when the row's GljType value parses to 0. A null or
+                // non-numeric value throws, the exception goes to the handler, and the edit goes
                 // ahead.
-                int _GljType = int.Parse(m_SelectedGrid[e.Row, e.Col].ToString());
+                int _GljType = int.Parse(m_SelectedGrid[e.Row, "GljType"].ToString());
                 if (_GljType == 0) e.Cancel = true;
             }
             catch (System.Exception _e)
