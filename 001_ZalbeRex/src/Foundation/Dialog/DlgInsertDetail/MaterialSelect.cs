@@ -124,6 +124,8 @@ namespace ZalbeRex.Foundation.Dialog.DlgInsertDetail
                 // Removing % and ' keeps the keyword from adding wildcards or ending the quoted
                 // literal in the RowFilter expression.
                 tmp = tmp.Replace("%", "").Replace("'", "");
+                // [ and * are wrapped in brackets so LIKE matches them as plain characters.
+                tmp = tmp.Replace("[", "[[]").Replace("*", "[*]");
                 // Fuzzy search wraps the keyword in wildcards, so "sn" becomes "%sn%". Otherwise
                 // LIKE must match the whole code, name or pinyin.
                 if (SoSoFind) tmp = "%" + tmp + "%";
