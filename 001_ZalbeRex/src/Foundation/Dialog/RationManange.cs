@@ -32,6 +32,7 @@ namespace ZalbeRex.Foundation.Dialog {
 
         protected override void Dispose(bool disposing) {
             if(disposing) {
+                System.Windows.Forms.Application.Idle -= new System.EventHandler(Application_Idle);
                 if(components != null) {
                     components.Dispose();
                 }
@@ -271,7 +272,7 @@ namespace ZalbeRex.Foundation.Dialog {
                     ButtonMoveDown.Visible = true;
                     ButtonMoveUp.Visible = true;
                     ButtonDelete.Visible = true;
-                    ButtonOpen.Enabled = true;
+                    ButtonOpen.Enabled = false;
                     ButtonMoveDown.Enabled = true;
                     ButtonMoveUp.Enabled = true;
                     ButtonDelete.Enabled = true;
