@@ -525,6 +525,13 @@ namespace ZalbeRex.Foundation.Dialog
 				// Removing "%" and "'" keeps the typed text from adding wildcards or closing the
 				// quoted LIKE pattern, e.g. "ab%c'" becomes "%abc%".
 				strValue = strValue.Replace("%", "").Replace("'", "");
+				StringBuilder sbValue = new StringBuilder();
+				foreach (char c in strValue)
+				{
+					if (c == '*' || c == '[' || c == ']') sbValue.Append('[').Append(c).Append(']');
+					else sbValue.Append(c);
+				}
+				strValue = sbValue.ToString();
 				strValue = "%" + strValue + "%";		
 
 				 // A row passes if the text appears anywhere in Spell, GljCode or Name.
