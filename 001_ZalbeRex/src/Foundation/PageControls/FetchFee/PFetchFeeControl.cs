@@ -105,9 +105,9 @@ namespace ZalbeRex.Foundation.PageControls.FetchFee
             {
                 object O = this.m_GridFetchFee[this.m_GridFetchFee.Row, this.m_GridFetchFee.ColFixed + FPrjFetchFeeMainCols.ColCalFormula];
 
-                // Throws if the formula cell holds null; the catch passes that to the shared
-                // handler instead of crashing the page.
-                this.txtFormual.Text = O.ToString();
+                // An empty formula cell shows as blank text; the catch passes other errors to the
+                // shared handler instead of crashing the page.
+                this.txtFormual.Text = Convert.ToString(O);
             }
             catch (System.Exception Err)
             {
