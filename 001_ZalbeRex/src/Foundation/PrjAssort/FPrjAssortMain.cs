@@ -255,7 +255,7 @@ namespace ZalbeRex.Foundation.PrjAssort
                 {
                     strid += dt.Rows[i][0].ToString() + ",";
                 }
-                // With no rows this Substring throws, the catch swallows it and the previous
+                // With no rows this Substring throws, the catch reports it and the previous
                 // RowFilter stays.
                 strid = strid.Substring(0, strid.Length - 1);
                 if (!IsClikedUnSort)
@@ -267,8 +267,9 @@ namespace ZalbeRex.Foundation.PrjAssort
                 // Filters the view only; the loaded table still holds every mix.
                 this._set.Tables[0].DefaultView.RowFilter = m_Filter.ToString();
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                ExceptionFinction.HandleBaseGridExption(grid, ex);
             }
         }
         public override void UpdateCommandsStatus()
