@@ -140,6 +140,7 @@ namespace ZalbeRex.Foundation.PrjFetchFee
 					gridRow[colFixed + PrjFetchFeedetailCols.ColUnit]  = "元";
 				if ( gridRow[colFixed + PrjFetchFeedetailCols.ColName] == null )
 					gridRow[colFixed + PrjFetchFeedetailCols.ColName]  = "未命名";
+				gridRow [PrjFetchFeedetailCols.ColIsShow + colFixed] = 1;
 				MapC1Row2DataRow(gridRow, dRow, colFixed);
 			}
 			// Every newly inserted row is marked as shown (printed).
