@@ -39,12 +39,18 @@ namespace ZalbeRex.Function
 				return;
 			//获得数据
 			TheClipFormat = grid.TheClipFormatFormatEnum;
-			// Only one of the two module fields is set here, so the other keeps whatever an
-			// earlier copy left in it.
+			// Only one of the two module fields is set here; the other is cleared so it keeps
+			// nothing from an earlier copy.
 			if (grid.PrjDataAccess.TheModule == null)
+			{
+				TheModule = null;
 				TheModuleFoundation = grid.PrjDataAccess.TheModuleFoundation;
+			}
 			else
+			{
+				TheModuleFoundation = null;
 				TheModule = grid.PrjDataAccess.TheModule;
+			}
 
 			TheTypeFormat = ClipBoardObjectTypeEnum.DataSet;
 			TheData = null;
