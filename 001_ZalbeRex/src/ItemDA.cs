@@ -57,15 +57,15 @@ namespace ZalbeRex
 		}
 
 		/// <summary>
-		/// Reads the first matching itemparm row with no flag filter, so any row for the id can be
-		/// picked. Returns null for a blank id or when no row matches.
+		/// Reads the first matching itemparm row that is not a fee, transport or compensation row.
+		/// Returns null for a blank id or when no row matches.
 		/// </summary>
 		public ClayTemp GetClayTemp(OleDbConnection cn, string id)
 		{
 			string cmdText;
 			if (id == null || id.Trim() == "")
 				return null;
-			cmdText = "select parmvalue from itemparm where id=?";
+			cmdText = "select parmvalue from itemparm where id=? and (flag is null or flag not in ('FeeSet','TransSze','Compen'))";
 			OleDbCommand cmd = new OleDbCommand("", cn);
 			cmd.CommandType = CommandType.Text;
 			cmd.CommandText = cmdText;
