@@ -222,9 +222,17 @@ namespace ZalbeRex.PageControls.EngineePrice
         private void m_GridAppend_DoubleClick(object sender, EventArgs e)
         {
             BaseGrid grd = ThePriceGrid; 
-            // There is no try/catch here, so a parse failure on the price cell escapes this
-            // handler.
-            int priceid = int.Parse(grd[grd.Row, grd.ColFixed +PrjPriceCols.PriceID].ToString());                          
+            // If the price cell cannot be read as an integer, the handler ends before anything is
+            // inserted.
+            int priceid;
+            try
+            {
+                priceid = int.Parse(grd[grd.Row, grd.ColFixed +PrjPriceCols.PriceID].ToString());
+            }
+            catch (Exception)
+            {
+                return;
+            }
             // Supplementary norms use the module's global ration sort and a fixed amount of 1, not
             // values taken from the selected row.
             int sort = theRation.TheModule.m_prjPriceFoundation.TheGlobalRationSort.ID;
