@@ -430,9 +430,8 @@ namespace ZalbeRex.PageControls.EngineePrice
 				strSql=string.Format(strSql,priceCode.Replace("'","''"));				
 				DataTable dtPrice	= ItemForm.m_PrjModule.ExecuteDataset(CommandType.Text,strSql).Tables[0];
 				// The loop walks backwards so that RemoveItem does not shift rows still to be
-				// checked. It stops above Rows.Fixed, so the first data row is never tested or
-				// removed.
-				for (int i=m_GridPrice.Rows.Count-1; i>m_GridPrice.Rows.Fixed; i--)
+				// checked. It runs down to Rows.Fixed, so the first data row is tested as well.
+				for (int i=m_GridPrice.Rows.Count-1; i>=m_GridPrice.Rows.Fixed; i--)
 				{
 					int PriceID=CommonCSharp.Function.ToInt(m_GridPrice[i,m_GridPrice.ColFixed + PrjPriceCols.PriceID],-1,false);
 					bool bRet=true;
