@@ -431,7 +431,7 @@ namespace ZalbeRex.PageControls.FetchFee
                     }
                     catch (Exception ex)
                     {
-
+                        MessageBox.Show(ex.Message);
                     }
                 }
             }
