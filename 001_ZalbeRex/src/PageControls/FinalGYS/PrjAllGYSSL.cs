@@ -419,12 +419,13 @@ namespace ZalbeRex.PageControls.FinalGYS
             try
             {
      
-                // Exceptions from ComputEnd are caught and discarded, so a failed calculation does
+                // Exceptions from ComputEnd are caught and reported, so a failed calculation does
                 // not stop the page.
                 m_ItemForm.m_PrjModule.m_prjMoneyFinalSL.ComputEnd();
             }
-            catch (Exception )
+            catch (Exception e)
             {
+                MessageBox.Show(e.Message);
             }
             finally
             {
