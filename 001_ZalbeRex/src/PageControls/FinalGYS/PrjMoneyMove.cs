@@ -418,9 +418,11 @@ namespace ZalbeRex.PageControls.FinalGYS
             base.DataFromSource2UI();
             Cursor.Current = Cursors.WaitCursor;
 
+            IsFisrt = true;
             this.nupFoundation.Value = m_moneyFlowSetUp.FoundationLevel;
             this.nupPeople.Value = m_moneyFlowSetUp.PeopleLevel;
             this.nupdepend.Value = m_moneyFlowSetUp.DependentLevel;
+            IsFisrt = false;
             this.m_MoneyMove.UpdateData(true, null, null);
             this.m_MoneyMove.Row = this.m_MoneyMove.Rows.Fixed;
 
@@ -579,8 +581,9 @@ namespace ZalbeRex.PageControls.FinalGYS
         {
             base.EnableAllowEdit();
 
-            // nupPeople is not included here or in DisableAllowEdit.
+            // nupPeople is included here and in DisableAllowEdit.
             this.nupdepend.Enabled = true;
+            this.nupPeople.Enabled = true;
             this.nupFoundation.Enabled = true;
             this.btnCreat.Enabled = true;
         }
@@ -588,14 +591,15 @@ namespace ZalbeRex.PageControls.FinalGYS
         {
             base.DisableAllowEdit();
             this.nupdepend.Enabled = false;
+            this.nupPeople.Enabled = false;
             this.nupFoundation.Enabled = false;
             this.btnCreat.Enabled = false;
         }
         void nupdepend_ValueChanged(object sender, EventArgs e)
         {
-            // Only the first ValueChanged after LoadInitial is swallowed, whichever of the three
-            // spinners raises it. After that, every change saves the settings and regenerates the
-            // cash flow straight away.
+            // Only the first ValueChanged raised while the stored levels are loaded into the
+            // spinners is swallowed, whichever of the three raises it. After loading, every change
+            // saves the settings and regenerates the cash flow straight away.
             if (IsFisrt)
             {
                 IsFisrt = false;
