@@ -59,7 +59,7 @@ namespace ZalbeRex.PageControls.FinalGYS
         private System.Windows.Forms.Label lblComputeCashFlow;
         /// <summary>
         /// Set in LoadInitial and cleared by the first ValueChanged that nupdepend_ValueChanged
-        /// receives.
+        /// receives, or once DataFromSource2UI has loaded the levels.
         /// </summary>
         bool IsFisrt = false;
         #region 组件设计器生成的代码
@@ -438,6 +438,7 @@ namespace ZalbeRex.PageControls.FinalGYS
             nupPeople.Value = m_moneyFlowSetUp.PeopleLevel;
             nupdepend.Value = m_moneyFlowSetUp.DependentLevel;
             nupLevel.Value = m_moneyFlowSetUp.GYSlevel;
+            IsFisrt = false;
 
            
 
