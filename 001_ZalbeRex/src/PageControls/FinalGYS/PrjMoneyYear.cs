@@ -506,8 +506,8 @@ namespace ZalbeRex.PageControls.FinalGYS
 
 		/// <summary>
 		/// Order matters: summary rows' yearly records are cleared first, then the prepare steps
-		/// with arguments 4 and 6 run, then the closing year computation. Any failure is swallowed,
-		/// so the page gives no sign of it.
+		/// with arguments 4 and 6 run, then the closing year computation. Any failure is shown
+		/// to the user in a message box.
 		/// </summary>
 		protected override void FuncCalcluteAll()
 		{
@@ -519,8 +519,9 @@ namespace ZalbeRex.PageControls.FinalGYS
                 this.ItemForm.m_PrjModule.ExecuteNonQuery(CommandType.Text, "[DBO].[GS_MoneyYear_Fixture_computePrepare] 6");
                 this.ItemForm.m_PrjModule.ExecuteNonQuery(CommandType.Text, "[DBO].[Gs_Compute_TableYear_End]");
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                MessageBox.Show(ex.Message);
 
             }
 		}
