@@ -526,9 +526,9 @@ namespace ZalbeRex.PageControls.FinalGYS
                 m_ItemForm.m_PrjModule.ExecuteNonQuery(CommandType.Text, sql);
                 m_ItemForm.m_PrjModule.ExecuteNonQuery(CommandType.Text, "[DBO].[Gs_Compute_TableYear_End]");
             }
-            catch (System.Exception)
+            catch (System.Exception myException)
             {
-
+                MessageBox.Show(myException.Message);
             }
         }
         private void nupLevel_ValueChanged(object sender, EventArgs e)
