@@ -588,14 +588,17 @@ namespace ZalbeRex.PageControls.Machine
                 this.m_Machine_Main.UpdateData(true, null, null);
                 m_Machine_Tree.Row = nMachineSortRow;
 
-                m_Machine_Main.Row = nMachineMainRow;
                 // The code of the restored main row is read back and used as the key for reloading
-                // the detail grid. If the main grid now has fewer rows than before, this index can
-                // be out of range, and the empty catch below ends the refresh without a message.
-                object sGljCode = this.m_Machine_Main.Rows[nMachineMainRow][this.m_Machine_Main.ColFixed + PrjMachineMainCols.ColGLjCode];
+                // the detail grid. If the main grid now has fewer rows than before, or no row was
+                // selected, the row and detail restore is skipped.
+                if (nMachineMainRow >= this.m_Machine_Main.Rows.Fixed && nMachineMainRow < this.m_Machine_Main.Rows.Count)
+                {
+                    m_Machine_Main.Row = nMachineMainRow;
+                    object sGljCode = this.m_Machine_Main.Rows[nMachineMainRow][this.m_Machine_Main.ColFixed + PrjMachineMainCols.ColGLjCode];
 
-                m_machine_Detail.UpdateData(true, sGljCode, null);
-                m_machine_Detail.Row = nMachineDetailRow;
+                    m_machine_Detail.UpdateData(true, sGljCode, null);
+                    m_machine_Detail.Row = nMachineDetailRow;
+                }
                 m_Machine_Main.PrjDataAccess.TheDataTable.DefaultView.RowFilter = sText;//刷新之后还原主控件的数据过滤器
                 this.m_machine_Detail.isFresh = false;
                 // The detail sum is recomputed last, once the detail rows and the main filter are
@@ -652,9 +655,9 @@ namespace ZalbeRex.PageControls.Machine
                 sql = string.Format(sql, strfindgster.Replace("'", "''"));
                 DataTable dt = ItemForm.m_PrjModule.ExecuteDataset(CommandType.Text, sql).Tables[0];
                 // Walks rows bottom-up so RemoveItem does not shift indexes still to be visited.
-                // The loop stops before reaching Rows.Fixed, so the first data row directly under
-                // the header is never tested or removed.
-                for (int rowindex = m_Machine_Main.Rows.Count - 1; rowindex > m_Machine_Main.Rows.Fixed; rowindex--)
+                // The loop runs down to Rows.Fixed, so the first data row directly under the
+                // header is tested as well.
+                for (int rowindex = m_Machine_Main.Rows.Count - 1; rowindex >= m_Machine_Main.Rows.Fixed; rowindex--)
                 {                    
                     string strgljcode = m_Machine_Main[rowindex, m_Machine_Main.ColFixed + PrjMachineMainCols.ColGLjCode].ToString();
                     bool flag = true;
