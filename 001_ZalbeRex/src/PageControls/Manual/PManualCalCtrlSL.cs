@@ -968,14 +968,14 @@ namespace ZalbeRex.PageControls.Manual
                     ID = 8;
 
                 // An empty box is stored as 0, matching the load rule that shows 0 as empty.
-                // Assigning Text here raises TextChanged again, and that nested call performs the
-                // same update with 0.
-                if (ckb.Text == "")
-                    ckb.Text = "0";
+                // The box itself is left empty so the user can keep typing.
+                decimal val = 0;
+                if (ckb.Text != "")
+                    val = decimal.Parse(ckb.Text + "");
 
                 // decimal.Parse uses the current culture. Text that is not a number throws, the
                 // catch swallows it, and nothing is saved or recalculated for that keystroke.
-                ItemForm.m_PrjModule.ExecuteNonQuery(CommandType.Text, string.Format(sqlUpdata, decimal.Parse(ckb.Text + ""), ID));
+                ItemForm.m_PrjModule.ExecuteNonQuery(CommandType.Text, string.Format(sqlUpdata, val, ID));
                 //重新计算calData
                 ItemForm.m_PrjModule.m_PrjManualSL.Update2014manual0Nofresh();
                 m_GridManual.UpdateData(true, null, null);
