@@ -48,6 +48,7 @@ namespace ZalbeRex.PageControls.Material
 		{
 			if( disposing )
 			{
+				System.Windows.Forms.Application.Idle -= new EventHandler(Application_Idle);
 				if( components != null )
 					components.Dispose();
 			}
@@ -442,8 +443,7 @@ namespace ZalbeRex.PageControls.Material
             if (this.ItemForm.m_PrjModule.m_PrjProperty.RationSortID == 85000 || this.ItemForm.m_PrjModule.m_PrjProperty.RationSortID == 80000)
                 btnYZG.Visible = true;
 
-            // This is a static event and is not removed in Dispose, so the handler stays
-            // subscribed for the life of the application.
+            // This is a static event; the handler is removed in Dispose.
             System.Windows.Forms.Application.Idle += new EventHandler(Application_Idle);
         }
 
