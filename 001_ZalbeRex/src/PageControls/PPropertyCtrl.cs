@@ -1090,7 +1090,7 @@ namespace ZalbeRex.PageControls
             this.DEditTime.LostFocus += new EventHandler(DEditTime_LostFocus);
             //--
             TMemo.TextChanged += new EventHandler(TextBox_TextChanged);
-            TMemo.Leave += new EventHandler(TextBox_TextChanged);
+            TMemo.Leave += new EventHandler(TextBox_Leave);
             // --
             this.ckbISGYs.CheckedChanged += new EventHandler(ckbISGYs_CheckedChanged);
             this.ckblistMulti.CheckedChanged += new EventHandler(ckblistMulti_CheckedChanged);
@@ -1709,20 +1709,20 @@ namespace ZalbeRex.PageControls
 
         private void btn07to13_Click(object sender, EventArgs e)
         {
-            if (MessageBox.Show("转换前请备份项目，是否确定转换？", "提示", MessageBoxButtons.YesNo, MessageBoxIcon.Information) == DialogResult.Yes)
+            if (_PrjProperty.RationSortID == 100 && MessageBox.Show("转换前请备份项目，是否确定转换？", "提示", MessageBoxButtons.YesNo, MessageBoxIcon.Information) == DialogResult.Yes)
             {
                 // Only rows with rationsort 100 are changed, to 200, so running it again changes
                 // nothing.
                 string sql = "Update itemsetup set rationsort=200 where rationsort=100";
                 _PrjProperty.TheModule.ExecuteNonQuery(CommandType.Text, sql);
+                // The properties are reloaded from the database so the page shows the new ration
+                // version.
+                _PrjProperty.UpdateData(false, null, null);
+                UpdateData(true);
+                _PrjProperty.TheModule.ExecuteNonQuery(CommandType.Text, "delete  from dbo.ProjMoneyFlowDetail ");
+                // The fund-flow details were cleared, so the user must enter the ratios again.
+                MessageBox.Show("转换完毕，请重新设置资金流各项比例参数!", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information);
             }
-            // The properties are reloaded from the database so the page shows the new ration
-            // version.
-            _PrjProperty.UpdateData(false, null, null);
-            UpdateData(true);
-            _PrjProperty.TheModule.ExecuteNonQuery(CommandType.Text, "delete  from dbo.ProjMoneyFlowDetail ");
-            // The fund-flow details were cleared, so the user must enter the ratios again.
-            MessageBox.Show("转换完毕，请重新设置资金流各项比例参数!", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
 
