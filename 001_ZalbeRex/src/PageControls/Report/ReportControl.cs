@@ -1222,6 +1222,7 @@ namespace ZalbeRex.PageControls.Report
 				}
 				catch (System.Exception ex)
 				{
+					isOk = false;
 				}
 				finally
 				{
@@ -1573,7 +1574,7 @@ namespace ZalbeRex.PageControls.Report
 		{
 			string ssql="select * from ItemReports order by Name ";
 			System.Data.DataTable dt=ItemForm.m_PrjModule.ExecuteDataset(CommandType.Text,ssql).Tables[0];
-			for(int i=0;i<dt.Rows.Count-1;i++)
+			for(int i=0;i<dt.Rows.Count;i++)
 				ItemForm.m_PrjModule.ExecuteNonQuery(CommandType.Text,string.Format("update ItemReports set smallorder={0} where reportid={1}",i+1,dt.Rows[i]["reportid"].ToString()));
 		}
 		// 设置页码
