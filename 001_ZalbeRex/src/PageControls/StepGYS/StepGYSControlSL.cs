@@ -677,9 +677,9 @@ namespace ZalbeRex.PageControls.StepGYS
             SteelFix.ItemForm = ItemForm;
             TempFee.ItemForm = ItemForm;
             OtherFee.ItemForm = ItemForm;
-            // The loop bound is the number of tabs now in tblStepGys, while pages is indexed by
-            // fixed position: foundation, machine, steel, temp, other.
-            for (i = 0; i < this.tblStepGys.TabPages.Count; i++)
+            // The loop bound is the length of pages, which is indexed by fixed position:
+            // foundation, machine, steel, temp, other.
+            for (i = 0; i < pages.Length; i++)
             {
                 pages[i].CalcluteAll();
             }
