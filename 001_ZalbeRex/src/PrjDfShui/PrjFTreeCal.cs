@@ -53,6 +53,7 @@ namespace ZalbeRex.PrjDfShui
             dRow[PrjFTreeCalCols.ColIsByHand] = false;
             dRow[PrjFTreeCalCols.ColSort] = (short) 3;
 
+            if (_gridRow == null) return;
             _gridRow[colFixed + PrjFTreeCalCols.ColMaterialCode] = getAutoGljCode();
             _gridRow[colFixed + PrjFTreeCalCols.Colprice] = 0;
             _gridRow[colFixed + PrjFTreeCalCols.ColSJPercent] = 0;
