@@ -532,14 +532,13 @@ namespace ZalbeRex.PrjDfShui
             int basePriceNum = -1;
             try
             {
-                // If the TreeId does not parse it becomes -1, and then every unlinked row
-                // (BasePriceNumber -1) matches and receives this row's total.
+                // If the TreeId does not parse, no linked row is updated.
                 basePriceNum = int.Parse(grid[row, grid.Cols.Fixed + PrjSTreeCalCols.ColTreeId].ToString());
             }
             catch (Exception)
             {
 
-                basePriceNum = -1;
+                return;
             }
 
             try
