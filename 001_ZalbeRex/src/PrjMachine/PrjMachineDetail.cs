@@ -209,6 +209,7 @@ namespace ZalbeRex.PrjMachine
                         {
                             _row["单位"] = "kg";
                             _row["预算单价"] = CommonCSharp.Function.Div(_row["预算单价"], 1000);
+                            _row["基价"] = CommonCSharp.Function.Div(_row["基价"], 1000);
                             _row["数量"] = CommonCSharp.Function.Multi(_row["数量"], 1000);
                         }
                     }
@@ -312,12 +313,14 @@ namespace ZalbeRex.PrjMachine
             //删除行
             if (grid.Rows.Count <= grid.Rows.Fixed) //如果删除的是最后一行,则父表对应字段设为0,否则做次父表纪计算	
             {
-                // The limit category totals are not reset here. Only the overall limit price is
-                // set to 0.
+                // The limit category totals and the overall limit price are all set to 0.
                 grid.ParentGrid[grid.ParentGrid.Row, grid.ParentGrid.ColFixed + PrjMachineMainCols.ColOneTotol, true] = 0;
                 grid.ParentGrid[grid.ParentGrid.Row, grid.ParentGrid.ColFixed + PrjMachineMainCols.ColTwoTotol, true] = 0;
                 grid.ParentGrid[grid.ParentGrid.Row, grid.ParentGrid.ColFixed + PrjMachineMainCols.ColThreeTotol, true] = 0;
                 grid.ParentGrid[grid.ParentGrid.Row, grid.ParentGrid.ColFixed + PrjMachineMainCols.ColPrice, true] = 0;
+                grid.ParentGrid[grid.ParentGrid.Row, grid.ParentGrid.ColFixed + PrjMachineMainCols.ColOneTotolLimit, true] = 0;
+                grid.ParentGrid[grid.ParentGrid.Row, grid.ParentGrid.ColFixed + PrjMachineMainCols.ColTwoTotolLimit, true] = 0;
+                grid.ParentGrid[grid.ParentGrid.Row, grid.ParentGrid.ColFixed + PrjMachineMainCols.ColThreeTotolLimit, true] = 0;
                 grid.ParentGrid[grid.ParentGrid.Row, grid.ParentGrid.ColFixed + PrjMachineMainCols.ColPriceLimit, true] = 0;
                 return;
             }
