@@ -163,7 +163,7 @@ namespace ZalbeRex.PrjMachine
             string sql = @"SELECT max(gljcode)  FROM PriceMachine  WHERE  gljcode like '"
                 + QuoteSql(gljcode) + "%'";
             object o = TheModule.ExecuteScalar(CommandType.Text, sql);
-            if (o == null) return gljcode;
+            if (o == null || o == DBNull.Value) return gljcode;
             string oldcode = o.ToString().Trim();
 
             int n = oldcode.IndexOfAny("_".ToCharArray());
@@ -1140,7 +1140,7 @@ namespace ZalbeRex.PrjMachine
                     + "union select gljcode, Name ,2 as b  from dbo.PriceMachine where unit='元' and name like'%修%'  "
                     + "union select gljcode, Name ,3 as b  from dbo.PriceMachine where unit='元' and name like'%辅%'  "
                     + "union select gljcode, Name ,0 as b  from dbo.PriceMachine where unit='元' and  name not like'%修%' and  name not like'%折%' and  name not like'%辅%'  and   name not like'%拆%'  "
-                    + ")B  where A.detailcode=B.GljCode order by A.NUM";
+                    + ")B  where A.detailcode=B.GljCode order by Num";
 
 
                 // Each ration sort picks its own factor pair and operator; unlisted sorts use 1.15
