@@ -366,7 +366,7 @@ namespace ZalbeRex.PrjManualCal
 
 			for (int i=grid.Rows.Fixed;i<grid.Rows.Count;i++) 
 			{
-				if( i!= grid.MouseRow)
+				if( i!= e.Row)
 					grid[i,colIsPrice,true]= 0;
 				else
 					grid[i,colIsPrice,true]= 1;
