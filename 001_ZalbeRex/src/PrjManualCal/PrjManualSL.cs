@@ -357,10 +357,10 @@ namespace ZalbeRex.PrjManualCal
         /// </summary>
         public void UpdateFdCGCmanual()
         {
-            // The CASE has no ELSE, so non-manual rows whose grade is outside 124 to 130 get a
-            // null price.
+            // Non-manual rows whose grade is outside 124 to 130 keep their
+            // current price.
             string sql = String.Format(" update dbo.PriceManual set Price= case Grade when 124 then  9.46    when 125 then  6.99  when 126 then  5.44  " +
-" when 127 then  4.46     when 128 then  33.27   when 129 then  36.09    when 130 then  47.33 end  where isbyhand <>1");
+" when 127 then  4.46     when 128 then  33.27   when 129 then  36.09    when 130 then  47.33 else Price end  where isbyhand <>1");
             TheModule.ExecuteNonQuery(CommandType.Text, sql);
 
         }
