@@ -286,7 +286,7 @@ namespace ZalbeRex.PrjMaterialCal
                 // The coefficient defaults are 1, which OnDrawOwnerCell shows as blank.
                 dRow[PrjMaterialDriveFeeCols.ColTranAllPercent] = "";
                 dRow[PrjMaterialDriveFeeCols.ColPrice] = 0;
-                dRow[PrjMaterialDriveFeeCols.ColTranGoodNum] = 0;
+                dRow[PrjMaterialDriveFeeCols.ColTranGoodNum] = 1;
                 dRow[PrjMaterialDriveFeeCols.ColTranPartPercent] = "";
                 dRow[PrjMaterialDriveFeeCols.ColCarGoodNum] = 1;
                 dRow[PrjMaterialDriveFeeCols.ColOtherGoodNum] = 1;
@@ -315,8 +315,8 @@ namespace ZalbeRex.PrjMaterialCal
         public override void OnBeforeShowGrid(BaseGrid grid)
         {
             if (grid == null) return;
-            if (grid.Rows.Count < grid.Rows.Fixed) return;
-            grid.Row=grid.Rows.Fixed;
+            if (grid.Rows.Count > grid.Rows.Fixed)
+                grid.Row=grid.Rows.Fixed;
 
             grid.Cols[grid.ColFixed + PrjMaterialDriveFeeCols.Coldriveunit ].ComboList="||\uE000|元|%|根|吨|t|条";
 
@@ -372,8 +372,8 @@ namespace ZalbeRex.PrjMaterialCal
                 }
                 foreach (DataRow findRow in findRows)
                 {
-                       // Skip is the default, so for a skipped category its condition rows are not
-                       // inserted and its detail rows are inserted with the file id.
+                       // Skip is the default, so for a skipped category neither its condition rows
+                       // nor its detail rows are inserted.
                        int resultMain =ZalbeRex.Function.ImportAction.Skip;
                         if(result==ZalbeRex.Function.ImportAction.Replace||
                             result==ZalbeRex.Function.ImportAction.Insert)
@@ -405,6 +405,8 @@ namespace ZalbeRex.PrjMaterialCal
                     
                         foreach(DataRow detailrow in detailrows)
                         {
+                            if(resultMain==ZalbeRex.Function.ImportAction.Skip)
+                                break;
                             if(resultMain==ZalbeRex.Function.ImportAction.New)
                                     detailrow[PrjMaterialDriveDetailCols.ColdriveSortID]=genCode;
 
