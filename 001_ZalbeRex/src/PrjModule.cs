@@ -547,8 +547,8 @@ namespace ZalbeRex
 		public int  ExecuteNonQuery(CommandType commandType, string commandText, params SqlParameter[] commandParameters)   
 		{   
 			// All wrappers below take the process-wide lock, run the call on the shared
-			// connection, and release the lock. Any exception is discarded. A failed
-			// ExecuteNonQuery therefore returns 0, the same as a command that touched no rows.
+			// connection, and release the lock. An exception from ExecuteNonQuery is passed on to
+			// the caller, so a failure is not mistaken for a command that touched no rows.
 			try
 			{
 				LockConnection();
@@ -556,6 +556,7 @@ namespace ZalbeRex
 			}
 			catch (Exception e)
 			{
+				throw;
 			
 			}
 		    finally
@@ -580,6 +581,7 @@ namespace ZalbeRex
 			}
 			catch (Exception e)
 			{
+				throw;
 				
 			}
 		    finally
@@ -612,7 +614,7 @@ namespace ZalbeRex
 		public int   ExecuteNonQuery(string spName, params object[] parameterValues)   
 		{   
 			// Parameter values are matched to the stored procedure's parameters by position. A
-			// failure returns 0.
+			// failure is passed on to the caller.
 			try
 			{
 				LockConnection();
@@ -620,6 +622,7 @@ namespace ZalbeRex
 			}
 			catch (Exception e)
 			{
+				throw;
 				
 			}
 		    finally
@@ -638,8 +641,8 @@ namespace ZalbeRex
 		///   <returns>a   dataset   containing   the   resultset   generated   by   the   command</returns>   
 		public DataSet   ExecuteDataset(CommandType commandType, string commandText)   
 		{
-			// On failure this returns null rather than throwing, so callers must check for null
-			// before using the DataSet.
+			// On failure this passes the exception on to the caller rather than returning
+			// null.
 			try
 			{
 				LockConnection();
@@ -647,6 +650,7 @@ namespace ZalbeRex
 			}
 			catch (Exception e)
 			{
+				throw;
 				
 			}
 		    finally
@@ -675,6 +679,7 @@ namespace ZalbeRex
 			}
 			catch (Exception e)
 			{
+				throw;
 				
 			}
 		    finally
@@ -713,6 +718,7 @@ namespace ZalbeRex
 			}
 			catch (Exception e)
 			{
+				throw;
 				
 			}
 		    finally
@@ -826,8 +832,8 @@ namespace ZalbeRex
 		///   <returns>An   object   that   should   be   converted   to   the   expected   type   using   Convert.To{Type}</returns>   
 		public object   ExecuteScalar(CommandType commandType, string commandText)   
 		{
-			// Null here can mean either a failure or a query that produced no row. The caller
-			// cannot tell these apart.
+			// A failure is passed on to the caller, so null here means the query produced no
+			// row.
 			try
 			{
 				LockConnection();
@@ -835,6 +841,7 @@ namespace ZalbeRex
 			}
 			catch (Exception e)
 			{
+				throw;
 			}
 			finally
 			{
@@ -896,6 +903,7 @@ namespace ZalbeRex
 			}
 			catch (Exception e)
 			{
+				throw;
 				
 			}
 		    finally
