@@ -240,8 +240,9 @@ namespace ZalbeRex
 		/// <returns></returns>
 		public int ExecuteNonQuery(CommandType commandType, string commandText, params SqlParameter[] commandParameters)
 		{
-			// Every wrapper below follows the same pattern: lock, run, always unlock in finally,
-			// and swallow any exception.
+			// Every wrapper below follows the same pattern: lock, run, always unlock in finally;
+			// the two other non-query wrappers pass exceptions on, this one (DlgInsertRation reads
+			// a failed insert as 0 rows) and the others swallow them.
 			try
 			{
 				LockConnection();
@@ -261,7 +262,7 @@ namespace ZalbeRex
 		}
 
 		/// <summary>
-		/// execute sql command without return values;This function will deal all exceptions.
+		/// execute sql command without return values;Exceptions are passed on to the caller.
 		/// </summary>
 		/// <param name="commandType"></param>
 		/// <param name="commandText"></param>
@@ -275,6 +276,7 @@ namespace ZalbeRex
 			}
 			catch(Exception)
 			{
+				throw;
 			}
 			finally 
 			{
@@ -287,7 +289,7 @@ namespace ZalbeRex
 
 
 		/// <summary>
-		/// execute sql command without return values;This function will deal all exceptions.
+		/// execute sql command without return values;Exceptions are passed on to the caller.
 		/// </summary>
 		/// <param name="spName"></param>
 		/// <param name="parameterValues"></param>
@@ -301,6 +303,7 @@ namespace ZalbeRex
 			}
 			catch(Exception)
 			{
+				throw;
 			}
 			finally 
 			{
