@@ -377,8 +377,8 @@ namespace ZalbeRex.PrjMoneyYyear
                         rowvalue_gz[i] = less1 * ((decimal)rowvalue[i] / total);
                         // Carries the balance forward: the previous year's value, less that year's
                         // share of less1.
-                        a = a + (decimal)rowvalue_gzdk[i - 1] - less1 * ((decimal)row_4[i - 1] / total);
-                        rowvalue_gssum[i] = (a * bankpercent + ((decimal)rowvalue[i] - less1 * ((decimal)row_4[i] / total)) * bankpercent / 2)
+                        a = a + (decimal)rowvalue_gzdk[i - 1] - less1 * ((decimal)rowvalue[i - 1] / total);
+                        rowvalue_gssum[i] = (a * bankpercent + ((decimal)rowvalue[i] - less1 * ((decimal)rowvalue[i] / total)) * bankpercent / 2)
                             * (decimal)row_7[i];
                         rowvalue_gzdk[i] = (decimal)rowvalue_gssum[i] + (decimal)rowvalue[i];
                         b += rowvalue_gssum[i];
@@ -392,9 +392,9 @@ namespace ZalbeRex.PrjMoneyYyear
                     string spcmd3 = "";
                     for (int i = 1; i <= iyear; i++)
                     {
-                        spcmd1 += "YP" + i + "=" + (decimal)rowvalue_gz[i] + ",";
+                        spcmd1 += "YP" + i + "=" + (decimal)rowvalue_gssum[i] + ",";
                         spcmd2 += "YP" + i + "=" + (decimal)rowvalue_gzdk[i] + ",";
-                        spcmd3 += "YP" + i + "=" + (decimal)rowvalue_gssum[i] + ",";
+                        spcmd3 += "YP" + i + "=" + (decimal)rowvalue_gz[i] + ",";
                     }
                     spcmd1 = spcmd1.Remove(spcmd1.Length - 1, 1);
                     spcmd2 = spcmd2.Remove(spcmd2.Length - 1, 1);
