@@ -467,7 +467,7 @@ namespace ZalbeRex.PrjMoneyYyear
         {
             if (dRow == null)
                 return;
-            // _gridRow can be null here, but the grid writes below do not check for that.
+            // _gridRow can be null here, so the grid writes below are skipped in that case.
             if (_gridRow != null)
                 MapC1Row2DataRow(_gridRow, dRow, colFixed);
             dRow[PrjMoneyPeopleMoveCols.Coltotol] = 0;
@@ -479,12 +479,15 @@ namespace ZalbeRex.PrjMoneyYyear
             // and cando treats it as editable.
             dRow[PrjMoneyPeopleMoveCols.Colcodesort] = -1;
             //当插入时候，将隐藏列置零
-            _gridRow[colFixed + PrjMoneyPeopleMoveCols.Coltotol] = 0;
-            _gridRow[colFixed + PrjMoneyPeopleMoveCols.Colname] = "";
-            _gridRow[colFixed + PrjMoneyPeopleMoveCols.Colmemo] = "";
-            _gridRow[colFixed + PrjMoneyPeopleMoveCols.Colformula] = "";
-            _gridRow[colFixed + PrjMoneyPeopleMoveCols.Colcode] = "";
-            _gridRow[colFixed + PrjMoneyPeopleMoveCols.Colcodesort] = -1;
+            if (_gridRow != null)
+            {
+                _gridRow[colFixed + PrjMoneyPeopleMoveCols.Coltotol] = 0;
+                _gridRow[colFixed + PrjMoneyPeopleMoveCols.Colname] = "";
+                _gridRow[colFixed + PrjMoneyPeopleMoveCols.Colmemo] = "";
+                _gridRow[colFixed + PrjMoneyPeopleMoveCols.Colformula] = "";
+                _gridRow[colFixed + PrjMoneyPeopleMoveCols.Colcode] = "";
+                _gridRow[colFixed + PrjMoneyPeopleMoveCols.Colcodesort] = -1;
+            }
         }
 
 
