@@ -338,22 +338,34 @@ namespace ZalbeRex.PrjMoneyYyear
                     // people, 4 dependent.
                     if (foundationLevelChangeFlag)
                         if (yearChangeFlag)
-                            TheModule.ExecuteNonQuery(CommandType.Text, sUpdate);
+                        {
+                            if (updateStr.Length > 0)
+                                TheModule.ExecuteNonQuery(CommandType.Text, sUpdate);
+                        }
                         else
                             TheModule.ExecuteNonQuery(CommandType.Text, "exec GS_MoneyYear_UpdatePercentToZero 1");
                     if (levelChangeFlag)
                         if (yearChangeFlag)
-                            TheModule.ExecuteNonQuery(CommandType.Text, sUpdate);
+                        {
+                            if (updateStr.Length > 0)
+                                TheModule.ExecuteNonQuery(CommandType.Text, sUpdate);
+                        }
                         else
                             TheModule.ExecuteNonQuery(CommandType.Text, "exec GS_MoneyYear_UpdatePercentToZero 2");
                     if (peopleLevelChangeFlag)
                         if (yearChangeFlag)
-                            TheModule.ExecuteNonQuery(CommandType.Text, sUpdate);
+                        {
+                            if (updateStr.Length > 0)
+                                TheModule.ExecuteNonQuery(CommandType.Text, sUpdate);
+                        }
                         else
                             TheModule.ExecuteNonQuery(CommandType.Text, "exec GS_MoneyYear_UpdatePercentToZero 3");
                     if (dependLevelChangeFlag)
                         if (yearChangeFlag)
-                            TheModule.ExecuteNonQuery(CommandType.Text, sUpdate);
+                        {
+                            if (updateStr.Length > 0)
+                                TheModule.ExecuteNonQuery(CommandType.Text, sUpdate);
+                        }
                         else
                             TheModule.ExecuteNonQuery(CommandType.Text, "exec GS_MoneyYear_UpdatePercentToZero 4");
 
