@@ -133,16 +133,18 @@ namespace ZalbeRex.PrjMoneyYyear
         public override void OnDrawOwnerCell(BaseGrid grid, OwnerDrawCellEventArgs e)
         {
             int iFix = grid.ColFixed;
-            // Blanks zero year amounts. Unlike PrjMoneyFinalSL there is no try block, so a
-            // non-decimal cell throws out of painting.
+            // Blanks zero year amounts. Unlike PrjMoneyFinalSL there is no try block; cells that
+            // do not hold a decimal are left as they are.
             if (e.Col >= iFix + PrjMoneyFlowColSLs.colYP1 && e.Col <= iFix + PrjMoneyFlowColSLs.colYP25 &&
+                ((C1.Win.C1FlexGrid.C1FlexGridBase)grid)[e.Row, e.Col] is decimal &&
                 Math.Abs((decimal)((C1.Win.C1FlexGrid.C1FlexGridBase)grid)[e.Row, e.Col]) < 0.00001M)
             {
                 e.Text = "";
             }
 
-            // int.Parse on the TreeID cell throws for rows whose TreeID is empty.
-            int treeid = int.Parse(((C1.Win.C1FlexGrid.C1FlexGridBase)grid)[e.Row, iFix + PrjMoneyFlowColSLs.colTreeID].ToString());
+            // Rows whose TreeID is empty or non-numeric are treated as TreeID 0.
+            int treeid;
+            int.TryParse(Convert.ToString(((C1.Win.C1FlexGrid.C1FlexGridBase)grid)[e.Row, iFix + PrjMoneyFlowColSLs.colTreeID]), out treeid);
             if (e.Col == iFix + PrjMoneyFlowColSLs.coltotalMoney)
             {
                 // The summary rows (TreeID -100 and -200) turn red when any detail in money sorts
