@@ -750,6 +750,9 @@ namespace ZalbeRex.PrjStepGys
 
                         {
 
+                            if (find1.Row.Index >= find2.Row.Index)
+                                break;
+
                             find1 = find1.GetNode(NodeTypeEnum.NextSibling);
 
                             continue;
