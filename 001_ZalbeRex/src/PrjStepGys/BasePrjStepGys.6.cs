@@ -488,6 +488,7 @@ namespace ZalbeRex.PrjStepGys
         //一次调价用
         public System.Data.DataTable getsummaterial(int sortid)
         {
+            bool created = false;
             try
             {
                 string sql = "SELECT treeid FROM dbo.ProjTable WHERE sortid={0} AND priceid<>-1";
@@ -502,6 +503,7 @@ namespace ZalbeRex.PrjStepGys
                 // connection would make the next CREATE fail.
                 sql = @"CREATE TABLE #CreatTableMygodddTTT (gljcode varchar(20),unit varchar(20),price decimal(18,2),amount decimal(18,2),name varchar(50))";
                 TheModule.ExecuteNonQuery(System.Data.CommandType.Text, sql);
+                created = true;
                 for (int i = 0; i < tb.Rows.Count; i++)
                 {
                     System.Data.DataTable monthrecord = TheModule.ExecuteDataset(System.Data.CommandType.Text, "exec PR_Report_TableSumGLj " + tb.Rows[i][0].ToString()).Tables[0];
@@ -546,7 +548,9 @@ namespace ZalbeRex.PrjStepGys
             }
             finally
             {
-                TheModule.ExecuteNonQuery(System.Data.CommandType.Text, "drop table #CreatTableMygodddTTT");
+                // Only a table this call created is dropped; ExecuteNonQuery passes a failed drop on.
+                if (created)
+                    TheModule.ExecuteNonQuery(System.Data.CommandType.Text, "drop table #CreatTableMygodddTTT");
             }
         }
         public void SetPriceDiff(int sortid)
@@ -560,7 +564,7 @@ namespace ZalbeRex.PrjStepGys
                 string sql = "SELECT treecode from dbo.ProjTable where sortid={0} and pricecode='价差'";
                 sql = string.Format(sql, sortid);
                 System.Data.DataTable curdatatable = TheModule.ExecuteDataset(System.Data.CommandType.Text, sql).Tables[0];
-                // Throws if no "价差" row exists for this sort; the empty catch below then silently
+                // Throws if no "价差" row exists for this sort; the catch below then reports it and
                 // abandons the update after the base-row procedure has already run.
                 string curtreecode = curdatatable.Rows[0][0].ToString();
                 // Existing material-difference rows are removed first so that rerunning does not
@@ -583,7 +587,7 @@ namespace ZalbeRex.PrjStepGys
                                              amounttemp,
                                              amounttemp.ToString(),
                                              tb.Rows[i]["price"],
-                                             tb.Rows[i]["total"],
+                                             CommonCSharp.Function.Multi(CommonCSharp.Function.ToDouble(tb.Rows[i]["price"], 0, false), amounttemp),
                                              "材料价差");
                     double price = Math.Round(CommonCSharp.Function.ToDouble(tb.Rows[i]["price"], 0, false), 2);
                     // Each line is rounded to 2 decimals in PriceBase units and then scaled back,
@@ -600,6 +604,7 @@ namespace ZalbeRex.PrjStepGys
             }
             catch (Exception e)
             {
+                MessageBox.Show(e.Message);
             }
         }
         public bool istaxrow()
