@@ -263,10 +263,10 @@ namespace ZalbeRex.PrjStepGys
 				if(nextNode != null)
 				{
 					string siblingCode = nextNode.Row[TheGrid.ColFixed + PrjStepGysCols.colTreeCode].ToString();
-					iOrderChild = Convert.ToInt32(siblingCode.Substring(siblingCode.Length - 4, 4)) + 1;
+					nTreeChild = Convert.ToInt32(siblingCode.Substring(siblingCode.Length - 4, 4));
 				}
 				// The later siblings must be moved up by the number of pasted rows so their codes
-				// do not collide. This count starts at 1 plus that number.
+				// do not collide. This count starts at the last sibling's segment plus that number.
 				nTreeChild += dt.Tables[0].Rows.Count;
 				int treeid2 = parentTreeID;
 
@@ -370,6 +370,8 @@ namespace ZalbeRex.PrjStepGys
             }
             ZalbeRex.Dialog.DlgChildOrBrother.dlgBrotherOrChild dlg = new ZalbeRex.Dialog.DlgChildOrBrother.dlgBrotherOrChild(true);
             dlg.ShowDialog();
+            if (!dlg.isSelect)
+                return false;
 			foreach(DataRow dataRow in dt.Tables[0].Rows)
 			{
 				string cat = dataRow[PrjStepGysCols.colTreeCode].ToString();
