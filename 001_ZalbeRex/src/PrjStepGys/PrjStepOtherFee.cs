@@ -148,7 +148,7 @@ namespace ZalbeRex.PrjStepGys
             if (TheModule.m_PrjProperty.RationSortID == 500 && TheModule.m_PrjProperty.is2014)
             {
                 TheGrid.Cols[colCalBase].ComboList = calBaseStr;
-                TheGrid.Cols[PrjStepGysCols.colMemo + TheGrid.ColFixed].ComboList = "||{建设管理费(枢纽)}|{建设管理费(引水)|{建设管理费(河道)}|{勘察设计费计算}";
+                TheGrid.Cols[PrjStepGysCols.colMemo + TheGrid.ColFixed].ComboList = "||{建设管理费(枢纽)}|{建设管理费(引水)}|{建设管理费(河道)}|{勘察设计费计算}";
             }
             else if (TheItemForm._type == (int)BasicDlg.dlgAddItemType.单价补差)
             {
