@@ -369,9 +369,10 @@ namespace ZalbeRex.PrjStone
                 SqlCommand insert2 = Get_InsertCommand(r);
                 object MessageResult = null;
                 int nAction = ImportExportFunction.ImportRecord(insert1, update1, insert2, ref ImportOption, ref MessageResult);
-                // The update uses the code now on the row, which is already the auto code.
-                string sqlTxt = string.Format("UPDATE dbo.PROJMATERIAL SET MasterGive=1 WHERE GLJCODE='{0}'", EscapeSql(r[PrjStoneMainCols.ColGljCode].ToString()));
-                TheModule.ExecuteNonQuery(CommandType.Text, sqlTxt);//根据相关数据筛选 这里设置为主从表关系
+                // The update uses the code the record was saved under.
+                string sqlTxt = string.Format("UPDATE dbo.PROJMATERIAL SET MasterGive=1 WHERE GLJCODE='{0}'", EscapeSql(nAction == ImportAction.New ? gljcodenew : dInfo[PrjStoneMainCols.ColGljCode].ToString()));
+                if (nAction == ImportAction.Insert || nAction == ImportAction.Replace || nAction == ImportAction.New)
+                    TheModule.ExecuteNonQuery(CommandType.Text, sqlTxt);//根据相关数据筛选 这里设置为主从表关系
 
                 //表2：PriceSslTable
                 DataRow[] drChild = dt.Tables[1].Select("GljCode='" + EscapeSql(dInfo[PrjStoneMainCols.ColGljCode].ToString()) + "'");
