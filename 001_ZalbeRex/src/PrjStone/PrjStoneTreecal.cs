@@ -114,24 +114,28 @@ namespace ZalbeRex.PrjStone
             dRow[PrjStoneTreeCols.ColQcNum] = 100;
             dRow[PrjStoneTreeCols.ColTotal] = 0;
             dRow[PrjStoneTreeCols.Coltotalpercent] = 100;
-            // The grid row is filled as well as the DataRow, so the new row shows the defaults
-            // straight away. gridRow is dereferenced here even though it is null-checked above.
-            gridRow[colFixed + PrjStoneTreeCols.ColPriceID] = -1;
-            gridRow[colFixed + PrjStoneTreeCols.ColPriceQlID] = -1;
-            gridRow[colFixed + PrjStoneTreeCols.ColPrice] = 0;
-            gridRow[colFixed + PrjStoneTreeCols.ColPricenum] = 1;
-            gridRow[colFixed + PrjStoneTreeCols.ColPriceQl] = 0;
-            gridRow[colFixed + PrjStoneTreeCols.ColpriceQLNum] = 0;
-            gridRow[colFixed + PrjStoneTreeCols.ColQcNum] = 100;
-            gridRow[colFixed + PrjStoneTreeCols.ColPriceZSNum] = 1;
-            gridRow[colFixed + PrjStoneTreeCols.ColTotal] = 0;
-            gridRow[colFixed + PrjStoneTreeCols.Coltotalpercent] = 100;
+            // The grid row, when there is one, is filled as well as the DataRow, so the new row
+            // shows the defaults straight away.
+            if (gridRow != null)
+            {
+                gridRow[colFixed + PrjStoneTreeCols.ColPriceID] = -1;
+                gridRow[colFixed + PrjStoneTreeCols.ColPriceQlID] = -1;
+                gridRow[colFixed + PrjStoneTreeCols.ColPrice] = 0;
+                gridRow[colFixed + PrjStoneTreeCols.ColPricenum] = 1;
+                gridRow[colFixed + PrjStoneTreeCols.ColPriceQl] = 0;
+                gridRow[colFixed + PrjStoneTreeCols.ColpriceQLNum] = 0;
+                gridRow[colFixed + PrjStoneTreeCols.ColQcNum] = 100;
+                gridRow[colFixed + PrjStoneTreeCols.ColPriceZSNum] = 1;
+                gridRow[colFixed + PrjStoneTreeCols.ColTotal] = 0;
+                gridRow[colFixed + PrjStoneTreeCols.Coltotalpercent] = 100;
+            }
             dRow[PrjStoneTreeCols.ColPriceLimit] = 0;
             dRow[PrjStoneTreeCols.ColPriceLimitQL] = 0;
             dRow[PrjStoneTreeCols.ColLimitTotal] = 0;
             // The child row takes the gljcode of the selected parent-grid row, which ties the
             // subtree to that material.
-            gridRow[colFixed + PrjStoneTreeCols.ColGljCode] = parentGridRow[parentColFixed + PrjStoneMainCols.ColGljCode];
+            if (gridRow != null)
+                gridRow[colFixed + PrjStoneTreeCols.ColGljCode] = parentGridRow[parentColFixed + PrjStoneMainCols.ColGljCode];
         }
         public override void OnBeforeEdit(BaseGrid grid, RowColEventArgs e)
         {
@@ -618,10 +622,10 @@ namespace ZalbeRex.PrjStone
             // their treecode starts with the treecode of the first copied row, and the new
             // treecode is the new prefix plus the old code with that first code's length cut off.
             // Example: source root 00010002 with child 000100020001, pasted as 00030005, gives
-            // 00030005 and 000300050001. The copy is taken from what is stored for the target
-            // gljcode, not from the in-memory DataSet, and limit prices are not in the column
-            // list.
-            string sqltext = @"select gljcode,'{0}'+right(treecode,len(treecode)-len('{1}')),usercode,name,unit,amount,price,pricenum,PriceID,QcNum,PriceQl,PriceQlID,priceQLNum,PriceZSNum,TotalPercent,Total,Memo,PriceQlCode,PriceCode  from dbo.PriceSslTable where gljcode='{2}' and left(treecode,len('{1}'))='{1}'";
+            // 00030005 and 000300050001. The copy is taken from what is stored for the source
+            // gljcode and written under the target gljcode, not from the in-memory DataSet, and
+            // limit prices are not in the column list.
+            string sqltext = @"select '{2}','{0}'+right(treecode,len(treecode)-len('{1}')),usercode,name,unit,amount,price,pricenum,PriceID,QcNum,PriceQl,PriceQlID,priceQLNum,PriceZSNum,TotalPercent,Total,Memo,PriceQlCode,PriceCode  from dbo.PriceSslTable where gljcode='{3}' and left(treecode,len('{1}'))='{1}'";
             sqltext = "Insert into PriceSslTable(gljcode,treecode,usercode,name,unit,amount,price,pricenum,PriceID,QcNum,PriceQl,PriceQlID,priceQLNum,PriceZSNum,TotalPercent,Total,Memo,PriceQlCode,PriceCode) " + sqltext;
             // Pads the sequence to four digits ("#0000"), e.g. prefix 0001 with addnum 8 gives
             // 00010008. From 10000 on it becomes five digits and no longer fits the fixed
@@ -629,7 +633,7 @@ namespace ZalbeRex.PrjStone
             string tem_strNo = insertprefix + addnum.ToString("#0000");
             // Single quotes are doubled in every value, because the values are put into the SQL
             // text by string.Format.
-            TheModule.ExecuteNonQuery(CommandType.Text, string.Format(sqltext, tem_strNo.Replace("'", "''"), dt.Tables[0].Rows[0][PrjStoneTreeCols.ColTreeCode].ToString().Replace("'", "''"), temgljcode.Replace("'", "''")));
+            TheModule.ExecuteNonQuery(CommandType.Text, string.Format(sqltext, tem_strNo.Replace("'", "''"), dt.Tables[0].Rows[0][PrjStoneTreeCols.ColTreeCode].ToString().Replace("'", "''"), temgljcode.Replace("'", "''"), dt.Tables[0].Rows[0][PrjStoneTreeCols.ColGljCode].ToString().Replace("'", "''")));
 
             #region 做货方一样的处理
             // This recomputes the current row, then rolls up and sends the result to the parent,
