@@ -772,8 +772,10 @@ namespace ZalbeRex.PrjTableCompare
 
                 TheModule.ExecuteNonQuery(CommandType.Text, sql1);
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                if (tempid1 != -1)
+                    MessageBox.Show("方案数据保存失败：" + ex.Message, "警告！");
                 
 
 
