@@ -17,7 +17,7 @@ namespace ZalbeRex.RightManage
             try
             {
 
-                string sSql = "SELECT 1 AS CANDO INTO ##USER_" + user.GetHashCode().ToString();
+                string sSql = "SELECT 1 AS CANDO INTO ##USER_" + unchecked((uint)user.GetHashCode()).ToString();
                 SqlHelper.ExecuteNonQuery(FoundationConnstr.ConnStr, CommandType.Text, sSql);
                 return true;
 
@@ -38,7 +38,7 @@ namespace ZalbeRex.RightManage
             try
             {
 
-                string sSql = "DROP TABLE ##USER_" + user.GetHashCode().ToString();
+                string sSql = "DROP TABLE ##USER_" + unchecked((uint)user.GetHashCode()).ToString();
                 SqlHelper.ExecuteNonQuery(FoundationConnstr.ConnStr, CommandType.Text, sSql);
 
             }
