@@ -500,13 +500,9 @@ namespace ZalbeRex.SBDriveFee
                             Temp_carFee = MainSBDriveFeeCompute.ZFQJ.carFeeAll + MainSBDriveFeeCompute.ZFQJ.carFeeBase;
                         else
                         {
-                            // Unlike the other equipment types and the long-distance branch, this
-                            // short-distance branch multiplies by the raw fractional step count
-                            // instead of a rounded-up one. Since the distance is at or below the
-                            // base here, that count is zero or negative, so this result can fall
-                            // below carFeeBase.
-                            Temp_carAddFee = MainSBDriveFeeCompute.ZFQJ.carFeeAdd * ((Temp_carlength - MainSBDriveFeeCompute.carFeeBaseDis) / MainSBDriveFeeCompute.carFeeAddDis);
-                            Temp_carFee = MainSBDriveFeeCompute.ZFQJ.carFeeBase + Temp_carAddFee;
+                            // As with the other equipment types, a road distance at or below the
+                            // base takes the flat base rate.
+                            Temp_carFee = MainSBDriveFeeCompute.ZFQJ.carFeeBase;
                         }
                     else if (Temp_isZero)
                     {
@@ -696,10 +692,9 @@ namespace ZalbeRex.SBDriveFee
 							Temp_carFee = MainSBDriveFeeCompute2014.ZFQJ.carFeeAll + MainSBDriveFeeCompute2014.ZFQJ.carFeeBase;
 						else
 						{
-							// Same fractional, non-rounded step count as the older table's ZFQJ
+							// Same flat base rate as the older table's ZFQJ
 							// short-distance branch.
-							Temp_carAddFee = MainSBDriveFeeCompute2014.ZFQJ.carFeeAdd * ((Temp_carlength - MainSBDriveFeeCompute2014.carFeeBaseDis) / MainSBDriveFeeCompute2014.carFeeAddDis);
-							Temp_carFee = MainSBDriveFeeCompute2014.ZFQJ.carFeeBase + Temp_carAddFee;
+							Temp_carFee = MainSBDriveFeeCompute2014.ZFQJ.carFeeBase;
 						}
 					else if (Temp_isZero)
 					{
