@@ -200,7 +200,7 @@ namespace ZalbeRex.Static
                 new SqlParameter ("@GljCode", SqlDbType.VarChar,20, ParameterDirection.Input,false, 0,0, "", DataRowVersion.Proposed, dr[FPrjOtherCols.ColGljCode]),
                 new SqlParameter ("@Name", SqlDbType.VarChar,100, ParameterDirection.Input,false, 0,0, "", DataRowVersion.Proposed, dr[FPrjOtherCols.ColName]),
                 new SqlParameter ("@Unit", SqlDbType.VarChar,20, ParameterDirection.Input,false, 0,0, "", DataRowVersion.Proposed, dr[FPrjOtherCols.ColUnit]),
-                new SqlParameter ("@GljCodeOld", SqlDbType.VarChar,20, ParameterDirection.Input,false, 0,0, "", DataRowVersion.Proposed, dr[FPrjOtherCols.ColGljCode])
+                new SqlParameter ("@GljCodeOld", SqlDbType.VarChar,20, ParameterDirection.Input,false, 0,0, "", DataRowVersion.Proposed, dr.HasVersion(DataRowVersion.Original) ? dr[FPrjOtherCols.ColGljCode, DataRowVersion.Original] : dr[FPrjOtherCols.ColGljCode])
 			};
         }
 
