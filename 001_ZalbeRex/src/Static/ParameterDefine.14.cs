@@ -59,7 +59,7 @@ namespace ZalbeRex.Static {
             // column read, and any other type throws InvalidCastException.
             DataRow dr = (DataRow)row;
             // @AssortCode and @AssortCodeold are both read from the same material column of the
-            // row, so they always carry the same value.
+            // row; @AssortCodeold takes the original version when the row has one.
             SqlParameter[] prams = {
                 new SqlParameter( "@AssortCode"
 					, SqlDbType.VarChar
@@ -110,7 +110,7 @@ namespace ZalbeRex.Static {
 					, 0 // nudScale
 					, ""
 					, DataRowVersion.Proposed
-					, dr[FPrjAssortDetailCols.ColGLjCode]),
+					, dr.HasVersion(DataRowVersion.Original) ? dr[FPrjAssortDetailCols.ColGLjCode, DataRowVersion.Original] : dr[FPrjAssortDetailCols.ColGLjCode]),
 				 new SqlParameter("@RationSort"
 					, SqlDbType.Int
 					, 4 // size
@@ -226,8 +226,8 @@ namespace ZalbeRex.Static {
 
         public static SqlParameter[] get_Select_FeeMain_Foundation( object row) {
             // Here the argument is the ration sort value itself, not a DataRow, and a null is
-            // replaced by the text "unknown".
-            object para_value = row == null ? "unknown" : row;
+            // replaced by a database null.
+            object para_value = row == null ? (object)DBNull.Value : row;
             SqlParameter[] prams = {
 				new SqlParameter("@RationSort"
 					, SqlDbType.Int
