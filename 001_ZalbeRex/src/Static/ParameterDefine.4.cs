@@ -105,7 +105,7 @@ namespace ZalbeRex.Static
                    new SqlParameter("@Memo", System.Data.SqlDbType.NVarChar, 200, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Default,r[ZalbeRex.PrjMachine.PrjMachineMainCols.ColMemo]),
                     new SqlParameter("@ToPrinter", System.Data.SqlDbType.Bit, 1, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Default, r[ZalbeRex.PrjMachine.PrjMachineMainCols.ColToPrinter]),
 
-                    new SqlParameter("@GLJCodeOld", System.Data.SqlDbType.NVarChar, 50, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Default, r[ZalbeRex.PrjMachine.PrjMachineMainCols.ColGLjCode]),
+                    new SqlParameter("@GLJCodeOld", System.Data.SqlDbType.NVarChar, 50, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Default, r.HasVersion(DataRowVersion.Original) ? r[ZalbeRex.PrjMachine.PrjMachineMainCols.ColGLjCode, DataRowVersion.Original] : r[ZalbeRex.PrjMachine.PrjMachineMainCols.ColGLjCode]),
           };
 
             return paramValues;
