@@ -90,7 +90,7 @@ namespace ZalbeRex.Static
                    new SqlParameter("@MachineCode", SqlDbType.VarChar, 20, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Proposed, dr[PrjDMachineCalCols.ColMachineCode]),
                    new SqlParameter("@numberGG", SqlDbType.Decimal, 18, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Proposed, dr[PrjDMachineCalCols.ColNumberGG]),
                    new SqlParameter("@price", SqlDbType.Decimal, 18, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Proposed, dr[PrjDMachineCalCols.Colprice]),
-                   new SqlParameter("@number", SqlDbType.Int, 4, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Proposed, dr[PrjDMachineCalCols.Colnumber]),
+                   new SqlParameter("@number", SqlDbType.Decimal, 18, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Proposed, dr[PrjDMachineCalCols.Colnumber]),
                    new SqlParameter("@sort", SqlDbType.Int, 4, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Proposed, dr[PrjDMachineCalCols.Colsort])
 		     
 		    };
@@ -125,15 +125,15 @@ namespace ZalbeRex.Static
         /// <returns></returns>
         public static SqlParameter[] get_UPDATE_AppenRationMain(object row)
         {
-            // Both @AppendRationCode and @AppendRationCodeOld are read from the same current
-            // column value.
+            // @AppendRationCode is read from the current column value and @AppendRationCodeOld
+            // from the original value when the row has one.
             DataRow dr = (DataRow)row;
             SqlParameter[] cPara = 
 		    {
 			       new SqlParameter("@AppendRationCode", SqlDbType.VarChar, 20, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Proposed, dr[(ZalbeRex.AppendRation.PrjAppendrationCols.ColAppendRationCode)]),
 			       new SqlParameter("@Name", SqlDbType.VarChar, 100, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Proposed, dr[ZalbeRex.AppendRation.PrjAppendrationCols.ColName]),
 			       new SqlParameter("@Unit", SqlDbType.VarChar, 20, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Proposed, dr[ZalbeRex.AppendRation.PrjAppendrationCols.ColUnit]),
-                   new SqlParameter("@AppendRationCodeOld", SqlDbType.VarChar, 20, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Proposed,  dr[ZalbeRex.AppendRation.PrjAppendrationCols.ColAppendRationCode])
+                   new SqlParameter("@AppendRationCodeOld", SqlDbType.VarChar, 20, ParameterDirection.Input, true, 0, 0, "", DataRowVersion.Proposed,  dr.HasVersion(DataRowVersion.Original) ? dr[ZalbeRex.AppendRation.PrjAppendrationCols.ColAppendRationCode, DataRowVersion.Original] : dr[ZalbeRex.AppendRation.PrjAppendrationCols.ColAppendRationCode])
 		    };
             return cPara;
         }
