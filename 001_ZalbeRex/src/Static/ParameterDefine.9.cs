@@ -52,7 +52,7 @@ namespace ZalbeRex.Static
                      true,0,0,String .Empty,DataRowVersion.Proposed,rows[PrjRationFetailCols.NewAmount]),
                 new SqlParameter("@FeeRate",SqlDbType.Decimal,18,ParameterDirection.Input,
                      true,0,0,String .Empty,DataRowVersion.Proposed,rows[PrjRationFetailCols.FeeRate]),
-                new SqlParameter("@Memo",SqlDbType.Decimal,18,ParameterDirection.Input,
+                new SqlParameter("@Memo",SqlDbType.VarChar,100,ParameterDirection.Input,
                      true,0,0,String .Empty,DataRowVersion.Proposed,rows[PrjRationFetailCols.Memo]),
                 new SqlParameter("@GljSort",SqlDbType.Int,9,ParameterDirection.Input,
                      true,0,0,String .Empty,DataRowVersion.Proposed,rows[PrjRationFetailCols.GljSort]),
