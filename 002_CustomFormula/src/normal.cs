@@ -107,6 +107,10 @@ namespace CustomFormula
             // code instead of once after the whole group.
             string form = formula.Substring(0, formula.Length - ValueKind.Length);
             string kind = @"\[[^\[\]]+\]";
+            // A code that an earlier group already tagged ("{x}设备费") holds no bracketed code
+            // and stays as it is.
+            if (!Regex.IsMatch(form, kind))
+                return;
 
             Regex reg = new Regex(kind, RegexOptions.IgnoreCase);
             MatchCollection match = reg.Matches(form);
@@ -123,9 +127,9 @@ namespace CustomFormula
             // Outer braces are dropped and the temporary square brackets become braces again.
             formula = form.Replace("{", "").Replace("}", "").Replace("[", "{").Replace("]", "}");
 
-            // When a code already carried a kind, the kind on its left is kept, so "{x}设备费" inside
+            // When a code already carried a kind, the kind on its right is kept, so "{x}设备费" inside
             // a group marked 安装费 stays 设备费.
-            formula = formula.Replace("设备费设备费", "设备费").Replace("安装费安装费", "安装费").Replace("设备费安装费", "设备费").Replace("安装费设备费", "安装费").Replace("设备费数量", "数量");
+            formula = formula.Replace("设备费设备费", "设备费").Replace("安装费安装费", "安装费").Replace("设备费安装费", "安装费").Replace("安装费设备费", "设备费").Replace("设备费数量", "数量");
         }
 
         static void FillBlankValueKint(ref string formula)
@@ -145,7 +149,7 @@ namespace CustomFormula
 
             formula = formula.Replace("[", "{").Replace("]", "}");
 
-            // Codes left without a kind default to 设备费. Unlike the rule above, the kind on the
+            // Codes left without a kind default to 设备费. As in the rule above, the kind on the
             // right wins when two are joined.
             formula = formula.Replace("设备费设备费", "设备费").Replace("安装费安装费", "安装费").Replace("设备费安装费", "安装费").Replace("安装费设备费", "设备费").Replace("设备费数量", "数量");
         }
