@@ -549,6 +549,7 @@ namespace UI
 			COMM_REPORTTOOLBAR.Movable = true;
 			if (COMM_GRIDTREETOOLBAR != null)
 			{
+				COMM_GRIDTREETOOLBAR.CommandHolder = m_Holder;
 				COMM_GRIDTREETOOLBAR.Size = new System.Drawing.Size(400, 24);
 				COMM_GRIDTREETOOLBAR.Dock = DockStyle.Top;
 			}
