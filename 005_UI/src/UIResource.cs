@@ -146,10 +146,10 @@ namespace UI
 
         static public UIResource Resource = new UI.UIResource();
         /// <summary>
-        /// Reads a resource file named "image" from the current working directory, not the program
-        /// folder, so starting from another directory breaks every lookup.
+        /// Reads a resource file named "image" from the program folder, whatever the current
+        /// working directory is.
         /// </summary>
-        public static System.Resources.ResourceManager m_ResourceManager = System.Resources.ResourceManager.CreateFileBasedResourceManager("image", ".", null);
+        public static System.Resources.ResourceManager m_ResourceManager = System.Resources.ResourceManager.CreateFileBasedResourceManager("image", AppDomain.CurrentDomain.BaseDirectory, null);
 
 		static private ImageList _ImageList = null;
 	}
