@@ -110,6 +110,7 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
 				spares = keyWord.Trim();
 				//过滤掉搜索条件的特殊字符
 				spares = spares.Replace("%","").Replace("'","");
+				spares = spares.Replace("[","[[]").Replace("*","[*]");
 
 				// A fuzzy search wraps the keyword in % for a contains match; otherwise LIKE acts
 				// as equality.

@@ -180,6 +180,7 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
 				// Percent and quote characters are dropped so the keyword stays inside the quoted
 				// LIKE literal.
 				string spares = keyWord.Trim().Replace("%", "").Replace("'", "");
+				spares = spares.Replace("[", "[[]").Replace("*", "[*]");
 				if (SoSoFind)
 					spares = "%" + spares + "%";
 				m_Filter.Append(" ( RationCode LIKE '" + spares + "' OR Name LIKE '" + spares + "'");

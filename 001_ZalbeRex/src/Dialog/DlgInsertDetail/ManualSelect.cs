@@ -118,6 +118,7 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
 			{
 				string sTmp = keyWord.Trim();
 				sTmp = sTmp.Replace("%", "" ).Replace("'", "" );
+				sTmp = sTmp.Replace("[", "[[]" ).Replace("*", "[*]" );
 				if( SoSoFind )
 					sTmp = "%" + sTmp + "%";
 				this.m_Filter.Append( " ( GljCode LIKE '" + sTmp + "' OR Name LIKE '" + sTmp + "' OR Spell LIKE '" + sTmp + "')" );

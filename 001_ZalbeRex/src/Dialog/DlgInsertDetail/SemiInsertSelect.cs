@@ -120,6 +120,7 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
 				// Removing % and ' keeps the typed text from changing the LIKE pattern or ending
 				// the quoted literal.
 				keyWord2 =keyWord2.Replace("%","").Replace("'","");
+				keyWord2 =keyWord2.Replace("[","[[]").Replace("*","[*]");
 				// With SoSoFind the keyword matches anywhere. Without it, LIKE has no wildcard and
 				// needs an exact match.
 				if(SoSoFind) keyWord2 ="%"+keyWord2+"%";

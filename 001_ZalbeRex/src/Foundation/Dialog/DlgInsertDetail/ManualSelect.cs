@@ -124,6 +124,7 @@ namespace ZalbeRex.Foundation.Dialog.DlgInsertDetail
                 // Removing % and ' keeps the keyword from adding wildcards or ending the quoted
                 // literal in the RowFilter expression.
                 tmp = tmp.Replace("%", "").Replace("'", "");
+                tmp = tmp.Replace("[", "[[]").Replace("*", "[*]");
                 // Fuzzy search wraps the keyword in wildcards, so "rg" becomes "%rg%". Otherwise
                 // LIKE must match the whole code, name or pinyin.
                 if (SoSoFind) tmp = "%" + tmp + "%";

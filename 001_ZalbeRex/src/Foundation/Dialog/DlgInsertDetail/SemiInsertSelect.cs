@@ -116,6 +116,7 @@ namespace ZalbeRex.Foundation.Dialog.DlgInsertDetail
             {
                 string tmp = keyWord.Trim();
                 tmp = tmp.Replace("%", "").Replace("'", "");
+                tmp = tmp.Replace("[", "[[]").Replace("*", "[*]");
                 if (SoSoFind) tmp = "%" + tmp + "%";
                 m_Filter.Append(" ( gljcode LIKE '" + tmp + "' OR Name LIKE '" + tmp + "' OR Spell LIKE '" + tmp + "')");
             }
