@@ -553,7 +553,8 @@ namespace ZalbeRex.Dialog
                 string name = row["名称"].ToString();
                 // Every row name must be a key in fee. A missing key yields null, which the
                 // DataRow setter rejects with an ArgumentException.
-                row["合价"] = fee[name];
+                object val = fee[name];
+                row["合价"] = (val is System.Data.DataRow) ? (object)0d : val;
             }
         }
         private void BindTableToGrid()
