@@ -267,7 +267,7 @@ namespace ZalbeRex.Dialog
         //通过单元格是否为只读来控制单元格是否可编辑
 		private void m_Grid_BeforeEdit(object sender, C1.Win.C1FlexGrid.RowColEventArgs e)
 		{
-			if(e.Row <= m_Grid.Rows.Fixed)
+			if(e.Row < m_Grid.Rows.Fixed)
 				return;
 			else
 			{
