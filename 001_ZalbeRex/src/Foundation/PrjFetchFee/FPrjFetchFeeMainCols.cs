@@ -177,8 +177,9 @@ namespace ZalbeRex.Foundation.PrjFetchFee
                         new SqlParameter("@NewFeeSortID", para.Value),
                         new SqlParameter("@OldFeeSortID", dtr[FPrjFetchFeeMainCols.ColFeeSortID]));
                 }
-                catch (Exception)
+                catch (Exception ex)
                 {
+                    System.Windows.Forms.MessageBox.Show(ex.Message);
                 }
             }//end foreach 
         }
