@@ -175,7 +175,7 @@ namespace ZalbeRex.PrjMaterialCal
             base.OnBeforeShowGrid(grid);
             if (grid == null)
                 return;
-            if (grid.Rows.Count > 0) 
+            if (grid.Rows.Count > grid.Rows.Fixed)
             grid.Row = 1;
         }
         public override void OnParentGrid_SelChange(BaseGrid grid, BaseGrid theGrid)
