@@ -370,7 +370,7 @@ namespace ZalbeRex.PageControls.FetchFee
                 // The box follows the selected category's formula. A failure while reading it goes
                 // to the shared exception handler and does not escape the event.
                 object d = m_GridFetchFee[m_GridFetchFee.Row, m_GridFetchFee.ColFixed + ZalbeRex.FetchFee.PrjFetchFeeCols.ColCalFormula];
-                txtFormual.Text = d.ToString();
+                txtFormual.Text = Convert.ToString(d);
             }
             catch (Exception ex)
             {
