@@ -416,8 +416,9 @@ namespace ZalbeRex.PageControls.FinalGYS
             {
                 m_ItemForm.m_PrjModule.m_prjMoneyFinal.ComputEnd();
             }
-            catch (Exception)
+            catch (Exception e)
             {
+                MessageBox.Show(e.Message);
             }
         }
 
