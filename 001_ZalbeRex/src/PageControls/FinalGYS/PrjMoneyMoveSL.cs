@@ -553,6 +553,22 @@ namespace ZalbeRex.PageControls.FinalGYS
 
         #region -- 重载PageControlBase虚方法 -- 2005-6-2 15:02 --
 
+        protected override void EnableAllowEdit()
+        {
+            base.EnableAllowEdit();
+            this.nupdepend.Enabled = true;
+            this.nupPeople.Enabled = true;
+            this.nupFoundation.Enabled = true;
+            this.nupLevel.Enabled = true;
+        }
+        protected override void DisableAllowEdit()
+        {
+            base.DisableAllowEdit();
+            this.nupdepend.Enabled = false;
+            this.nupPeople.Enabled = false;
+            this.nupFoundation.Enabled = false;
+            this.nupLevel.Enabled = false;
+        }
 
         /// <summary>
         /// Only the tree is listed. The detail grid is not included.
