@@ -209,7 +209,7 @@ Public Class SysUserDlg
     Shared Function UserLoginIn(ByVal username As String) As Boolean
         Try
             SqlHelper.ExecuteNonQuery(FoundationConnstr.ConnStr, CommandType.Text, _
-                "SELECT 1 AS CANDO INTO ##USER_" & username.GetHashCode.ToString)
+                "SELECT 1 AS CANDO INTO ##USER_" & (CLng(username.GetHashCode) And &HFFFFFFFFL).ToString)
             Return True
 
         Catch ex As Exception
@@ -224,7 +224,7 @@ Public Class SysUserDlg
         Try
 
             SqlHelper.ExecuteNonQuery(FoundationConnstr.ConnStr, CommandType.Text, _
-                "DROP TABLE ##USER_" & username.GetHashCode.ToString)
+                "DROP TABLE ##USER_" & (CLng(username.GetHashCode) And &HFFFFFFFFL).ToString)
         Catch ex As Exception
 
         End Try
