@@ -19,9 +19,9 @@ namespace ZalbeRex.Static
         /// </summary>
         public static SqlParameter[] get_SELECT_MACHINEMAIN_Foundation(object row)
         {
-            // A null argument is replaced by the marker text so the parameter still carries a
+            // A null argument is replaced by a database null so the parameter still carries a
             // value and the array keeps its one element.
-            object mynumber = row==null?"unknown":row;
+            object mynumber = row==null?(object)DBNull.Value:row;
 
             return new SqlParameter[]{
                 new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, mynumber)
@@ -181,11 +181,11 @@ namespace ZalbeRex.Static
 
         #region PrjOther
         /// <summary>
-        /// Same null handling as the machine query: a missing argument becomes the marker text.
+        /// Same null handling as the machine query: a missing argument becomes a database null.
         /// </summary>
         public static SqlParameter[] get_SELECT_Other_Foundation(object row)
         {
-            object rationsort = row == null ? "unknown" : row;
+            object rationsort = row == null ? (object)DBNull.Value : row;
 
             return new SqlParameter[]{
                 new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, rationsort)
@@ -236,12 +236,12 @@ namespace ZalbeRex.Static
         #region FoundationChapter
 
         /// <summary>
-        /// Takes the sort value directly, with the same null-to-marker replacement as the other
-        /// selects.
+        /// Takes the sort value directly, with the same null-to-database-null replacement as the
+        /// other selects.
         /// </summary>
         public static SqlParameter[] get_SELECT_FoundationChapter_Foundation(object row)
         {
-            object rationsort = row == null ? "unknown" : row;
+            object rationsort = row == null ? (object)DBNull.Value : row;
 
             return new SqlParameter[]{
                 new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, rationsort)
@@ -302,11 +302,11 @@ namespace ZalbeRex.Static
         #region FoundationRation
 
         /// <summary>
-        /// Takes the sort value directly; a null argument is replaced by the marker text.
+        /// Takes the sort value directly; a null argument is replaced by a database null.
         /// </summary>
         public static SqlParameter[] get_SELECT_FoundationRation_Foundation(object row)
         {
-            object myobj = row == null ? "unknown" : row;
+            object myobj = row == null ? (object)DBNull.Value : row;
 
             // One-element array, same shape as the other select sets.
             SqlParameter[] arrPar ={

@@ -20,11 +20,11 @@ namespace ZalbeRex.Static
     {
         /// <summary>
         /// The select of a ration book's list: the argument is the ration book itself; a null
-        /// argument becomes the marker text.
+        /// argument becomes a database null.
         /// </summary>
         private static SqlParameter[] RationSortSelect(object row)
         {
-            object rationsort = row == null ? "unknown" : row;
+            object rationsort = row == null ? (object)DBNull.Value : row;
 
             return new SqlParameter[]{
                 new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, rationsort)
