@@ -31,7 +31,7 @@ namespace ZalbeRex.Static
             new SqlParameter("@MachineCode", SqlDbType.NVarChar, 20,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.ColMachineCode]),
             new SqlParameter("@numberGG", SqlDbType.Float,18,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.ColNumberGG]),
             new SqlParameter("@price", SqlDbType.Float, 18,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.Colprice]),
-            new SqlParameter("@number", SqlDbType.Int, 4,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.Colnumber]),
+            new SqlParameter("@number", SqlDbType.Float, 18,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.Colnumber]),
             new SqlParameter("@sort", SqlDbType.Int,4,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.Colsort])
         };
 
@@ -202,8 +202,7 @@ namespace ZalbeRex.Static
         public static SqlParameter[] get_update_FMachineKYJ(object row)
         {
             DataRow pR = (DataRow)row;
-            // Here @number is typed as Float, but in the insert methods it is typed as Int.
-            // Fractional values therefore pass through on update.
+            // Here @number is typed as Float, as in the insert methods, so fractional values pass.
             SqlParameter[] sp = 
 			{
 				new SqlParameter("@id",SqlDbType.Int,4,ParameterDirection.Input,true,0,0,"",DataRowVersion.Default, pR[PrjDMachineCalCols.ColID]),
@@ -231,7 +230,7 @@ namespace ZalbeRex.Static
                 new SqlParameter("@MachineCode", SqlDbType.NVarChar, 20,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.ColMachineCode]),
                 new SqlParameter("@numberGG", SqlDbType.Float,18,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.ColNumberGG]),
                 new SqlParameter("@price", SqlDbType.Float, 18,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.Colprice]),
-                new SqlParameter("@number", SqlDbType.Int, 4,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.Colnumber]),
+                new SqlParameter("@number", SqlDbType.Float, 18,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.Colnumber]),
                 new SqlParameter("@sort", SqlDbType.Int,4,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.Colsort])
 			};
 
@@ -276,8 +275,7 @@ namespace ZalbeRex.Static
         public static SqlParameter[] get_update_FMachineSB(object row)
         {
             DataRow pR = (DataRow)row;
-            // Here @number is typed as Float, but in the insert methods it is typed as Int.
-            // Fractional values therefore pass through on update.
+            // Here @number is typed as Float, as in the insert methods, so fractional values pass.
             SqlParameter[] sp = 
 			{
 				new SqlParameter("@id",SqlDbType.Int,4,ParameterDirection.Input,true,0,0,"",DataRowVersion.Default, pR[PrjDMachineCalCols.ColID]),
@@ -304,7 +302,7 @@ namespace ZalbeRex.Static
                 new SqlParameter("@MachineCode", SqlDbType.NVarChar, 20,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.ColMachineCode]),
                 new SqlParameter("@numberGG", SqlDbType.Float,18,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.ColNumberGG]),
                 new SqlParameter("@price", SqlDbType.Float, 18,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.Colprice]),
-                new SqlParameter("@number", SqlDbType.Int, 4,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.Colnumber]),
+                new SqlParameter("@number", SqlDbType.Float, 18,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.Colnumber]),
                 new SqlParameter("@sort", SqlDbType.Int,4,ParameterDirection.Input /*索引式返回*/,true,0,0,"",DataRowVersion.Default,pR[PrjDMachineCalCols.Colsort])
 			};
 
