@@ -47,6 +47,14 @@ namespace WaterCost.Tests
             MatchCollection codes = GysFormula.GetUserCode(formula);
             Assert.Equal(new[] { "{a}", "{b}", "{c}", "{d}" }, new[] { codes[0].Value, codes[1].Value, codes[2].Value, codes[3].Value });
             Assert.Equal(4, codes.Count);
+
+            // A code that carries its own kind inside a group keeps it; the group's kind goes to the others.
+            formula = "{{a}设备费{b}}安装费";
+            GysFormula.FillAllValueKind(ref formula);
+            Assert.Equal("{a}设备费{b}安装费", formula);
+            formula = "{{a}数量{b}}设备费";
+            GysFormula.FillAllValueKind(ref formula);
+            Assert.Equal("{a}数量{b}设备费", formula);
         }
 
         // Z50: 确定 in the formula editor takes a formula only when it parses and names nothing but

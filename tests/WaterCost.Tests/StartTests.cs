@@ -210,6 +210,37 @@ namespace WaterCost.Tests
             Assert.Equal("MainForm", seenF.First());
         }
 
+        // 打开项目: 确定 hands the chosen project to the shell, which opens it only when the
+        // dialog answers OK. Without a server Load stops at the project list, so the list and
+        // the grid it shows are filled here.
+        [Fact]
+        public void OpenProjectOkHandsTheChosenProjectToTheShell()
+        {
+            DlgOpenPrj dlg = null;
+            Run(() => dlg = new DlgOpenPrj(), form =>
+            {
+                form.Shown += delegate
+                {
+                    BindingFlags field = BindingFlags.Instance | BindingFlags.NonPublic;
+                    var list = (VbLibrary.DataLayer.ItemsList)typeof(DlgOpenPrj).GetField("_itemList", field).GetValue(dlg);
+                    list.ItemNameList.Add("Dam");
+                    list.DBNameList.Add("GS_Dam");
+                    typeof(VbLibrary.DataLayer.ItemsList).GetField("m_CanDo", field).SetValue(list, new[] { 1 });
+                    dlg.m_GridSD.Rows.Add()[1] = "1.Dam";
+                    dlg.m_GridSD.Row = dlg.m_GridSD.Rows.Fixed;
+                    form.BeginInvoke((MethodInvoker)delegate
+                    {
+                        ((Button)form.Controls.Find("ButtonOk", true)[0]).PerformClick();
+                        if (form.Visible) form.Close();
+                    });
+                };
+                form.ShowDialog();
+            }, 30);
+
+            Assert.Equal(DialogResult.OK, dlg.DialogResult);
+            Assert.Equal("GS_Dam", dlg.OpenDBName);
+        }
+
         // Each command of the main shell opens its screen; the screens that read SQL
         // Server (here without a login, so without a connection) fail in their own load; the
         // ration tool's 关于 opens AboutDlgF.
@@ -272,6 +303,22 @@ namespace WaterCost.Tests
 
                 Assert.Equal("东江", shown);
                 Assert.Equal("西江", ((ItemManagerSet)ConfigManager.Read(file, "GS_Sample")).RiverRegion);
+
+                // A folder without a catalogue leaves the grid's blank rows; 保存 writes none of
+                // them and closes.
+                string empty = Path.Combine(dir, "empty");
+                Directory.CreateDirectory(empty);
+                ConfigManager.Write("ItemBackUpDir", empty);
+                List<string> seen = Run(() => new ItemManagerSave(), form =>
+                {
+                    form.Shown += delegate
+                    {
+                        ((Button)form.Controls.Find("btnSave", true)[0]).PerformClick();
+                        if (form.Visible) form.Close();
+                    };
+                    form.ShowDialog();
+                }, 30);
+                Assert.Empty(seen);
             }
             finally
             {
