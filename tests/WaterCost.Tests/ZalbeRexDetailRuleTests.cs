@@ -1,5 +1,6 @@
 using System;
 using System.Collections;
+using System.Data;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -11,12 +12,14 @@ using ZalbeRex;
 using ZalbeRex.Dialog.DlgInsertDetail.AssortChange;
 using ZalbeRex.Dialog.StepGys;
 using ZalbeRex.PrjDfShui;
+using ZalbeRex.PrjMachine;
 using ZalbeRex.PrjStepGys;
 
 namespace WaterCost.Tests
 {
     /// <summary>
-    /// 001_ZalbeRex: the electricity price of the 水电 pages (PrjDParCal). No database.
+    /// 001_ZalbeRex: the electricity price of the 水电 pages (PrjDParCal) and the component lines
+    /// of the 机械 page (PrjMachineDetail). No database.
     /// </summary>
     [Collection("CalcluteNormalExpress")]
     public class ZalbeRexDetailRuleTests
@@ -59,6 +62,32 @@ namespace WaterCost.Tests
             grid[dpar.getRow("_EngineSelfNumber", grid), grid.Cols.Fixed + PrjDParCalCols.ColFldEle_Num] = 0;
             dpar.ComputeDfee(grid);
             Assert.Equal("0.45", total.Text);
+        }
+
+        [Fact]
+        public void MachineMaterialInTonnesIsShownInKilogramsWithBothPricesPerKilogram()
+        {
+            // 机械明细 (PrjMachineDetail.MapCustRow2C1Row): a material line stored in t goes to the
+            // grid in kg, its 预算单价 and 基价 divided by 1000 and its amount multiplied by 1000.
+            DataTable lines = new DataTable();
+            foreach (string name in new[] { "parentGljCode", "代号", "名称", "单位" })
+                lines.Columns.Add(name);
+            lines.Columns.Add("GljType", typeof(int));
+            foreach (string name in new[] { "预算单价", "基价", "数量" })
+                lines.Columns.Add(name, typeof(double));
+            lines.Columns.Add("类型", typeof(int));
+            DataRow line = lines.Rows.Add("J1001", "C0001", "钢材", "t", ZalbeRex.Static.GljType.Meterial, 3000d, 2500d, 2d, 2);
+            BaseGrid grid = new BaseGrid();
+            grid.Cols.Count = grid.ColFixed + PrjMachineDetailCols.ColType + 1;
+            Row row = grid.Rows.Add();
+
+            new PrjMachineDetail().MapCustRow2C1Row(ref row, grid.ColFixed, line);
+
+            Assert.Equal(new object[] { "kg", 3d, 2.5, 2000d }, new[] {
+                row[grid.ColFixed + PrjMachineDetailCols.ColUnit],
+                row[grid.ColFixed + PrjMachineDetailCols.ColPrice],
+                row[grid.ColFixed + PrjMachineDetailCols.ColLimitPrice],
+                row[grid.ColFixed + PrjMachineDetailCols.ColOldAmount] });
         }
     }
 
