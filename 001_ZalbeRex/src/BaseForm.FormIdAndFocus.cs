@@ -33,7 +33,7 @@ namespace ZalbeRex
 		}
 
 		// The constructor of this class stands in BaseForm.cs (the fuller copy).
-#if BASEFORM_2_CTOR
+#if BASEFORM_EMPTY_CTOR
 		public BaseForm()
 		{
 		}
