@@ -16,7 +16,7 @@ namespace WaterCost.Tests
     [Collection("CalcluteNormalExpress")]
     public class CustomFormulaTests
     {
-        // X01: full-width operators and % are mapped before the script engine evaluates.
+        // Full-width operators and % are mapped before the script engine evaluates.
         [Fact]
         public void Calclute_MapsFullWidthOperatorsAndPercent()
         {
@@ -36,7 +36,7 @@ namespace WaterCost.Tests
             Assert.Throws<ArgumentException>(() => CalcluteNormalExpress.Calclute("3x2"));
         }
 
-        // X02: every {code} gets a value kind; a group's kind goes to each code in it, 设备费 is the default.
+        // Every {code} gets a value kind; a group's kind goes to each code in it, 设备费 is the default.
         [Fact]
         public void FillAllValueKind_TagsEveryCode()
         {
@@ -57,7 +57,7 @@ namespace WaterCost.Tests
             Assert.Equal("{a}数量{b}设备费", formula);
         }
 
-        // Z50: 确定 in the formula editor takes a formula only when it parses and names nothing but
+        // 确定 in the formula editor takes a formula only when it parses and names nothing but
         // the items it was given; otherwise it shows FOMULA_VALID_ERROR and stays open.
         [Fact]
         public void FormulaEditorChecksTheFormula()

@@ -7,7 +7,7 @@ namespace WaterCost.Tests
 {
     public class OptionReportTests
     {
-        // X03: a report's option object goes to bytes and back with the user's choices intact.
+        // A report's option object goes to bytes and back with the user's choices intact.
         [Fact]
         public void ReportOptionsSurviveTheBinaryRoundTrip()
         {

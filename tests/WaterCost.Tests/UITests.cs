@@ -26,7 +26,7 @@ namespace WaterCost.Tests
             return captions;
         }
 
-        // X05: a page's UIElement gives the standard toolbars, context menu and named commands,
+        // A page's UIElement gives the standard toolbars, context menu and named commands,
         // with their Chinese captions, images and shortcuts, and a button fires its command.
         [Fact]
         public void UIElementBuildsTheStandardToolbarsAndContextMenu()
@@ -62,7 +62,7 @@ namespace WaterCost.Tests
             }
         }
 
-        // X06: the image list holds one picture per name, read from image.resources; padded
+        // The image list holds one picture per name, read from image.resources; padded
         // names are found as well.
         [Fact]
         public void ImageListHoldsThePicturesOfImageResources()

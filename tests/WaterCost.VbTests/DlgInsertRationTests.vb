@@ -18,7 +18,7 @@ Public Class RecordingFoundationModule
     End Function
 End Class
 
-' Z77 插入定额 (FPrjFoundationRation.GetGridRowFromAddForm): with 继续插入 the dialog writes each
+' 插入定额 (FPrjFoundationRation.GetGridRowFromAddForm): with 继续插入 the dialog writes each
 ' entry into the chapter itself, and the caller then adds nothing, so the entry confirmed last must
 ' be written too.
 <Collection("WinForms")>

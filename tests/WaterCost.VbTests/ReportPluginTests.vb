@@ -1,7 +1,7 @@
 Imports System.IO
 Imports ZalbeRex.DataAccess.PrjReport.ReportClass
 
-' Z67 / RD / RL: the report page finds the plug-ins' reports by reflection in ReportsSd\ and
+' The report page finds the plug-ins' reports by reflection in ReportsSd\ and
 ' ReportsSl\ beside the program, each report pointing at its .cll template there.
 <Collection("WinForms")>
 Public Class ReportPluginTests
@@ -61,7 +61,7 @@ Public Class ReportPluginTests
         Assert.True(kept)
     End Sub
 
-    ' RD13: an insert page (扉页) as the report page makes it: the page's template opened in the Cell
+    ' An insert page (扉页) as the report page makes it: the page's template opened in the Cell
     ' control and its sheet written, which keeps the template's page and no placeholder in it.
     <Fact>
     Public Sub InsertPageWritesItsSheetFromItsTemplate()

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Microsoft.Win32
 
-' X04: the updater backs up an installed copy under Version<old>\, writes the files it carries and
+' The updater backs up an installed copy under Version<old>\, writes the files it carries and
 ' records the new version in the registry.
 <Collection("WinForms")>
 Public Class UpdaterTests

@@ -10,8 +10,8 @@ Public Class SampleSettings
     Public RecentServers As New List(Of String)
 End Class
 
-' Jobs of 008_VbLibrary that need no SQL Server: V10 settings, V02 ration-standard table, V12 input
-' dialog, V09 About box with the dongle stand-in, V13 grid and editing helpers.
+' What 008_VbLibrary does without SQL Server: settings, the ration-standard table, the input
+' dialog, the About box without a key, grid and editing helpers.
 ' The dialogs are found through Application.OpenForms, which every thread shares, so these tests
 ' share the updater tests' collection and never run beside them.
 <Collection("WinForms")>
@@ -47,7 +47,7 @@ Public Class VbLibraryTests
         Return CType(parent.Controls.Find(name, True).Single(), T)
     End Function
 
-    ' V10: a settings object goes into a named config file and comes back, plain and encrypted,
+    ' A settings object goes into a named config file and comes back, plain and encrypted,
     ' and both sections live side by side in the one file.
     <Fact>
     Public Sub ConfigManagerWritesAndReadsPlainAndEncryptedSections()
@@ -74,7 +74,7 @@ Public Class VbLibraryTests
         End Try
     End Sub
 
-    ' V10: writing a section again replaces its value, also when it switches to encrypted.
+    ' Writing a section again replaces its value, also when it switches to encrypted.
     <Fact>
     Public Sub ConfigManagerRewriteReplacesTheSection()
         Dim file As String = Path.Combine(Path.GetTempPath(), "vbcfg" & Guid.NewGuid().ToString("N") & ".xml")
@@ -88,7 +88,7 @@ Public Class VbLibraryTests
         End Try
     End Sub
 
-    ' V02: 46 ration standards, each with its own bit (1, 2, 4 … 2^45) and a name for every code.
+    ' 46 ration standards, each with its own bit (1, 2, 4 … 2^45) and a name for every code.
     <Fact>
     Public Sub RationStandardTableGivesEachStandardItsOwnBitAndName()
         Dim bits As Hashtable = ADLL.GetHSRationsort()
@@ -112,7 +112,7 @@ Public Class VbLibraryTests
         Assert.StartsWith("(2013年编制办法)", CStr(names(200)))
     End Sub
 
-    ' V12: GetInputString shows the caption, prompt and default and returns the trimmed text.
+    ' GetInputString shows the caption, prompt and default and returns the trimmed text.
     <Fact>
     Public Sub InputDialogReturnsTheTrimmedText()
         Dim result As String = Nothing
@@ -129,7 +129,7 @@ Public Class VbLibraryTests
         Assert.Equal("新项目", result)
     End Sub
 
-    ' V12: GetInputDouble shows 2.5 as "2.5"; text that is no number gets an error message and the
+    ' GetInputDouble shows 2.5 as "2.5"; text that is no number gets an error message and the
     ' dialog again, empty; Cancel then gives NaN.
     <Fact>
     Public Sub InputDialogRejectsTextThatIsNoNumber()
@@ -159,7 +159,7 @@ Public Class VbLibraryTests
         Assert.Equal("input:", seen(2))
     End Sub
 
-    ' V09: the About box reads the user id from the dongle; without a key the user id stays blank
+    ' The About box reads the user id from the dongle; without a key the user id stays blank
     ' while the product name and project version are shown.
     <Fact>
     Public Sub AboutBoxShowsNoUserIdWithoutAKey()
@@ -182,7 +182,7 @@ Public Class VbLibraryTests
         Assert.Equal(Define.SoftTypetext.Selfabout, caption)
     End Sub
 
-    ' Z21: the Excel link of the project window's toolbar: CreateObject("Excel.Application") makes
+    ' The Excel link of the project window's toolbar: CreateObject("Excel.Application") makes
     ' the Excel host of the program, which shows its window with a new workbook.
     <Fact>
     Public Sub OpenExcelShowsExcelWithANewWorkbook()
@@ -199,7 +199,7 @@ Public Class VbLibraryTests
         Assert.Equal(New String() {"工作簿1 - Excel"}, captions.ToArray())
     End Sub
 
-    ' V13: RoundEx rounds half away from zero, unlike Math.Round's default.
+    ' RoundEx rounds half away from zero, unlike Math.Round's default.
     <Fact>
     Public Sub RoundExRoundsHalfAwayFromZero()
         Assert.Equal(2.35D, WinUtility.RoundEx(2.345D, 2))
@@ -207,7 +207,7 @@ Public Class VbLibraryTests
         Assert.Equal(3D, WinUtility.RoundEx(2.5D, 0))
     End Sub
 
-    ' V13: the drop-down list of a grid cell preselects the row of the current key, hides the
+    ' The drop-down list of a grid cell preselects the row of the current key, hides the
     ' columns whose caption starts with a letter, and reports Nothing once when closed unpicked.
     <Fact>
     Public Sub DropGridListPreselectsTheKeyAndReportsNothingWhenClosed()
@@ -248,7 +248,7 @@ Public Class VbLibraryTests
         Assert.Null(reports(0))
     End Sub
 
-    ' V13: a typed row editor checks its text and writes the value into the row.
+    ' A typed row editor checks its text and writes the value into the row.
     <Fact>
     Public Sub EditBoxWritesTypedValuesAndRejectsBadIntegers()
         Dim table As New DataTable()
