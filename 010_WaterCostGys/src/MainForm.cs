@@ -5,6 +5,7 @@ using UI.Dialog.ProjectManage;
 using VbLibrary;
 using ZalbeRex;
 using ZalbeRex.Dialog;
+using ZalbeRex.PageControls.DFSCal;
 
 namespace WaterCost.Gys
 {
@@ -67,16 +68,16 @@ namespace WaterCost.Gys
 			if (dlg.ShowDialog(this) != DialogResult.OK || dlg.OpenDBName == null || dlg.OpenDBName == "")
 				return;
 			string dbName = dlg.OpenDBName;
-			int type = 4;
+			int type = ItemType.SLDb_POWER_ELECTRIC;
 			string text = "水电报价";
 			if (dbName.ToUpper().StartsWith("GS"))
 			{
-				type = 2;
+				type = ItemType.SLDb_HYDRUAL;
 				text = "水利概算";
 			}
 			else if (dbName.ToUpper().StartsWith("SD"))
 			{
-				type = 1;
+				type = ItemType.MainDb;
 				text = "水电概算";
 			}
 			PrjModule module = new PrjModule(dbName, dlg.OpenCanDo, type);

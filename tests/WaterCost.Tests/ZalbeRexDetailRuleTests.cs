@@ -153,7 +153,7 @@ namespace WaterCost.Tests
             {
                 Row r = tree.Rows.Add();
                 r.IsNode = true;
-                r.Node.Level = code.Length / 4 - 1;
+                r.Node.Level = code.Length / ZalbeRex.Function.TreeFunction.TreeCodeLength - 1;
                 r[tree.ColFixed + PrjStepGysCols.colTreeCode] = code;
             }
             tree.Row = tree.Rows.Fixed;
@@ -161,7 +161,7 @@ namespace WaterCost.Tests
             module.TheDataAccessList = new ArrayList();
             module.TheItemForm = (FormItem)FormatterServices.GetUninitializedObject(typeof(FormItem));
             GC.SuppressFinalize(module.TheItemForm);
-            module.TheItemForm._type = 1;
+            module.TheItemForm._type = ZalbeRex.PageControls.DFSCal.ItemType.MainDb;
             module.TheItemForm.ctrlStepGYS = new ZalbeRex.PageControls.StepGYS.StepGYSControl();
             step.TheModule = module;
             string file = Path.Combine(Path.GetTempPath(), "step-import.xls");

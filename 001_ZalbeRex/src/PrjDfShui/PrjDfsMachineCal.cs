@@ -297,7 +297,7 @@ namespace ZalbeRex.PrjDfShui
                 // Tree codes use 4 characters per level, so "00010002" gives level 2.
                 int level =
                 this.TheGrid.ParentGrid[this.TheGrid.ParentGrid.Row,
-                    this.TheGrid.ParentGrid.Cols.Fixed + PrjFTreeCalCols.ColTreeCode].ToString().Length / 4;
+                    this.TheGrid.ParentGrid.Cols.Fixed + PrjFTreeCalCols.ColTreeCode].ToString().Length / TreeFunction.TreeCodeLength;
                 if (level < 3) isZgc = true;
             }
             catch (Exception) { isZgc = false; }

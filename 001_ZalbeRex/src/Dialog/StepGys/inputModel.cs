@@ -2,6 +2,7 @@ using System;
 using System.Data;
 using System.Drawing;
 using System.Windows.Forms;
+using ZalbeRex.Function;
 using ZalbeRex.PageControls.StepGYS.dialog;
 
 namespace ZalbeRex.Dialog.StepGys
@@ -40,7 +41,7 @@ namespace ZalbeRex.Dialog.StepGys
 		{
 			InitializeComponent();
 			_sortID = sortID;
-			if ((treeCode ?? "").Length <= 4 || totalRows <= 1)
+			if ((treeCode ?? "").Length <= TreeFunction.TreeCodeLength || totalRows <= 1)
 			{
 				rbtnSon.Checked = true;
 				rbtnBrother.Enabled = false;
@@ -190,9 +191,9 @@ namespace ZalbeRex.Dialog.StepGys
 		protected static DataTable SelectModel(DataTable source, string selectedTreeCode)
 		{
 			DataTable result = source.Clone();
-			if (selectedTreeCode == null || selectedTreeCode.Length < 4)
+			if (selectedTreeCode == null || selectedTreeCode.Length < TreeFunction.TreeCodeLength)
 				return result;
-			string top = selectedTreeCode.Substring(0, 4);
+			string top = selectedTreeCode.Substring(0, TreeFunction.TreeCodeLength);
 			DataRow[] rows = source.Select("TreeCode LIKE '" + top.Replace("'", "''") + "%'", "TreeCode");
 			foreach (DataRow row in rows)
 				result.ImportRow(row);

@@ -4,6 +4,7 @@ using System.Data.SqlClient;
 using System.Drawing;
 using System.Windows.Forms;
 using ZalbeRex.Foundation.PrjStepGys;
+using ZalbeRex.Function;
 
 namespace ZalbeRex.Foundation.Dialog.StepGys
 {
@@ -133,7 +134,7 @@ namespace ZalbeRex.Foundation.Dialog.StepGys
 
 				// The template keeps its own shape: its first row takes the new code and the rows
 				// under it keep their code tails.
-				string parentCode = rbtnSon.Checked ? _treeCode : (_treeCode.Length > 4 ? _treeCode.Substring(0, _treeCode.Length - 4) : "");
+				string parentCode = rbtnSon.Checked ? _treeCode : (_treeCode.Length > TreeFunction.TreeCodeLength ? _treeCode.Substring(0, _treeCode.Length - TreeFunction.TreeCodeLength) : "");
 				string newTop = parentCode + NextChildIndex(parentCode).ToString("0000");
 				string oldTop = Convert.ToString(model.Rows[0][PrjinputModelCols.TreeCode]).Trim();
 
@@ -175,7 +176,7 @@ namespace ZalbeRex.Foundation.Dialog.StepGys
 			DataTable dt = _module.ExecuteDataset(CommandType.Text, sql,
 				new SqlParameter("@RationSort", _module.WorldSelectRationsort),
 				new SqlParameter("@SortID", _sortID),
-				new SqlParameter("@Len", parentCode.Length + 4),
+				new SqlParameter("@Len", parentCode.Length + TreeFunction.TreeCodeLength),
 				new SqlParameter("@ParentLen", parentCode.Length),
 				new SqlParameter("@Parent", parentCode)).Tables[0];
 			int max = 0;
@@ -183,7 +184,7 @@ namespace ZalbeRex.Foundation.Dialog.StepGys
 			{
 				string code = Convert.ToString(r[0]).Trim();
 				int n;
-				if (code.Length >= 4 && int.TryParse(code.Substring(code.Length - 4), out n) && n > max)
+				if (code.Length >= TreeFunction.TreeCodeLength && int.TryParse(code.Substring(code.Length - TreeFunction.TreeCodeLength), out n) && n > max)
 					max = n;
 			}
 			return max + 1;

@@ -3,6 +3,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 using ZalbeRex.DataAccess.PrjReport.ReportClass;
+using ZalbeRex.PageControls.DFSCal;
 
 namespace ZalbeRex.PageControls.Report.cell
 {
@@ -27,7 +28,7 @@ namespace ZalbeRex.PageControls.Report.cell
 		/// <summary>命令集，由调用者设置</summary>
 		public C1.Win.C1Command.C1CommandHolder m_Holder = null;
 
-		private int _type = 1;
+		private int _type = ItemType.MainDb;
 		private ReportBase _current = null;
 		private bool _opened = false;
 
@@ -145,9 +146,9 @@ namespace ZalbeRex.PageControls.Report.cell
 		{
 			get
 			{
-				if (_type == 2)
+				if (_type == ItemType.SLDb_HYDRUAL)
 					return Application.StartupPath + "\\ReportsSl";
-				if (_type == 4)
+				if (_type == ItemType.SLDb_POWER_ELECTRIC)
 					return Application.StartupPath + "\\ReportsSj";
 				return Application.StartupPath + "\\ReportsSd";
 			}
