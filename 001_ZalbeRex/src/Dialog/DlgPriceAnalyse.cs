@@ -554,7 +554,7 @@ namespace ZalbeRex.Dialog
                 // Every row name must be a key in fee. A missing key yields null, which the
                 // DataRow setter rejects with an ArgumentException.
                 object val = fee[name];
-                row["合价"] = (val is System.Data.DataRow) ? (object)0d : val;
+                row["合价"] = (val is System.Data.DataRow) ? 0d : val;
             }
         }
         private void BindTableToGrid()

@@ -42,8 +42,8 @@ namespace ZalbeRex.PrjMoneyYyear
                 Control[] sCtrl = TheGrid.UserData as Control[];
                 if (sCtrl == null)
                     return getCaptionMoneyShow(1, sCaption);
-                NumericUpDown numUDTheSum = (NumericUpDown)(object)sCtrl[2];
-                CheckBox cheBoUnitYear = (CheckBox)(object)sCtrl[3];
+                NumericUpDown numUDTheSum = (NumericUpDown)sCtrl[2];
+                CheckBox cheBoUnitYear = (CheckBox)sCtrl[3];
                 int nTheSum = (int)numUDTheSum.Value;
                 // 显示比例 shows the year labels on the percentage columns, otherwise on the
                 // amounts.
@@ -103,7 +103,7 @@ namespace ZalbeRex.PrjMoneyYyear
                 Control[] ctrs = TheGrid.UserData as Control[];
                 if (ctrs != null)
                 {
-                    Button btnBuild = (Button)(object)ctrs[0];
+                    Button btnBuild = (Button)ctrs[0];
                     btnBuild.Click += btnBuild_Click;
                 }
                 C1Command undo = TheGrid.UserData2 as C1Command;
@@ -120,11 +120,11 @@ namespace ZalbeRex.PrjMoneyYyear
             try
             {
                 Control[] ctrs = (Control[])TheGrid.UserData;
-                NumericUpDown numUDTreeLevel = (NumericUpDown)(object)ctrs[1];
-                NumericUpDown numUDTheSum = (NumericUpDown)(object)ctrs[2];
-                NumericUpDown numUDDependLevel = (NumericUpDown)(object)ctrs[5];
-                NumericUpDown numUDFoundationLevel = (NumericUpDown)(object)ctrs[6];
-                NumericUpDown numUDPeopleLevel = (NumericUpDown)(object)ctrs[7];
+                NumericUpDown numUDTreeLevel = (NumericUpDown)ctrs[1];
+                NumericUpDown numUDTheSum = (NumericUpDown)ctrs[2];
+                NumericUpDown numUDDependLevel = (NumericUpDown)ctrs[5];
+                NumericUpDown numUDFoundationLevel = (NumericUpDown)ctrs[6];
+                NumericUpDown numUDPeopleLevel = (NumericUpDown)ctrs[7];
                 int foundationlevel = (int)numUDFoundationLevel.Value;
                 int peoplelevel = (int)numUDPeopleLevel.Value;
                 int dependlevel = (int)numUDDependLevel.Value;
@@ -182,10 +182,10 @@ namespace ZalbeRex.PrjMoneyYyear
                     }
                     else
                     {
-                        numUDFoundationLevel.Value = (decimal)foundationlevelOld;
-                        numUDPeopleLevel.Value = (decimal)peoplelevelOld;
-                        numUDDependLevel.Value = (decimal)dependlevelOld;
-                        numUDTheSum.Value = (decimal)theYearSumOld;
+                        numUDFoundationLevel.Value = foundationlevelOld;
+                        numUDPeopleLevel.Value = peoplelevelOld;
+                        numUDDependLevel.Value = dependlevelOld;
+                        numUDTheSum.Value = theYearSumOld;
                     }
                 }
                 else

@@ -50,8 +50,8 @@ namespace ZalbeRex.PrjMoneyYyear
                 // and index 3 is the checkbox that chooses which column set gets year labels.
                 // btnBuild_Click depends on the same order.
                 Control[] sCtrl = (Control[])TheGrid.UserData;
-                NumericUpDown numUDTheSum = (NumericUpDown)(object)sCtrl[2];
-                CheckBox cheBoUnitYear = (CheckBox)(object)sCtrl[3];
+                NumericUpDown numUDTheSum = (NumericUpDown)sCtrl[2];
+                CheckBox cheBoUnitYear = (CheckBox)sCtrl[3];
                 int nTheSum = (int)numUDTheSum.Value;
 
                 if (cheBoUnitYear.Checked)
@@ -125,7 +125,7 @@ namespace ZalbeRex.PrjMoneyYyear
             if (!IsAdvised)
             {
                 Control[] ctrs = (Control[])TheGrid.UserData;
-                Button btnBuild = (Button)(object)ctrs[0];
+                Button btnBuild = (Button)ctrs[0];
                 btnBuild.Click += btnBuild_Click;
 
                 TheGrid.BeforeRowColChange += TheGrid_BeforeRowColChange;
@@ -222,8 +222,8 @@ namespace ZalbeRex.PrjMoneyYyear
                     }
                     else
                     {
-                        numUDTheSum.Value = (decimal)treeLevelOld;
-                        numUDTreeLevel.Value = (decimal)theYearSumOld;
+                        numUDTheSum.Value = treeLevelOld;
+                        numUDTreeLevel.Value = theYearSumOld;
                     }
                 }
                 else
@@ -263,11 +263,11 @@ namespace ZalbeRex.PrjMoneyYyear
                 row0Falg = true;
 
             Control[] ctrs = (Control[])TheGrid.UserData;
-            NumericUpDown numUDTreeLevel = (NumericUpDown)(object)ctrs[1];
-            NumericUpDown numUDTheSum = (NumericUpDown)(object)ctrs[2];
-            NumericUpDown numUDDependLevel = (NumericUpDown)(object)ctrs[5];
-            NumericUpDown numUDFoundationLevel = (NumericUpDown)(object)ctrs[6];
-            NumericUpDown numUDPeopleLevel = (NumericUpDown)(object)ctrs[7];
+            NumericUpDown numUDTreeLevel = (NumericUpDown)ctrs[1];
+            NumericUpDown numUDTheSum = (NumericUpDown)ctrs[2];
+            NumericUpDown numUDDependLevel = (NumericUpDown)ctrs[5];
+            NumericUpDown numUDFoundationLevel = (NumericUpDown)ctrs[6];
+            NumericUpDown numUDPeopleLevel = (NumericUpDown)ctrs[7];
             int foundationlevel = (int)numUDFoundationLevel.Value;
             int peoplelevel = (int)numUDPeopleLevel.Value;
             int dependlevel = (int)numUDDependLevel.Value;
@@ -379,11 +379,11 @@ namespace ZalbeRex.PrjMoneyYyear
                 {
                     // On cancel, the controls go back to the stored values so that the screen
                     // still matches the data that was built.
-                    numUDFoundationLevel.Value = (decimal)foundationlevelOld;
-                    numUDPeopleLevel.Value = (decimal)peoplelevelOld;
-                    numUDDependLevel.Value = (decimal)dependlevelOld;
-                    numUDTheSum.Value = (decimal)theYearSumOld;
-                    numUDTreeLevel.Value = (decimal)treeLevelOld;
+                    numUDFoundationLevel.Value = foundationlevelOld;
+                    numUDPeopleLevel.Value = peoplelevelOld;
+                    numUDDependLevel.Value = dependlevelOld;
+                    numUDTheSum.Value = theYearSumOld;
+                    numUDTreeLevel.Value = treeLevelOld;
                 }
             }
             else

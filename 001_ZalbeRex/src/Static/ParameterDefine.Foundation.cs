@@ -24,7 +24,7 @@ namespace ZalbeRex.Static
         /// </summary>
         private static SqlParameter[] RationSortSelect(object row)
         {
-            object rationsort = row == null ? (object)DBNull.Value : row;
+            object rationsort = row == null ? DBNull.Value : row;
 
             return new SqlParameter[]{
                 new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, rationsort)

@@ -227,7 +227,7 @@ namespace ZalbeRex.Static {
         public static SqlParameter[] get_Select_FeeMain_Foundation( object row) {
             // Here the argument is the ration sort value itself, not a DataRow, and a null is
             // replaced by a database null.
-            object para_value = row == null ? (object)DBNull.Value : row;
+            object para_value = row == null ? DBNull.Value : row;
             SqlParameter[] prams = {
 				new SqlParameter("@RationSort"
 					, SqlDbType.Int

@@ -21,7 +21,7 @@ namespace ZalbeRex.Static
         {
             // A null argument is replaced by a database null so the parameter still carries a
             // value and the array keeps its one element.
-            object mynumber = row==null?(object)DBNull.Value:row;
+            object mynumber = row==null?DBNull.Value:row;
 
             return new SqlParameter[]{
                 new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, mynumber)
@@ -185,7 +185,7 @@ namespace ZalbeRex.Static
         /// </summary>
         public static SqlParameter[] get_SELECT_Other_Foundation(object row)
         {
-            object rationsort = row == null ? (object)DBNull.Value : row;
+            object rationsort = row == null ? DBNull.Value : row;
 
             return new SqlParameter[]{
                 new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, rationsort)
@@ -241,7 +241,7 @@ namespace ZalbeRex.Static
         /// </summary>
         public static SqlParameter[] get_SELECT_FoundationChapter_Foundation(object row)
         {
-            object rationsort = row == null ? (object)DBNull.Value : row;
+            object rationsort = row == null ? DBNull.Value : row;
 
             return new SqlParameter[]{
                 new SqlParameter ("@RationSort", SqlDbType.Int,4, ParameterDirection.Input,true, 0,0, "", DataRowVersion.Proposed, rationsort)
@@ -306,7 +306,7 @@ namespace ZalbeRex.Static
         /// </summary>
         public static SqlParameter[] get_SELECT_FoundationRation_Foundation(object row)
         {
-            object myobj = row == null ? (object)DBNull.Value : row;
+            object myobj = row == null ? DBNull.Value : row;
 
             // One-element array, same shape as the other select sets.
             SqlParameter[] arrPar ={

@@ -339,7 +339,7 @@ namespace ZalbeRex.Dialog.EngineePrice
 				// Rows whose name has no entry get null, and rows still holding a DataRow because
 				// evaluation failed get 0, as calcluteFee returns on failure.
 				object val = fee[name];
-				dr["total"] = (val is DataRow) ? (object)0d : val;
+				dr["total"] = (val is DataRow) ? 0d : val;
 			}
 		}
 

@@ -198,7 +198,7 @@ namespace ZalbeRex.Foundation.PrjManualCal
 				e.Cancel = true;
 				return;
 			}
-			if (col == FPrjManualCalCols.ColFormula && !TreeFunction.NodeIsLeaf(grid.Rows[e.Row].Node as Node))
+			if (col == FPrjManualCalCols.ColFormula && !TreeFunction.NodeIsLeaf(grid.Rows[e.Row].Node))
 				e.Cancel = true;
 		}
 
@@ -385,7 +385,7 @@ namespace ZalbeRex.Foundation.PrjManualCal
 			BaseGrid grid = TheGrid;
 			if (grid == null || grid.Row < grid.Rows.Fixed || grid.Row >= grid.Rows.Count)
 				return;
-			if (!TreeFunction.NodeIsLeaf(grid.Rows[grid.Row].Node as Node))
+			if (!TreeFunction.NodeIsLeaf(grid.Rows[grid.Row].Node))
 				return;
 			int col = grid.ColFixed + FPrjManualCalCols.ColFormula;
 			grid[grid.Row, col, true] = Convert.ToString(grid[grid.Row, col]) + name;
