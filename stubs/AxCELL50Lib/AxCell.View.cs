@@ -447,8 +447,7 @@ namespace AxCELL50Lib
 		protected override void OnMouseDoubleClick(MouseEventArgs e)
 		{
 			base.OnMouseDoubleClick(e);
-			int col, row, tab;
-			if (e.Button == MouseButtons.Left && HitTest(e.Location, out col, out row, out tab) == 1)
+			if (e.Button == MouseButtons.Left && HitTest(e.Location, out _, out _, out _) == 1)
 				BeginEdit(null);
 		}
 

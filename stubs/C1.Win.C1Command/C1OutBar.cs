@@ -135,9 +135,8 @@ namespace C1.Win.C1Command
 		protected override void OnPaint(PaintEventArgs e)
 		{
 			base.OnPaint(e);
-			Rectangle body;
 			C1OutPage selected = SelectedPage;
-			foreach (KeyValuePair<C1OutPage, Rectangle> title in TitleRects(out body))
+			foreach (KeyValuePair<C1OutPage, Rectangle> title in TitleRects(out _))
 			{
 				Rectangle r = title.Value;
 				e.Graphics.FillRectangle(SystemBrushes.Control, r);
@@ -151,8 +150,7 @@ namespace C1.Win.C1Command
 		protected override void OnMouseClick(MouseEventArgs e)
 		{
 			base.OnMouseClick(e);
-			Rectangle body;
-			foreach (KeyValuePair<C1OutPage, Rectangle> title in TitleRects(out body))
+			foreach (KeyValuePair<C1OutPage, Rectangle> title in TitleRects(out _))
 				if (title.Value.Contains(e.Location))
 				{
 					SelectedPage = title.Key;

@@ -209,8 +209,7 @@ namespace C1.Win.C1FlexGrid
         /// <summary>A style with no name (used for per-row, per-column and per-cell styles).</summary>
         internal CellStyle AddAnonymous()
         {
-            var s = new CellStyle(this, "_" + (_anonymous++).ToString(CultureInfo.InvariantCulture));
-            return s;
+            return new CellStyle(this, "_" + (_anonymous++).ToString(CultureInfo.InvariantCulture));
         }
 
         /// <summary>Reads "Name{Key:Value;…}\tName{…}" text into the styles, adding unknown names.</summary>

@@ -260,8 +260,7 @@ namespace Crownwood.Magic.Controls
 		protected override void OnPaint(PaintEventArgs e)
 		{
 			base.OnPaint(e);
-			Rectangle body;
-			List<KeyValuePair<TabPage, Rectangle>> tabs = Tabs(out body);
+			List<KeyValuePair<TabPage, Rectangle>> tabs = Tabs(out _);
 			foreach (KeyValuePair<TabPage, Rectangle> tab in tabs)
 			{
 				Rectangle r = tab.Value;
@@ -299,8 +298,7 @@ namespace Crownwood.Magic.Controls
 		{
 			base.OnMouseDown(e);
 			if (e.Button != MouseButtons.Left) return;
-			Rectangle body;
-			foreach (KeyValuePair<TabPage, Rectangle> tab in Tabs(out body))
+			foreach (KeyValuePair<TabPage, Rectangle> tab in Tabs(out _))
 				if (tab.Value.Contains(e.Location))
 				{
 					Select(tab.Key);
