@@ -245,7 +245,7 @@ Public Class ReportMainSumGlj_Man
             Dim sqlExc As String
             Try
                 dtSum = SqlHelper.ExecuteDataset(_Module.Connection, CommandType.Text, strSql).Tables(0)
-            Catch eeee As Exception
+            Catch ex As Exception
             End Try
 
             sqlExc = ""
@@ -267,19 +267,19 @@ Public Class ReportMainSumGlj_Man
             Try
                 dsF = SqlHelper.ExecuteDataset(_Module.Connection, CommandType.Text, sqlExc).Tables(0)
                 dsGR = SqlHelper.ExecuteDataset(_Module.Connection, CommandType.Text, sqlGR).Tables(0)
-            Catch eeeew As Exception
+            Catch ex As Exception
 
             End Try
             Try
                 dsQI = SqlHelper.ExecuteDataset(_Module.Connection, CommandType.Text, sqlQI).Tables(0)
                 dsQW = SqlHelper.ExecuteDataset(_Module.Connection, CommandType.Text, sqlQW).Tables(0)
-            Catch eewi As Exception
+            Catch ex As Exception
 
             End Try
 
             Try
                 dsQT = SqlHelper.ExecuteDataset(_Module.Connection, CommandType.Text, sqlQT).Tables(0)
-            Catch eewi As Exception
+            Catch ex As Exception
 
             End Try
             Try
@@ -366,7 +366,7 @@ Public Class ReportMainSumGlj_Man
 
                 WriteWorkSheet = True
 
-            Catch exeeeeee As Exception
+            Catch ex As Exception
                 MessageBox.Show("生成报表出现错误，请检查后重新生成！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 ' Returns True even after an error, so the caller carries on with the partly
                 ' filled sheet.
@@ -378,7 +378,7 @@ Public Class ReportMainSumGlj_Man
                     ' #T is dropped even on failure. Otherwise the next run on the same connection
                     ' would fail at the SELECT INTO because #T already exists.
                     SqlHelper.ExecuteNonQuery(_Module.Connection, CommandType.Text, "drop table #T")
-                Catch eewss As Exception
+                Catch ex As Exception
                 End Try
 
             End Try

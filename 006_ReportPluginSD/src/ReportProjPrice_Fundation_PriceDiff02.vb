@@ -194,11 +194,11 @@ Public Class ReportProjPrice_Fundation_PriceDiff02
                         ' This defaults to the column count and is replaced by the column of
                         ' the [TOTAL] field, matched case-insensitively. strField is indexed
                         ' by column number, so ix is the column.
-                        Dim ppp As Integer = .GetCols(toSheet)
+                        Dim totalCol As Integer = .GetCols(toSheet)
                         For ix As Integer = 0 To strField.Length - 1
                             If strField(ix) IsNot Nothing Then
                                 If strField(ix).Replace("[", "").Replace("]", "").ToUpper.Equals("TOTAL") Then
-                                    ppp = ix
+                                    totalCol = ix
                                     Exit For
                                 End If
                             End If
@@ -299,7 +299,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff02
                                             ' above; if none matches, the sum is not shown.
                                             For i2 As Integer = rowFieldIdx To 0 Step -1
                                                 If .GetCellString(2, i2, toSheet).Equals(strName) Then
-                                                    .SetCellDouble(ppp, i2, toSheet, sum)
+                                                    .SetCellDouble(totalCol, i2, toSheet, sum)
                                                     Exit For
                                                 End If
                                             Next
@@ -335,7 +335,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff02
                                 Next
                                 For i2 As Integer = rowFieldIdx To 0 Step -1
                                     If .GetCellString(2, i2, toSheet).Equals(strName) Then
-                                        .SetCellDouble(ppp, i2, toSheet, sumamount)
+                                        .SetCellDouble(totalCol, i2, toSheet, sumamount)
                                         Exit For
                                     End If
                                 Next
@@ -354,7 +354,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff02
                                 For i1 As Integer = rowFieldIdx To 0 Step -1
 
                                     If .GetCellString(2, i1, toSheet).StartsWith("小计") Then
-                                        .SetCellDouble(ppp, i1, toSheet, iamount + sumamount)
+                                        .SetCellDouble(totalCol, i1, toSheet, iamount + sumamount)
                                         Exit For
                                     End If
                                 Next
@@ -369,12 +369,12 @@ Public Class ReportProjPrice_Fundation_PriceDiff02
                                 ' match. If no total row is found, 0 is written with the
                                 ' label.
                                 If .GetCellString(2, i1, toSheet).Replace(" ", "").Equals("合计") Or .GetCellString(2, i1, toSheet).Replace(" ", "").Equals("单价合计") Then
-                                    sumd = .GetCellDouble(ppp, i1, toSheet)
+                                    sumd = .GetCellDouble(totalCol, i1, toSheet)
                                     .ClearArea(0, i1, .GetCols(toSheet), i1, toSheet, 1)
                                     Exit For
                                 End If
                             Next
-                            .SetCellDouble(ppp, (cntCopySheet * FromRowIndex + dataRowCount + cntCopyRow - 1), toSheet, sumd)
+                            .SetCellDouble(totalCol, (cntCopySheet * FromRowIndex + dataRowCount + cntCopyRow - 1), toSheet, sumd)
                             .SetCellString(2, (cntCopySheet * FromRowIndex + dataRowCount + cntCopyRow - 1), toSheet, "合计")
                         End If
                         rowFieldIdx = rowFieldIdx + 1

@@ -43,7 +43,6 @@ Public Class ReportProjPrice_Fundation
         Dim dt, dtWorkOption As DataTable
         Dim report_option As Integer
         Dim Rows, Cols As Integer
-        Dim Rowceshi As Integer
         Dim _selected As ArrayList
         Dim _indexs() As Integer
 

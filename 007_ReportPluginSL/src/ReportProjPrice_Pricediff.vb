@@ -249,19 +249,19 @@ Public Class ReportProjPrice_Pricediff
                                         ' again and overwrites the total.
                                         For Each strCalSrc As String In sPar
 
-                                            Dim mmm() As String
+                                            Dim parts() As String
                                             ' An option entry is split on "|". Part 0 is the fee
                                             ' name and part 2 holds the "*"-separated fee-basis
                                             ' codes, so every entry needs at least three parts.
-                                            mmm = strCalSrc.Split("|")
+                                            parts = strCalSrc.Split("|")
                                             Dim name1 As String
-                                            name1 = mmm(0)
+                                            name1 = parts(0)
 
                                             Dim totalprice As Double
                                             totalprice = 0
                                             If name1 = Name Then
                                                 Dim userCode As String
-                                                userCode = mmm(2) '取费基础
+                                                userCode = parts(2) '取费基础
                                                 If userCode <> "" Then
                                                     Dim NeedCharge As String()
                                                     NeedCharge = userCode.Split("*")

@@ -282,7 +282,7 @@ Public Class ReportProjPrice_SSL
 
         Dim ColumnBegin As Integer
         Dim rColumnBegin As Integer
-        Dim Retrrr As Integer = 0
+        Dim placeholderCol As Integer = 0
         Dim cellValue As String
         Dim str1 As String
         Dim strs As Integer
@@ -317,12 +317,12 @@ Public Class ReportProjPrice_SSL
                         cellValue = .GetCellString(rColumnBegin, ColumnBegin, curSheet) & ""
                         str1 = cellValue
                         If (InStr(cellValue, "{") > 0) And (InStr(cellValue, "}") > 0) And (InStr(cellValue, "{") > 0) < InStr(cellValue, "}") Then
-                            Retrrr = rColumnBegin
+                            placeholderCol = rColumnBegin
                             Exit For
                         End If
                     Next
 
-                    For strs = 1 To Retrrr
+                    For strs = 1 To placeholderCol
                         cellvalueI = .GetCellString(strs, ColumnBegin, curSheet) & ""
                         cellvalueOut = cellvalueI
                         If (InStr(cellvalueI, "{") > 0) And (InStr(cellvalueI, "}") > 0) And (InStr(cellvalueI, "{") > 0) < InStr(cellvalueI, "}") Then
@@ -368,7 +368,7 @@ Public Class ReportProjPrice_SSL
             End With
         Catch ex As Exception
         End Try
-        Return Retrrr
+        Return placeholderCol
 
     End Function
 

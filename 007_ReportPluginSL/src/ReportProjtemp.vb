@@ -268,9 +268,7 @@ Public Class ReportProjtemp
             ' (limitprice - price) times the summed amount.
             ppss = "SELECT a.gljcode ,a.name,sum(a.amount) as amount,b.price,b.unit,b.price*sum(a.amount) as total from #CreatTableMygodddTTT a,(select gljcode,unit,limitprice- price as price  from dbo.PriceMaterial where price>0 and limitprice>0) b  where a.gljcode =b.gljcode group by a.gljcode,a.name,b.price,b.unit"
 
-            Dim gigidt As DataTable
-            gigidt = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, ppss).Tables(0)
-            Return gigidt
+            Return SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, ppss).Tables(0)
         Catch ex As Exception
             Return Nothing
         Finally

@@ -279,8 +279,8 @@ namespace ZalbeRex.PageControls.StepGYS
 		{
 			// Rewrites every project price from the price table divided by the unit's divisor and
 			// rounded to two decimals, e.g. 1250 per ton with a divisor of 1000 gives 1.25.
-			string sss = "update  a set a.price=  cast (   b.price / dbo.FUN_GetUnitPreNum( b.unit )  as numeric(19,2) )   from  Projtable  A, projPrice B where a.priceid=b.priceid";
-			m_ItemForm.m_PrjModule.ExecuteNonQuery(CommandType.Text, sss);
+			string sql = "update  a set a.price=  cast (   b.price / dbo.FUN_GetUnitPreNum( b.unit )  as numeric(19,2) )   from  Projtable  A, projPrice B where a.priceid=b.priceid";
+			m_ItemForm.m_PrjModule.ExecuteNonQuery(CommandType.Text, sql);
 
 			// With no grid showing this page, a throwaway grid and step object are built so totals
 			// can still be aggregated.

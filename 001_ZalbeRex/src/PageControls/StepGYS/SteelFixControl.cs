@@ -265,8 +265,8 @@ namespace ZalbeRex.PageControls.StepGYS
 		{
 			// Recomputes each project price as table price over the unit divisor, two decimals;
 			// 860 with divisor 100 becomes 8.60.
-			string sss = "update  a set a.price=  cast (   b.price / dbo.FUN_GetUnitPreNum( b.unit )  as numeric(19,2) )   from  Projtable  A, projPrice B where a.priceid=b.priceid";
-			m_ItemForm.m_PrjModule.ExecuteNonQuery(CommandType.Text, sss);
+			string sql = "update  a set a.price=  cast (   b.price / dbo.FUN_GetUnitPreNum( b.unit )  as numeric(19,2) )   from  Projtable  A, projPrice B where a.priceid=b.priceid";
+			m_ItemForm.m_PrjModule.ExecuteNonQuery(CommandType.Text, sql);
 			// Without a visible grid a temporary one is built just to drive the total aggregation.
 			if (this.ItemForm.m_PrjModule.m_PrjStepStellFix.TheGrid==null)
 			{
