@@ -27,8 +27,7 @@ Public Class ReportMoneyFlowMain
                 .DependLevel = 2
             Else
                 Dim LoadedOption As frm_MoneyYear = CType(Option1, frm_MoneyYear)
-                ' o1 is the foundation depth, o2 people and o3 depend. Only o1 reaches the
-                ' query.
+                ' o1 is the foundation depth, o2 people and o3 depend.
                 .nupFoundation.Value = LoadedOption.o1
                 .nupPeople.Value = LoadedOption.o2
                 .nupdepend.Value = LoadedOption.o3
@@ -132,8 +131,8 @@ Public Class ReportMoneyFlowMain
             ' out. UNION also drops duplicate rows.
             If rationsort = 100 Then
                 sBuildedYears = " select treeid,sortid,Treecode, moneysort, code,name,Totalmoney," & sBuildedYears & "  from dbo.ProjMoneyFlowdetail  where  IsMoneyyear = 1 And moneysort = 1 " & " and  sortid<8 and len(treecode)/4<={0} " & _
-                    "  Union select treeid,sortid,Treecode, moneysort, code,name,Totalmoney," & sBuildedYears & "  from dbo.ProjMoneyFlowdetail  where  IsMoneyyear = 1 And moneysort = 1 " & " and  sortid=8 and len(treecode)/4<={0} " & _
-                    " Union select treeid,sortid,Treecode, moneysort, code,name,Totalmoney," & sBuildedYears & "  from dbo.ProjMoneyFlowdetail  where  IsMoneyyear = 1 And moneysort = 1 " & " and  sortid=9 and len(treecode)/4<={0} " & _
+                    "  Union select treeid,sortid,Treecode, moneysort, code,name,Totalmoney," & sBuildedYears & "  from dbo.ProjMoneyFlowdetail  where  IsMoneyyear = 1 And moneysort = 1 " & " and  sortid=8 and len(treecode)/4<={1} " & _
+                    " Union select treeid,sortid,Treecode, moneysort, code,name,Totalmoney," & sBuildedYears & "  from dbo.ProjMoneyFlowdetail  where  IsMoneyyear = 1 And moneysort = 1 " & " and  sortid=9 and len(treecode)/4<={2} " & _
                     " Union SELECT 0 as treeid,999 as sortid,'9999' as Treecode,100 as moneysort,'' as code ,'分年度投资'as name, totalmoney as total," & sBuildedYears & "  FROM dbo.Projtableyear where treeid=-900 " & _
                     " union SELECT smallorder as treeid ,1000 as sortid, '9999' as Treecode, 100 as moneysort ,'' as code, ltrim(name), total, " & _
                     sBuildedYears & " FROM PrjMoneyFinal where  treeid not in (6,9,10,4,11,13,14,12) " & _
@@ -141,17 +140,17 @@ Public Class ReportMoneyFlowMain
                     sBuildedYears.Replace("[", "sum([").Replace("]", "])") & "    FROM PrjMoneyFinal where  treeid   in (4,12) order by sortid,Treecode,moneysort desc"
             Else
                 sBuildedYears = " select treeid,sortid,Treecode, moneysort, code,name,Totalmoney," & sBuildedYears & "  from dbo.ProjMoneyFlowdetail  where  IsMoneyyear = 1 And moneysort = 1 " & " and  sortid<8 and len(treecode)/4<={0} " & _
-                    "  Union select treeid,sortid,Treecode, moneysort, code,name,Totalmoney," & sBuildedYears & "  from dbo.ProjMoneyFlowdetail  where  IsMoneyyear = 1 And moneysort = 1 " & " and  sortid=8 and len(treecode)/4<={0} " & _
-                    " Union select treeid,sortid,Treecode, moneysort, code,name,Totalmoney," & sBuildedYears & "  from dbo.ProjMoneyFlowdetail  where  IsMoneyyear = 1 And moneysort = 1 " & " and  sortid=9 and len(treecode)/4<={0} " & _
+                    "  Union select treeid,sortid,Treecode, moneysort, code,name,Totalmoney," & sBuildedYears & "  from dbo.ProjMoneyFlowdetail  where  IsMoneyyear = 1 And moneysort = 1 " & " and  sortid=8 and len(treecode)/4<={1} " & _
+                    " Union select treeid,sortid,Treecode, moneysort, code,name,Totalmoney," & sBuildedYears & "  from dbo.ProjMoneyFlowdetail  where  IsMoneyyear = 1 And moneysort = 1 " & " and  sortid=9 and len(treecode)/4<={2} " & _
                     " Union SELECT 0 as treeid,999 as sortid,'9999' as Treecode,100 as moneysort,'' as code ,'分年度投资'as name, totalmoney as total," & sBuildedYears & "  FROM dbo.Projtableyear where treeid=-900 " & _
                     " union SELECT smallorder as treeid ,1000 as sortid, '9999' as Treecode, 100 as moneysort ,'' as code, ltrim(name), total, " & _
                     sBuildedYears & " FROM PrjMoneyFinal where  treeid not in (6,9,10,11,13,14,12) order by sortid,Treecode,moneysort desc"
             End If
 
 
-            ' {0} takes only the outline depth m (o1). len(treecode)/4 is a row's depth at
-            ' four characters per level, so treecode "00010002" is depth 2 and is shown when m
-            ' is 2 or more.
+            ' {0}, {1} and {2} take the outline depths m (o1), n (o2) and d (o3) of the sortid<8,
+            ' sortid=8 and sortid=9 rows. len(treecode)/4 is a row's depth at four characters per
+            ' level, so treecode "00010002" is depth 2 and is shown when its depth is 2 or more.
             sBuildedYears = String.Format(sBuildedYears, m, n, d)
             Dim Datay As DataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sBuildedYears).Tables(0)
 
