@@ -92,8 +92,8 @@ Public Class ReportPriceMaterial
             Dim str2 As String = CType(TempValue, String)
             _module.LockConnection()
 
-            ' Same ordering scheme as the 3.03_1 sheet, but without the mastergive=1 part.
-            ' Composites and the plain main materials use orderSecond 1 and 3. Components use 2,
+            ' Same parts and ordering scheme as the 3.03_1 sheet. Composites and materials with
+            ' mastergive=1 use orderSecond 1, the plain main materials 3. Components use 2,
             ' and their parent-prefixed orderMain places them after their parent within the same
             ' order1 class.
             Dim TempStr As String = "select *,case treeid when 22 then 0 when 2 then 0 when 3 then 0 " _
@@ -103,6 +103,14 @@ Public Class ReportPriceMaterial
                                  & " when 42 then 4 else 500  end as order1, " _
                                  & " gljcode as orderMain, " _
                                  & "                1 as orderSecond from PriceMaterial where gljcode in(select gljcode from PriceMaterialComp)" _
+                                 & " union  select *,case treeid when 22 then 0 when 2 then 0 when 3 then 0 " _
+                                 & " when 4 then 0 when 5 then 0 when 6 then 0 when 7 then 0 " _
+                                 & "  when  23  then 1  when  8  then 2   when  10  then 3 when 11 then 3 when 12 then 3 when 81 then 3 " _
+                                 & " when  13  then 4 when 14 then 4 when 15 then 4 when 41 then 4 " _
+                                 & " when 42 then 4 else 500  end as order1, " _
+                                 & " gljcode as orderMain, " _
+                                 & " 1 as orderSecond from PriceMaterial where " _
+                                 & " mastergive=1 " _
                                  & " union   select A.*, case A.treeid when 22 then 0 when 2 then 0 when 3 then 0 " _
                                  & " when 4 then 0 when 5 then 0 when 6 then 0 when 7 then 0 " _
                                  & "  when  23  then 1  when  8  then 2   when  10  then 3 when 11 then 3 when 12 then 3 when 81 then 3 " _
