@@ -230,7 +230,7 @@ Public Class ReportPriceMaterial01
                             .DeleteCol(5 + movecount + dec2, 1, 0)
                         End If
                     End If
-                    .MergeCells(5 + movecount, curRow - 2, 6 + st.Length - 1, curRow - 2)
+                    .MergeCells(5 + movecount, curRow - 2, 5 + st.Length - 1, curRow - 2)
                     .MergeCells(1, 1, .GetCols(index), 1)
                     .MergeCells(1, 2, .GetCols(index), 2)
                     .SetCellString(5 + movecount, curRow - 2, 0, tmp2)
