@@ -381,7 +381,7 @@ Public Class ReportSSLDSFDEPART
                         Dim temp As Integer = 0
                         Dim TotalSheet As Integer = 0
                         Dim SheetRowNum As Integer = 0
-                        TotalSheet = Math.DivRem(sj2.Rows.Count, TotalCol, temp)
+                        TotalSheet = Math.DivRem(view1.Rows.Count, TotalCol, temp)
                         If temp = 0 Then
                             SheetRowNum = view1.Rows.Count - TotalCol
                         Else
