@@ -34,6 +34,9 @@ Public Class frmReportSecond
     End Sub
     Public Sub loadSet(ByVal _SecondMaterialType As Integer)
         Me.RbtnUsed.Checked = (_SecondMaterialType = 1)
+        If _SecondMaterialType = 2 Then
+            Me.RbtnhavePrice.Checked = True
+        End If
     End Sub
 
 End Class

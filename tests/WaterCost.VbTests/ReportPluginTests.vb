@@ -61,6 +61,22 @@ Public Class ReportPluginTests
         Assert.True(kept)
     End Sub
 
+    ' The 次要材料预算价格汇总表 option of the water-conservancy reports: 单价>0 (2), once saved, is
+    ' the choice the form shows and, confirmed, gives back.
+    <Fact>
+    Public Sub SecondMaterialOptionFormKeepsThePricedChoice()
+        Dim kept As Integer = 0
+        VbLibraryTests.RunUi(Sub()
+                                 Using form As New ReportPluginSL.frmReportSecond()
+                                     form.loadSet(2)
+                                     form.ShowDialog()
+                                     kept = form.SecondMaterialType
+                                 End Using
+                             End Sub,
+                             Sub(f) CType(f.Controls.Find("BtnOK", True).Single(), Button).PerformClick())
+        Assert.Equal(2, kept)
+    End Sub
+
     ' An insert page (扉页) as the report page makes it: the page's template opened in the Cell
     ' control and its sheet written, which keeps the template's page and no placeholder in it.
     <Fact>
