@@ -600,7 +600,8 @@ Public Class ItemsList
                     m_RationSort(index) = CInt(rowJingjie(0)(2))
                     ' Rights here come from Master..TalreliaDetail, not from the database's own
                     ' ITEMUSER table as in Open1.
-                    m_CanDo(index) = CInt(rowsUserName(0)(0))
+                    ' With the flag set and no row the slot stays 0; CanDo never reads it then.
+                    If rowsUserName.Length > 0 Then m_CanDo(index) = CInt(rowsUserName(0)(0))
 
                 End If
 
