@@ -670,7 +670,7 @@ Namespace Version
 #End Region
 #Region "201603"
         ''' <summary>
-        ''' This is called only from the FoundationVer201510 case in UpdateFoundation.
+        ''' Every case of UpdateFoundation below 201603 runs this, after UpdateFTo201510.
         ''' </summary>
         Public Shared Sub UpdateFTo201603(ByVal tr As SqlTransaction)
             SqlHelp.ExecuteNonQuery(tr, CommandType.Text, Resource001.Items("F_Alter_PRFoundationRationSelect_90023_90022"))
@@ -3353,6 +3353,7 @@ Namespace Version
                         UpdateFTo201306(tr)
                         UpdateFTo201503(tr)
                         UpdateFTo201510(tr)
+                        UpdateFTo201603(tr)
                         UpdateFTo201606(tr)
                         Exit Select
                     Case FoundationVer200802
@@ -3365,6 +3366,7 @@ Namespace Version
                         UpdateFTo201306(tr)
                         UpdateFTo201503(tr)
                         UpdateFTo201510(tr)
+                        UpdateFTo201603(tr)
                         UpdateFTo201606(tr)
                         Exit Select
                     Case FoundationVer200803
@@ -3376,6 +3378,7 @@ Namespace Version
                         UpdateFTo201306(tr)
                         UpdateFTo201503(tr)
                         UpdateFTo201510(tr)
+                        UpdateFTo201603(tr)
                         UpdateFTo201606(tr)
                         Exit Select
                     Case FoundationVer200805
@@ -3386,6 +3389,7 @@ Namespace Version
                         UpdateFTo201306(tr)
                         UpdateFTo201503(tr)
                         UpdateFTo201510(tr)
+                        UpdateFTo201603(tr)
                         UpdateFTo201606(tr)
                         Exit Select
                     ' A base at 201001 runs UpdateFTo201001 again, so its choice between the two
@@ -3398,6 +3402,7 @@ Namespace Version
                         UpdateFTo201306(tr)
                         UpdateFTo201503(tr)
                         UpdateFTo201510(tr)
+                        UpdateFTo201603(tr)
                         UpdateFTo201606(tr)
                         Exit Select
                     Case FoundationVer201105
@@ -3406,6 +3411,7 @@ Namespace Version
                         UpdateFTo201306(tr)
                         UpdateFTo201503(tr)
                         UpdateFTo201510(tr)
+                        UpdateFTo201603(tr)
                         UpdateFTo201606(tr)
                         Exit Select
                     Case FoundationVer201211
@@ -3413,21 +3419,25 @@ Namespace Version
                         UpdateFTo201306(tr)
                         UpdateFTo201503(tr)
                         UpdateFTo201510(tr)
+                        UpdateFTo201603(tr)
                         UpdateFTo201606(tr)
                         Exit Select
                     Case FoundationVer201303
                         UpdateFTo201306(tr)
                         UpdateFTo201503(tr)
                         UpdateFTo201510(tr)
+                        UpdateFTo201603(tr)
                         UpdateFTo201606(tr)
                         Exit Select
                     Case FoundationVer201306
                         UpdateFTo201503(tr)
                         UpdateFTo201510(tr)
+                        UpdateFTo201603(tr)
                         UpdateFTo201606(tr)
                         Exit Select
                     Case FoundationVer201503
                         UpdateFTo201510(tr)
+                        UpdateFTo201603(tr)
                         UpdateFTo201606(tr)
                         Exit Select
                     ' A base at 201510 runs UpdateFTo201510 again before 201603 and 201606. Its
@@ -3438,7 +3448,6 @@ Namespace Version
                         ' 201510.
                         UpdateFTo201510(tr)
 
-                        ' This case is the only path that runs UpdateFTo201603.
                         UpdateFTo201603(tr)
                         UpdateFTo201606(tr)
                         Exit Select
