@@ -406,10 +406,6 @@ Public Class FormMain
    "|概算附表_次要材料预算价格汇总表.cllb" & _
    "|概算附表_次要材料预算价格汇总表.txt"
 
-    ''' <summary>
-    ''' The same name appearing twice is moved and written twice. The second move finds no file in
-    ''' the report folder.
-    ''' </summary>
     Const ReportRemoveSL200805 As String = _
     "ReportPluginSL.dll" & _
 "|概算表_机电设备及安装工程概算表.cll" & _
@@ -421,7 +417,7 @@ Public Class FormMain
 "|概算附件附表_施工用水价格计算书.cll" & _
 "|概算附件附表_施工用水价格计算书.cllb" & _
 "|概算附表_主要工程量汇总表.cll" & _
-"|概算附表_主要工程量汇总表.cll" & _
+"|概算附表_主要工程量汇总表.cllb" & _
 "|概算附表_主要材料量汇总表.cll" & _
 "|概算附表_主要材料量汇总表.cllb" & _
 "|概算附表_工时数量汇总表.cll" & _
