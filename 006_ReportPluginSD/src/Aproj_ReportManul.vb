@@ -172,7 +172,7 @@ Public Class ReportPriceMaterialDriveFee_1
                                             strformulaFee = feeformula & "+" & feeformulaother
                                         End If
 
-                                        .SetCellString(9, 7 + k + i * 5, s, feeformula)
+                                        .SetCellString(9, 7 + k + i * 5, s, strformulaFee)
                                         .SetCellString(11, 7 + k + i * 5, s, CType(dTabledetail.Rows(k)("DriveFeeSUM"), String))
                                     Catch ex As Exception
 
@@ -192,9 +192,11 @@ Public Class ReportPriceMaterialDriveFee_1
 
                     Return True
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return False
                 End Try
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End Try
         Finally
@@ -364,7 +366,7 @@ Public Class ReportPriceMaterialDriveFee
                                         Else
                                             strformulaFee = feeformula & "+" & feeformulaother
                                         End If
-                                        .SetCellString(8, 8 + k + i * 5, s, feeformula)
+                                        .SetCellString(8, 8 + k + i * 5, s, strformulaFee)
                                         .SetCellString(12, 8 + k + i * 5, s, CType(dTabledetail.Rows(k)("DriveFeeSUM"), String))
                                     Catch ex As Exception
 
@@ -387,9 +389,11 @@ Public Class ReportPriceMaterialDriveFee
 
                     Return True
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return False
                 End Try
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End Try
         Finally
@@ -515,7 +519,7 @@ Public Class ReportManul
                                 ' column 1 instead of a data field.
                                 If fieldNames(1) & "" = "[1]" And col = 1 Then
                                     .SetCellString(1, curRow, sheetIndex, CStr(curRow - startRow + 1))
-                                Else
+                                ElseIf (fieldNames(col) & "").Length > 2 Then
                                     ' Each field name carries one wrapping character on each side,
                                     ' as in "[name]", and these are stripped to get the column
                                     ' name.
@@ -546,9 +550,11 @@ Public Class ReportManul
 
                     Return True
                 Catch ex As Exception
+                    MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Return False
                 End Try
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End Try
         Finally
