@@ -55,7 +55,7 @@ Public Class ReportFFee
 
                     Dim sql3 As String = "select  memo from PriceMaterialDFS where sort=3 and gljcode='C110020'"
                     Dim tt As DataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sql3).Tables(0)
-                    .SetCellString(1, 2, beginSheetIndex, CStr(tt.Rows(0)(0)) & "")
+                    .SetCellString(1, 2, beginSheetIndex, Convert.ToString(tt.Rows(0)(0)) & "")
                     .SetCellAlign(1, 2, beginSheetIndex, 33)
 
                     Dim rowBegin As Integer = 4
@@ -236,18 +236,19 @@ Public Class ReportFFee
                         Next
                         ' Drops the trailing '+' left by the last term, e.g. "0.15×60% +0.18×40%
                         ' +" becomes "0.15×60% +0.18×40% ".
-                        breakstr = breakstr.Remove(breakstr.Length - 1, 1)
+                        If breakstr.Length > 0 Then breakstr = breakstr.Remove(breakstr.Length - 1, 1)
                         .SetCellString(2, .GetRows(m) - 1, m, breakstr)
 
                     Next
                 End With
             Catch ex As Exception
-                ' Any error, including a missing memo row at tt.Rows(0), ends the report with
-                ' False and is not rethrown.
+                ' Any error, including a missing memo row at tt.Rows(0), is shown and ends the
+                ' report with False.
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 CreateReportFormulaTable = False
             End Try
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             CreateReportFormulaTable = False
         Finally
             ' Runs on every exit path, so the lock taken at the start is always released.
@@ -448,7 +449,7 @@ Public Class ReportDFee
                     Try
                         Dim sql3 As String = "select  memo from PriceMaterialDFS where sort=0 and gljcode='C110010'"
                         Dim tt As DataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sql3).Tables(0)
-                        .SetCellString(1, 2, sheetIndex, CStr(tt.Rows(0)(0)) & "")
+                        .SetCellString(1, 2, sheetIndex, Convert.ToString(tt.Rows(0)(0)) & "")
                         Dim sql As String = "select name ,price , memo from dbo.PriceMaterialDFSBaseD where Dbo.FUN_GetIsNodeForDBase(treecode)=1 order by treecode"
                         Dim t As DataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sql).Tables(0)
                         If t.Rows(0)("price") = Price = 0 Then
@@ -468,9 +469,11 @@ Public Class ReportDFee
                     CreateReportFormulaTable = True
                 End With
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 CreateReportFormulaTable = False
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             CreateReportFormulaTable = False
         Finally
             _module.UnLockConnection()
