@@ -55,7 +55,7 @@ Public Class FrmQZFX
 
     ''' <summary>
     ''' Saves every edit immediately, keyed by the code in column 1; any exception is caught and
-    ''' discarded.
+    ''' shown to the user.
     ''' </summary>
     Private Sub c1Detail_AfterEdit(ByVal sender As Object, ByVal e As RowColEventArgs) Handles c1Detail.AfterEdit
         Try
@@ -65,7 +65,7 @@ Public Class FrmQZFX
                 New System.Data.SqlClient.SqlParameter("@detailcode", Convert.ToString(c1Detail.Rows(e.Row)(1))))
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
