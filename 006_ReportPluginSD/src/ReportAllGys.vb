@@ -64,7 +64,7 @@ Public Class ReportAllGys
 
 			sp = "PR_Report_totalGys"
 			' Reads the first ITEMSETUP row; an empty table throws, and the outer Catch
-			' swallows it, returning False. A RATIONSORT of 100 or 200 selects the _2007
+			' shows it and returns False. A RATIONSORT of 100 or 200 selects the _2007
 			' procedure.
 			ral = CType(SqlHelper.ExecuteDataset(Me._Module.Connection, CommandType.Text, "SELECT RATIONSORT FROM ITEMSETUP").Tables(0).Rows(0)("rationsort"), Integer)
 			If ral = 100 Or ral = 200 Then
@@ -121,7 +121,7 @@ Public Class ReportAllGys
 							If (itemSetup(1) & "" = "[1]") And j = 1 Then
 								'如果是序号则按顺序号填
 								cell.SetCellString(1, intCurrentFillMainRow, TmpSheet, CStr(intCurrentFillMainRow - intMinMainRow + 1))
-							Else
+							ElseIf (itemSetup(j) & "").Length > 2 Then
 								strField = itemSetup(j)
 								strField = strField.Substring(1, strField.Length - 2)
 
@@ -155,13 +155,14 @@ Public Class ReportAllGys
 				End With
 				ReportInputData = True
 			Catch ee As Exception
-				' The message is shown, but ReportInputData is still set to True and returned.
+				' The message is shown, and ReportInputData is set to False and returned.
 				MessageBox.Show("总概算表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-				ReportInputData = True
+				ReportInputData = False
 			Finally
 			End Try
 			Return ReportInputData
 		Catch ex As Exception
+			MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
 		Finally
 			Me._Module.UnLockConnection()
 		End Try
