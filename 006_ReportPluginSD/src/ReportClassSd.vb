@@ -129,7 +129,7 @@ Public Class ReportAssortDepart
                             ' number counted from the first data row instead of a field.
                             If aryCellGet(1) & "" = "[1]" And j = 1 Then
                                 .SetCellString(1, RowBeginData, iBeginSheetIndex, RowBeginData - iRowsBeginSource + 1)
-                            Else
+                            ElseIf (aryCellGet(j) & "").Length > 2 Then
                                 ' A placeholder such as "[price]" loses its first and last
                                 ' character to become the column name "price". A name the
                                 ' query does not return throws, and the method returns False.
@@ -161,9 +161,11 @@ Public Class ReportAssortDepart
                 End With
                 Return True
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         Finally
             ' The connection is unlocked on every path, including the Return statements inside
@@ -240,7 +242,6 @@ Public Class ReportAssort
             '显示一个进度条
             Dim frmPB As frmReportPB
             frmPB = New frmReportPB
-            frmPB.Show()
             '规则：1、小于8位的为明细列，即不用计算总价的
             '      2、为8位或11位代码的...
             '          a、先取出8位是父节点的,
@@ -268,6 +269,7 @@ Public Class ReportAssort
 
             sql = "exec PR_Report_AssortSelectDistinctDetail "
             dt2 = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sql).Tables(0)
+            frmPB.Show()
 
             Dim blnResult As Boolean
             Try
@@ -377,6 +379,8 @@ Public Class ReportAssort
                 End With
                 blnResult = True
             Catch ex As Exception
+                frmPB.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 blnResult = False
             End Try
 
@@ -386,6 +390,7 @@ Public Class ReportAssort
             Return blnResult
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' This runs on every path. An error raised before the inner Try ends the function
             ' with its default result False.
@@ -422,6 +427,7 @@ Public Class ReportAssort
             frmPre2.ShowAll = frmLJ.PrintAllAssort
             newOption = frmPre2
         End With
+        frmLJ.Dispose()
         If optObj Is Nothing OrElse Not optObj.Equals(newOption) Then
             SaveOption(newOption)
             Return True
@@ -562,7 +568,7 @@ Public Class ReportManul01
                         For j = 1 To .GetCols(iBeginSheetIndex) - 1
                             If aryCellGet(1) & "" = "[1]" And j = 1 Then
                                 .SetCellString(1, RowBeginData, iBeginSheetIndex, RowBeginData - iRowsBeginSource + 1)
-                            Else
+                            ElseIf (aryCellGet(j) & "").Length > 2 Then
                                 strFieldName = aryCellGet(j).Substring(1, aryCellGet(j).Length - 2)
                                 '取数值，文字时赋值处理
                                 If rowCur.Item(strFieldName) IsNot System.DBNull.Value Then
@@ -588,9 +594,11 @@ Public Class ReportManul01
                 End With
                 Return True
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         Finally
             _module.UnLockConnection()
