@@ -44,13 +44,13 @@ Public Class ReportEnviroment
             Dim blnResult As Boolean
             '做表头
             Dim IntMainTableStartRowNum As Integer
-            Mycur = New frmReportPB
-            Mycur.Show()
             ' Only sort 6 is read, so the outer loop runs at most once.
             strQuery = "SELECT sortID, sortcode,sortname ,SortTotal,SortFixtureTotal  FROM ProjTableSort where sortid=6 "
 
             Dim SortTotalTable As DataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, strQuery).tables(0)
             Dim FillFixtureTable As DataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, "exec PR_Report_ProjTableFixture 6,1").tables(0)
+            Mycur = New frmReportPB
+            Mycur.Show()
 
             Try
                 With cell
@@ -125,7 +125,7 @@ Public Class ReportEnviroment
                                     ' by the second property call, not at curRow's start.
                                     .SetCellString(1, curRow, curSheet, CStr((curRow - NewcurRow + 1)))
 
-                                Else
+                                ElseIf (strFiled(ii) & "").Length > 2 Then
                                     '获取要填写的列的名称
                                     strTmpHeadLeft = strFiled(ii).Substring(1, strFiled(ii).Length - 2)
 
@@ -168,6 +168,8 @@ Public Class ReportEnviroment
                 ' the progress form is closed in both cases.
                 blnResult = True
             Catch ex As Exception
+                Mycur.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 blnResult = False
             Finally
             End Try
@@ -178,7 +180,7 @@ Public Class ReportEnviroment
             Return blnResult
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
