@@ -28,6 +28,7 @@ Public Class ReportMachine
     ''' </summary>
     Public Overrides Function WriteWorkSheet(ByVal cell As AxCELL50Lib.AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
 
+        Dim JDItem As frmReportPB = Nothing
         Try
             _module.LockConnection()
 
@@ -63,7 +64,7 @@ Public Class ReportMachine
                 SaveOptionAddPar(scope)
             End If
 
-            Dim JDItem As New frmReportPB
+            JDItem = New frmReportPB
             JDItem.Show()
             Dim strSQL As String
 
@@ -185,7 +186,7 @@ Public Class ReportMachine
                         .SetCellDouble(7, sno, 0, CDbl(Format(drmachine.Item("Limitprice"), ".00")))
                         For j = 0 To tbDetail.Rows.Count - 1
                             detailCode = tbDetail.Rows(j).Item("code")
-                            tbsheet.DefaultView.RowFilter = "detailCode = " & "'" & detailCode & "'"
+                            tbsheet.DefaultView.RowFilter = "detailCode = " & "'" & Replace(detailCode, "'", "''") & "'"
                             ' A cost is written only when exactly one row matches and its total is
                             ' positive.
                             If tbsheet.DefaultView.Count = 1 Then
@@ -201,6 +202,8 @@ Public Class ReportMachine
                 End With
                 writeOk = True
             Catch ex As Exception
+                JDItem.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 writeOk = False
             End Try
 
@@ -210,6 +213,11 @@ Public Class ReportMachine
             Return writeOk
 
         Catch ex As Exception
+            If JDItem IsNot Nothing Then
+                JDItem.Close()
+                JDItem = Nothing
+            End If
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
