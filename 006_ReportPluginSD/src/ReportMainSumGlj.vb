@@ -43,6 +43,12 @@ Public Class ReportMainSumGlj
         Return (value & "").Replace("'", "''")
     End Function
 
+    Private Shared Function FirstRowValue(ByVal table As DataTable, ByVal col As Integer) As Decimal
+        ' A table without rows counts as zero.
+        If table.Rows.Count = 0 Then Return 0
+        Return CDec(table.Rows(0)(col))
+    End Function
+
     Public Overrides Function WriteWorkSheet(ByVal cell As AxCELL50Lib.AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
 
         Dim dt As DataTable
@@ -91,10 +97,12 @@ Public Class ReportMainSumGlj
         nResult = 1
 
         nResult = frms.type
+        frms.Dispose()
         Dim mCount As Integer
         mCount = _tmpStr.Length
         Dim frmT As New frmReportPB
         frmT.Show()
+        Try
 
         ' {0} takes the sortid list chosen below. Aftersortid remaps sortid to print order; for
         ' example, sortid 4 prints first and sortid 1 second.
@@ -154,6 +162,7 @@ Public Class ReportMainSumGlj
         ' must run on _module.Connection.
         strSql3 = "select 0 as sortid, 0 as treeid ,cast(''as varchar(100)) as treecode ,  cast(''as varchar(100)) as code ,cast(''as varchar(100)) as name , " + stbSelectText + " into #T"
 
+        SqlHelper.ExecuteNonQuery(_module.Connection, CommandType.Text, "if object_id('tempdb..#T') is not null drop table #T")
         SqlHelper.ExecuteNonQuery(_module.Connection, CommandType.Text, strSql3)
         SqlHelper.ExecuteNonQuery(_module.Connection, CommandType.Text, stbub)
 
@@ -437,21 +446,21 @@ xxx:
                     ' The total adds the first top-level row of each sortid that the dialog choice
                     ' included above.
                     If nResult = 1 Then
-                        If dtmain.Rows(0)(5 + i) + dtStuff.Rows(0)(5 + i) <> 0 Then
-                            .D(3 + i, rowBeginTemp, 0, dtmain.Rows(0)(5 + i) + dtStuff.Rows(0)(5 + i))
+                        If FirstRowValue(dtmain, 5 + i) + FirstRowValue(dtStuff, 5 + i) <> 0 Then
+                            .D(3 + i, rowBeginTemp, 0, FirstRowValue(dtmain, 5 + i) + FirstRowValue(dtStuff, 5 + i))
                         End If
 
                     ElseIf nResult = 2 Then
-                        If dt1.Rows(0)(5 + i) + dtMechinary.Rows(0)(5 + i) <> 0 Then
-                            .D(3 + i, rowBeginTemp, 0, dt1.Rows(0)(5 + i) + dtMechinary.Rows(0)(5 + i))
+                        If FirstRowValue(dt1, 5 + i) + FirstRowValue(dtMechinary, 5 + i) <> 0 Then
+                            .D(3 + i, rowBeginTemp, 0, FirstRowValue(dt1, 5 + i) + FirstRowValue(dtMechinary, 5 + i))
                         End If
                     ElseIf nResult = 4 Then
-                        If dtGLj.Rows(0)(5 + i) <> 0 Then
-                            .D(3 + i, rowBeginTemp, 0, dtGLj.Rows(0)(5 + i))
+                        If FirstRowValue(dtGLj, 5 + i) <> 0 Then
+                            .D(3 + i, rowBeginTemp, 0, FirstRowValue(dtGLj, 5 + i))
                         End If
                     ElseIf nResult = 8 Then
-                        If dtmain.Rows(0)(5 + i) + dtStuff.Rows(0)(5 + i) + dt1.Rows(0)(5 + i) + dtMechinary.Rows(0)(5 + i) + dtGLj.Rows(0)(5 + i) <> 0 Then
-                            .D(3 + i, rowBeginTemp, 0, dtmain.Rows(0)(5 + i) + dtStuff.Rows(0)(5 + i) + dt1.Rows(0)(5 + i) + dtMechinary.Rows(0)(5 + i) + dtGLj.Rows(0)(5 + i))
+                        If FirstRowValue(dtmain, 5 + i) + FirstRowValue(dtStuff, 5 + i) + FirstRowValue(dt1, 5 + i) + FirstRowValue(dtMechinary, 5 + i) + FirstRowValue(dtGLj, 5 + i) <> 0 Then
+                            .D(3 + i, rowBeginTemp, 0, FirstRowValue(dtmain, 5 + i) + FirstRowValue(dtStuff, 5 + i) + FirstRowValue(dt1, 5 + i) + FirstRowValue(dtMechinary, 5 + i) + FirstRowValue(dtGLj, 5 + i))
                         End If
                     End If
 
@@ -463,9 +472,7 @@ xxx:
 
         Catch ex As Exception
             System.Windows.Forms.MessageBox.Show("生成报表出现错误，请检查后重新生成！", "提示", Windows.Forms.MessageBoxButtons.OK, Windows.Forms.MessageBoxIcon.Information)
-            ' bRes is True on this path as well, so the caller carries on with the sheet as filled
-            ' so far.
-            bRes = True
+            bRes = False
 
         Finally
             Try
@@ -478,8 +485,10 @@ xxx:
             End Try
         End Try
 
-        frmT.Close()
-        frmT = Nothing
+        Finally
+            frmT.Close()
+            frmT = Nothing
+        End Try
 
         Return bRes
     End Function
@@ -519,6 +528,7 @@ xxx:
                 .loadSet(_module.Connection, glj)
                 .ShowDialog()
                 loadValue = .strSetup
+                .Dispose()
             End With
 
         Catch ex As Exception
@@ -551,7 +561,7 @@ xxx:
                         strCell = .GetCellString(j, i, curSheet) & ""
                         strTmp = strCell
                         '报表模板中的标记指令
-                        If InStr(strCell, "{") > 0 And InStr(strCell, "}") > 0 And InStr(strCell, "{") > 0 < InStr(strCell, "}") Then
+                        If InStr(strCell, "{") > 0 And InStr(strCell, "}") > 0 And InStr(strCell, "{") < InStr(strCell, "}") Then
                             strF = strCell.Substring(InStr(strCell, "{") - 1, InStr(strCell, "}") - InStr(strCell, "{") + 1)
                             If strF.ToUpper = "{PRICE}".ToUpper Then
                                 strCell = Replace(strCell, strF, price.ToString)
@@ -599,7 +609,7 @@ xxx:
                                 ' rationcodestr starts as Nothing, so after dropping the leading
                                 ' comma only the one code remains.
                                 rationcodestr = rationcodestr + "," + rationcode
-                                If rationcodestr.Length > 0 Then
+                                If rationcodestr.StartsWith(",") Then
                                     rationcodestr = Right(rationcodestr, rationcodestr.Length - 1)
 
                                 End If
@@ -607,13 +617,13 @@ xxx:
                                 strCell = Replace(strCell, strF, rationcodestr)
 
 
-                            ElseIf strF = "{DECODEANDNUM}" Then
+                            ElseIf strF.ToUpper = "{DECODEANDNUM}" Then
                                 Dim strsql As String
 
                                 strsql = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B  where   a.rationid=B.rationid and  B.priceid=" & dtRow("priceId")
                                 Dim dtTemp As DataTable
                                 dtTemp = SqlHelper.ExecuteDataset(conn, CommandType.Text, strsql).Tables(0)
-                                Dim strTempGlj As String
+                                Dim strTempGlj As String = ""
                                 Dim strTempGlj1 As String
                                 For Each drTemp As DataRow In dtTemp.Rows
                                     strTempGlj1 = Trim(drTemp(0))
