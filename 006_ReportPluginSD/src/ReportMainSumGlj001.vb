@@ -48,6 +48,7 @@ Public Class ReportMainSumGlj001
         End If
         Dim frmqzpzfx As New FrmQZFX(Me._module)
         frmqzpzfx.ShowDialog()
+        frmqzpzfx.Dispose()
         Dim blnPercent As Boolean = True
         Dim objSect As Object = LoadOption()
         ' With no saved option the setup dialogs run first; if still nothing is saved, no report
@@ -83,8 +84,10 @@ Public Class ReportMainSumGlj001
         Dim shp As New frmTablePercent
         shp.ShowDialog()
         blnPercent = shp.blnPercent
+        shp.Dispose()
         Dim pb As New frmReportPB()
         pb.Show()
+        Try
         '从套数表中得到费用类型
         Dim strPriceTypeSql As String
         Dim ds As DataSet
@@ -209,7 +212,7 @@ Public Class ReportMainSumGlj001
                                         If Trim(.Rows(intRow)("gljcode") & "").ToUpper = aryCode(intCode).ToUpper Then
                                             If strGLJYSL <> "" Then
                                                 Dim dvGLJ As DataView = dtGLJ.DefaultView
-                                                dvGLJ.RowFilter = String.Format("gljcode='{0}'", aryCode(intCode))
+                                                dvGLJ.RowFilter = String.Format("gljcode='{0}'", Replace(aryCode(intCode), "'", "''"))
                                                 If dvGLJ.Count > 0 Then
                                                     Dim dblDrivePer As Double = dvGLJ(0)("DriveFeePer")
                                                     ' Each material cost, amount*Price, is split by
@@ -408,9 +411,9 @@ Public Class ReportMainSumGlj001
                 UpdatePrivewsumsql = "update #T set {0}=100-(" + UpdatePrivewsumsql.Remove(UpdatePrivewsumsql.Length - 1, 1) + ")"
                 UpdatePrivewsumsql = String.Format(UpdatePrivewsumsql, otherlast)
                 SqlHelper.ExecuteNonQuery(Me._module.Connection, CommandType.Text, UpdatePrivewsumsql)
-                ' A negative remainder becomes 0. Exactly 100, reached when the other columns add
-                ' to 0 as on a zero-total row, also becomes 0.
-                SqlHelper.ExecuteNonQuery(Me._module.Connection, CommandType.Text, String.Format("Update #T set  {0}=0 where {0}<0 or  {0}=100", otherlast))
+                ' A negative remainder becomes 0. Exactly 100 on a zero-total row, where the other
+                ' columns add to 0, also becomes 0.
+                SqlHelper.ExecuteNonQuery(Me._module.Connection, CommandType.Text, String.Format("Update #T set  {0}=0 where {0}<0 or  ({0}=100 and total=0)", otherlast))
             End If
 
         Else
@@ -505,7 +508,7 @@ Public Class ReportMainSumGlj001
                 Next
 
                 Dim intTitleExpand As Integer
-                If dtSelect.Rows.Count + 1 > iRow Then
+                If Math.Max(dtSelect.Rows.Count + 1, dtsub.Rows.Count + 1) > iRow Then
                     Dim cell1 As Integer
                     Dim cell2 As Integer
                     Dim cell3 As Integer
@@ -576,7 +579,7 @@ Public Class ReportMainSumGlj001
 
         Catch ex As Exception
             MessageBox.Show("生成报表出现错误，请检查后重新生成！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
-
+            Return False
         Finally
             Try
                 ' #T is dropped whether or not filling the sheet succeeded.
@@ -587,9 +590,10 @@ Public Class ReportMainSumGlj001
 
         End Try
 
-        pb.Close()
-        pb = Nothing
-        ' True is returned even after the error message.
+        Finally
+            pb.Close()
+            pb = Nothing
+        End Try
         Return True
     End Function
 #End Region
@@ -641,6 +645,7 @@ Public Class ReportMainSumGlj001
                 .ShowDialog()
 
                 GLJ = .strSetup
+                .Dispose()
             End With
 
             Dim reportSubentrySum As New frmReportSubentrySum()
@@ -652,6 +657,7 @@ Public Class ReportMainSumGlj001
                 .loadData()
                 .ShowDialog()
                 other = .strSetup
+                .Dispose()
             End With
             objSect = GLJ + "^" + other
         Catch
@@ -672,7 +678,7 @@ Public Class ReportMainSumGlj001
         ' Replaces the first {...} placeholder in each head and bottom cell with values from dtRow
         ' and price. Errors are swallowed and Nothing is returned.
         Dim strTotalSubboqInfo As String
-        Dim strTotaldsds As String
+        Dim strTotaldsds As String = ""
         Try
             With cell
                 For iRow As Integer = RowHeadBegin To RowBottonEnd
@@ -691,7 +697,7 @@ Public Class ReportMainSumGlj001
                         Dim sql As String = ""
                         s = .GetCellString(iCol, iRow, curSheet) & ""
                         str = s
-                        If (InStr(s, "{") > 0) And (InStr(s, "}") > 0) And ((InStr(s, "{") > 0) < InStr(s, "}")) Then
+                        If (InStr(s, "{") > 0) And (InStr(s, "}") > 0) And (InStr(s, "{") < InStr(s, "}")) Then
                             ' InStr is 1-based and Substring is 0-based, hence the -1.
                             str2 = s.Substring(InStr(s, "{") - 1, InStr(s, "}") - InStr(s, "{") + 1)
                             If str2.ToUpper = "{PRICE}".ToUpper Then
@@ -739,11 +745,11 @@ Public Class ReportMainSumGlj001
                                 End If
                                 ' strTotalSubboqInfo keeps growing across cells within one call.
                                 strTotalSubboqInfo = strTotalSubboqInfo + "," + decode
-                                If strTotalSubboqInfo.Length > 0 Then
+                                If strTotalSubboqInfo.StartsWith(",") Then
                                     strTotalSubboqInfo = Microsoft.VisualBasic.Right(strTotalSubboqInfo, strTotalSubboqInfo.Length - 1)
                                 End If
                                 s = Replace(s, str2, strTotalSubboqInfo, , , vbBinaryCompare)
-                            ElseIf str2 = "{DECODEANDNUM}" Then
+                            ElseIf str2.ToUpper = "{DECODEANDNUM}" Then
                                 sql = "select A.rationcode , B.amount "
                                 sql = sql + " from ProjRation A, ProjPriceAndRation B "
                                 sql = sql & " where   a.rationid=B.rationid and  B.priceid=" & dtRow("priceId")
@@ -771,7 +777,7 @@ Public Class ReportMainSumGlj001
                                     strTotaldsds = strTotaldsds + "," + decode + "*" + CStr(Val(Trim(dr(1) & "")))
 
                                 Next
-                                If strTotaldsds.Length > 0 Then
+                                If strTotaldsds.StartsWith(",") Then
                                     strTotaldsds = Microsoft.VisualBasic.Right(strTotaldsds, strTotaldsds.Length - 1)
                                 End If
 
