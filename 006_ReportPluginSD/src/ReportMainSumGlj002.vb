@@ -36,7 +36,8 @@ Public Class ReportMainSumGlj002
     ''' <summary>
     ''' Asks for the category, level and percent options, builds #T with one Class column per
     ''' category, fills it per item, rolls subtotals up the tree, optionally converts to
-    ''' percentages, then writes the template. Returns False only when no option is saved.
+    ''' percentages, then writes the template. Returns False when no option is saved or writing
+    ''' the template fails.
     ''' </summary>
     Public Overrides Function WriteWorkSheet(ByVal cell As AxCELL50Lib.AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
         Dim Cancel As Boolean = False
@@ -91,6 +92,7 @@ Public Class ReportMainSumGlj002
 
         frmToc = New FrmQZFX(_module)
         frmToc.ShowDialog()
+        frmToc.Dispose()
         intLevel = 0
         blnPercent = True
         ' With no saved option the setup dialogs run first. If the option is still missing
@@ -125,13 +127,16 @@ Public Class ReportMainSumGlj002
             frm = New frmTableLevelSelect
             frm.ShowDialog()
             intLevel = frm.Level
+            frm.Dispose()
             frmPercent = New frmTablePercent
             frmPercent.ShowDialog()
             blnPercent = frmPercent.blnPercent
+            frmPercent.Dispose()
 
 
             frmPb = New frmReportPB
             frmPb.Show()
+            Try
 
             SqlCommand = " SELECT A.*,B.FeeSortID ," _
                        & " [DBO].FUN_GetUnitPreNum(B.unit) unitnum, case c.sortid when 4 then 1 when 1 then 2 when 2 then 4 when 3 then 5 when 6 then 3  when 7 then 7 when 5 then 8 end as Aftersortid " _
@@ -258,7 +263,7 @@ Public Class ReportMainSumGlj002
                                         ' a code listed in two classes counts in both.
                                         If Trim(dtJghz.Rows(GljTree)("gljcode") & "").ToUpper = GljCode(GljLevel).ToUpper Then
                                             If Not Yprice.Equals("") Then
-                                                CompanyPer = String.Format("gljcode='{0}'", GljCode(GljLevel))
+                                                CompanyPer = String.Format("gljcode='{0}'", Replace(GljCode(GljLevel), "'", "''"))
                                                 Dvdj = dtPrice.DefaultView
                                                 Dvdj.RowFilter = CompanyPer
                                                 If Dvdj.Count > 0 Then
@@ -447,9 +452,9 @@ Public Class ReportMainSumGlj002
                     Errormoredd = "update #T set {0}=100-(" & Errormoredd.Remove(Errormoredd.Length - 1, 1) & ")"
                     Errormoredd = String.Format(Errormoredd, ErrorCodes)
                     SqlHelper.ExecuteNonQuery(_module.Connection, CommandType.Text, Errormoredd)
-                    ' A negative remainder is cleared to 0, and so is exactly 100 (no other share
-                    ' on that row).
-                    SqlHelper.ExecuteNonQuery(_module.Connection, CommandType.Text, String.Format("Update #T set  {0}=0 where {0}<0 or  {0}=100", ErrorCodes))
+                    ' A negative remainder is cleared to 0, and so is exactly 100 on a zero-total
+                    ' row, where every other share is 0.
+                    SqlHelper.ExecuteNonQuery(_module.Connection, CommandType.Text, String.Format("Update #T set  {0}=0 where {0}<0 or  ({0}=100 and total=0)", ErrorCodes))
 
                 End If
 
@@ -546,7 +551,7 @@ Public Class ReportMainSumGlj002
                     ' Rows needed are the larger of the item count and the side list count, plus
                     ' one. With 20 rows per block and 45 needed, TurnLine is 2 with remainder 5,
                     ' so 40 rows are inserted. With exactly 40 needed, 20 are inserted.
-                    If m_dtZjf.Rows.Count + 1 > nNeedNewRow Then
+                    If Math.Max(m_dtZjf.Rows.Count + 1, dipipe.Rows.Count + 1) > nNeedNewRow Then
                         LineNumber = 0
                         TurnLine = 0
                         PageNum = 0
@@ -604,11 +609,10 @@ Public Class ReportMainSumGlj002
                         .SetCellDouble(newcot + 6, nHeadEnd + ic, 0, dipipe.Rows(ic)("Driveper"))
                     Next
                 End With
-                ' Success and failure both return True. A failure is shown only as a message box.
                 Cancel = True
             Catch ex As Exception
                 MessageBox.Show("生成报表出现错误，请检查后重新生成！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                Cancel = True
+                Cancel = False
             Finally
                 Try
                     ' #T is always dropped here, so the next run on this connection starts without
@@ -621,9 +625,11 @@ Public Class ReportMainSumGlj002
             End Try
 
 
-            ' The progress form is closed only when execution reaches this point.
-            frmPb.Close()
-            frmPb = Nothing
+            Finally
+                ' The progress form is closed however execution leaves this block.
+                frmPb.Close()
+                frmPb = Nothing
+            End Try
             Return Cancel
         End If
     End Function
@@ -661,6 +667,7 @@ Public Class ReportMainSumGlj002
                 .loadSet(_module.Connection, strQueGljcode)
                 .ShowDialog()
                 strSetup = .strSetup
+                .Dispose()
             End With
 
             Dim frmRepSum As New frmReportSubentrySum
@@ -671,6 +678,7 @@ Public Class ReportMainSumGlj002
                 .loadData()
                 .ShowDialog()
                 strBack = .strSetup
+                .Dispose()
             End With
             LoadOpt = strSetup & "^" & strBack
         Catch ex As Exception
@@ -711,7 +719,7 @@ Public Class ReportMainSumGlj002
                     For j = 1 To .GetCols(curSheet) - 1
                         strFormat = .GetCellString(j, i, curSheet) & ""
                         strProject = strFormat
-                        If InStr(strFormat, "{") > 0 And InStr(strFormat, "}") > 0 And InStr(strFormat, "{") > 0 < InStr(strFormat, "}") Then
+                        If InStr(strFormat, "{") > 0 And InStr(strFormat, "}") > 0 And InStr(strFormat, "{") < InStr(strFormat, "}") Then
                             KuoHao = strFormat.Substring(InStr(strFormat, "{") - 1, InStr(strFormat, "}") - InStr(strFormat, "{") + 1)
                             If KuoHao.ToUpper = "{PRICE}".ToUpper Then
                                 strFormat = Replace(strFormat, KuoHao, price.ToString())
@@ -770,12 +778,12 @@ Public Class ReportMainSumGlj002
                                     End If
                                 End If
                                 ColText = ColText & "," & Rationcode
-                                If ColText.Length > 0 Then
+                                If ColText.StartsWith(",") Then
 
                                     ColText = Right(ColText, ColText.Length - 1)
                                 End If
                                 strFormat = Replace(strFormat, KuoHao, ColText)
-                            ElseIf KuoHao = "{DECODEANDNUM}" Then
+                            ElseIf KuoHao.ToUpper = "{DECODEANDNUM}" Then
                                 str1 = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B " _
                                        & " where   a.rationid=B.rationid and  B.priceid=" & dtRow("priceId")
                                 dtRation = SqlHelper.ExecuteDataset(conn, CommandType.Text, str1).Tables(0)
@@ -813,7 +821,7 @@ Public Class ReportMainSumGlj002
                                     ' example "123*2,456*1.5".
                                     strDeNum = strDeNum & "," & Rationcode & "*" & CStr(Val(Trim(dtRow1(1) & "")))
                                 Next
-                                If strDeNum.Length > 0 Then
+                                If strDeNum.StartsWith(",") Then
 
                                     strDeNum = Right(strDeNum, strDeNum.Length - 1)
                                 End If
