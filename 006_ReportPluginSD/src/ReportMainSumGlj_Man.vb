@@ -68,10 +68,12 @@ Public Class ReportMainSumGlj_Man
             FrmTablesele.ShowDialog()
             Dim selecttype As Integer = 1
             selecttype = FrmTablesele.type
+            FrmTablesele.Dispose()
 
 
             Dim frmPB As New frmReportPB
             frmPB.Show()
+            Try
 
             Dim strSql As String
             ' The CASE sets the print order of the sorts: 4, 1, 6, 2, 3, 7, 5. Within a sort, the
@@ -368,9 +370,7 @@ Public Class ReportMainSumGlj_Man
 
             Catch ex As Exception
                 MessageBox.Show("生成报表出现错误，请检查后重新生成！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
-                ' Returns True even after an error, so the caller carries on with the partly
-                ' filled sheet.
-                WriteWorkSheet = True
+                WriteWorkSheet = False
             Finally
 
 
@@ -382,8 +382,16 @@ Public Class ReportMainSumGlj_Man
                 End Try
 
             End Try
-            frmPB.Close()
-            frmPB = Nothing
+            Catch
+                Try
+                    SqlHelper.ExecuteNonQuery(_Module.Connection, CommandType.Text, "drop table #T")
+                Catch
+                End Try
+                Throw
+            Finally
+                frmPB.Close()
+                frmPB = Nothing
+            End Try
 
             Return WriteWorkSheet
         End If
@@ -423,6 +431,7 @@ Public Class ReportMainSumGlj_Man
                 .loadSet(_Module.Connection, strInit)
                 .ShowDialog()
                 str = .strSetup
+                .Dispose()
             End With
         Catch ex As Exception
         End Try
@@ -450,7 +459,7 @@ Public Class ReportMainSumGlj_Man
                         Dim strLine As String
                         strOld = .GetCellString(curCol, curRow, curSheet) & ""
                         strLine = strOld
-                        If InStr(strOld, "{") > 0 And InStr(strOld, "}") > 0 And InStr(strOld, "{") > 0 < InStr(strOld, "}") Then
+                        If InStr(strOld, "{") > 0 And InStr(strOld, "}") > 0 And InStr(strOld, "{") < InStr(strOld, "}") Then
                             Dim strReplaceOld As String = strOld.Substring(InStr(strOld, "{") - 1, InStr(strOld, "}") - InStr(strOld, "{") + 1)
                             Dim strNew As Decimal
                             If strReplaceOld.ToUpper = "{PRICE}".ToUpper Then
@@ -501,7 +510,7 @@ Public Class ReportMainSumGlj_Man
                                     strReplaceNew = Right(strReplaceNew, strReplaceNew.Length - 1)
                                 End If
                                 strLine = Replace(strOld, strReplaceOld, strReplaceNew)
-                            ElseIf strReplaceOld = "{DECODEANDNUM}" Then
+                            ElseIf strReplaceOld.ToUpper = "{DECODEANDNUM}" Then
                                 Dim decode As String
                                 Dim strReplaceNew As String = ""
                                 ' Builds "code*amount" for each ration of the price, joined by
