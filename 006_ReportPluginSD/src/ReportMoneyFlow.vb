@@ -145,7 +145,7 @@ Public Class ReportMoneyFlow
                             ' written instead of data.
                             If strFiled(1) & "" = "[1]" And i = 1 Then
                                 .SetCellString(1, iNewRow, tablesheet, iNewRow - rowBTitle + 1)
-                            Else
+                            ElseIf (strFiled(i) & "").Length > 2 Then
                                 Dim str As String
                                 ' "[YP1]" becomes the column name "YP1".
                                 str = strFiled(i).Substring(1, strFiled(i).Length - 2)
@@ -178,9 +178,11 @@ Public Class ReportMoneyFlow
                 End With
             Catch ex As Exception
                 MessageBox.Show("资金流量计算表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return True
+                Return False
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
         Finally
             _module.UnLockConnection()
         End Try
