@@ -31,6 +31,9 @@ Public Class ReportMoneyFlowMain
                 .nupFoundation.Value = LoadedOption.o1
                 .nupPeople.Value = LoadedOption.o2
                 .nupdepend.Value = LoadedOption.o3
+                .foundationLevel = LoadedOption.o1
+                .PeopleLevel = LoadedOption.o2
+                .DependLevel = LoadedOption.o3
             End If
             .ShowDialog()
 
@@ -38,6 +41,7 @@ Public Class ReportMoneyFlowMain
             Option2.o1 = .foundationLevel
             Option2.o2 = .PeopleLevel
             Option2.o3 = .DependLevel
+            .Dispose()
 
             ' The option is saved only when it is new or changed. True tells the caller that
             ' the format changed.
@@ -246,6 +250,7 @@ Public Class ReportMoneyFlowMain
                                 .SetCellString(1, tbBegin, sheetIndex, CStr(tbBegin - BottomTitleRow + 1))
                                 Continue For
                             End If
+                            If (NameIndex(C) & "").Length <= 2 Then Continue For
                             ' "[name]" becomes "name", the result column to read.
                             Dim ss As String = NameIndex(C).Substring(1, NameIndex(C).Length - 2)
 
@@ -277,11 +282,13 @@ Public Class ReportMoneyFlowMain
                 Return True
             Catch ex As Exception
                 MessageBox.Show("资金流量表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                ' A failure while filling cells shows a message but still returns True. A
-                ' failure in the queries before that returns False.
-                Return True
+                ' A failure while filling cells shows a message and returns False. A
+                ' failure in the queries before that is shown by the outer Catch and also
+                ' returns False.
+                Return False
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         Finally
             _module.UnLockConnection()
