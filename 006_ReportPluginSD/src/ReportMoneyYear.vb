@@ -61,6 +61,9 @@ Public Class ReportMoneyYear
                     frmReportSet.nupFoundation.Value = .o1
                     frmReportSet.nupPeople.Value = .o2
                     frmReportSet.nupdepend.Value = .o3
+                    frmReportSet.foundationLevel = .o1
+                    frmReportSet.PeopleLevel = .o2
+                    frmReportSet.DependLevel = .o3
                 End With
             End If
 
@@ -74,6 +77,7 @@ Public Class ReportMoneyYear
             packObject.o3 = .DependLevel
             packBusinessOption = packObject
         End With
+        frmReportSet.Dispose()
 
         '报表格式需要设置
 
@@ -262,7 +266,7 @@ Public Class ReportMoneyYear
                             ''写左侧列头
                             If String.Concat(strFiled(1), "").Equals("[1]") And iColum = 1 Then
                                 .SetCellString(1, RowPoint, CShort(iSheet), CStr(RowPoint - row + 1))
-                            Else
+                            ElseIf (strFiled(iColum) & "").Length > 2 Then
                                 strTmp = strFiled(iColum).Substring(1, strFiled(iColum).Length - 2)
                                 If Not drTmp.Item(strTmp) Is System.DBNull.Value Then
                                     If IsNumeric(drTmp.Item(strTmp)) And intNumDigital(iColum) > 0 Then
@@ -291,11 +295,11 @@ Public Class ReportMoneyYear
                 WriteWorkSheet = True
             Catch ex As Exception
                 MessageBox.Show("分年度投资表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                WriteWorkSheet = True
+                WriteWorkSheet = False
             End Try
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
