@@ -47,10 +47,9 @@ Public Class ReportOutPutOthherparsAppend
         Dim totProj As Integer
         Dim intCurCount As Integer
 
+        Dim frm As New frmReportPB
         Try
             _module.LockConnection()
-
-            Dim frm As New frmReportPB
 
             frm.Show()
 
@@ -115,7 +114,7 @@ Public Class ReportOutPutOthherparsAppend
                             ' the first record.
                             If marker(1) & "" = "[1]" And col = 1 Then
                                 .SetCellString(1, fromLine, shtIndex, fromLine - reccount + 1) '序号
-                            Else
+                            ElseIf (marker(col) & "").Length > 2 Then
                                 ' Markers are wrapped in one character on each side; stripping
                                 ' them leaves the column name looked up in the record.
                                 field = marker(col).Substring(1, marker(col).Length - 2)
@@ -150,6 +149,8 @@ Public Class ReportOutPutOthherparsAppend
 
                 bResult = True
             Catch ex As Exception
+                frm.Close()
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                 bResult = False
             End Try
 
@@ -158,6 +159,8 @@ Public Class ReportOutPutOthherparsAppend
             Return bResult
 
         Catch ex As Exception
+            frm.Close()
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         Finally
             ' Runs on success and on failure, so the connection lock is always released.
             _module.UnLockConnection()
