@@ -61,9 +61,14 @@ Public Class ReportOutPutOthherparsFee
             Dim theRowForNumber As Integer
             theInputStatusForm = New frmReportPB
             theInputStatusForm.Show()
-            theDataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.StoredProcedure, "PR_GET_ALL_FetchFee").Tables(0)
-            strsqlString1 = "select itemname from itemsetup"
-            theitemnameTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, strsqlString1).Tables(0)
+            Try
+                theDataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.StoredProcedure, "PR_GET_ALL_FetchFee").Tables(0)
+                strsqlString1 = "select itemname from itemsetup"
+                theitemnameTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, strsqlString1).Tables(0)
+            Catch
+                theInputStatusForm.Close()
+                Throw
+            End Try
 
             Try
                 With cell
@@ -100,6 +105,7 @@ Public Class ReportOutPutOthherparsFee
                                 .SetCellString(1, theRowForNumber, beginSheetIndex, theRowForNumber - row2 + 1)
                                 Continue For
                             End If
+                            If (columnHeadArray(colindex) & "").Length <= 2 Then Continue For
                             ' "[Name]" reads field Name. A heading with no matching column
                             ' throws, and the report returns False.
                             s = columnHeadArray(colindex).Substring(1, columnHeadArray(colindex).Length - 2)
@@ -132,13 +138,15 @@ Public Class ReportOutPutOthherparsFee
 
                 theSuccess = True
             Catch ex As Exception
+                theInputStatusForm.Close()
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
                 theSuccess = False
             End Try
             theInputStatusForm.Close()
             theInputStatusForm = Nothing
             Return theSuccess
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         Finally
             ' Also runs after the outer Catch, which ends the function with False, the Boolean
             ' default.
