@@ -60,9 +60,15 @@ Public Class ReportOutPutOthherparsMachine
             Dim theRowForNumber As Integer
             theInputStatusForm = New frmReportPB
             theInputStatusForm.Show()
-            theDataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.StoredProcedure, "PR_GET_ALL_Machine").Tables(0)
-            strsqlString1 = "select itemname from itemsetup"
-            theitemnameTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, strsqlString1).Tables(0)
+            Try
+                theDataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.StoredProcedure, "PR_GET_ALL_Machine").Tables(0)
+                strsqlString1 = "select itemname from itemsetup"
+                theitemnameTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, strsqlString1).Tables(0)
+            Catch
+                theInputStatusForm.Close()
+                theInputStatusForm = Nothing
+                Throw
+            End Try
             Try
                 With cell
                     DataRow1 = 1
@@ -99,8 +105,9 @@ Public Class ReportOutPutOthherparsMachine
                                 Continue For '序号拉出来单独处理，以下代码不执行
                             End If
                             ' One character is stripped from each end, so "[Name]" reads field
-                            ' Name. A heading with no matching column throws, and the report
-                            ' returns False.
+                            ' Name. A heading of two characters or fewer leaves the cell blank; one
+                            ' with no matching column throws, and the report returns False.
+                            If (columnHeadArray(colindex) & "").Length <= 2 Then Continue For
                             s = columnHeadArray(colindex).Substring(1, columnHeadArray(colindex).Length - 2)
                             If Not DataRow.Item(s) Is System.DBNull.Value Then
                                 If IsNumeric(DataRow.Item(s)) And theFormatDig(colindex) > 0 Then
@@ -133,12 +140,14 @@ Public Class ReportOutPutOthherparsMachine
                 theSuccess = True
             Catch ex As Exception
                 theSuccess = False
+                theInputStatusForm.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
             theInputStatusForm.Close()
             theInputStatusForm = Nothing
             Return theSuccess
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Also runs after the outer Catch, which ends the function with False, the Boolean
             ' default.
