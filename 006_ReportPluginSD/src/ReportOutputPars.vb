@@ -33,6 +33,7 @@ Public Class ReportOutPutpars
         '*************************************************************************
         '******************锁定数据库连接
         '*************************************************************************
+        Dim theInputStatusForm As frmReportPB = Nothing
         Try
             ' Every path out, including exceptions, reaches the Finally below, which releases
             ' this lock.
@@ -41,7 +42,6 @@ Public Class ReportOutPutpars
             Dim SheetColCount As Integer
             Dim theDataTable As DataTable
             Dim theitemnameTable As DataTable
-            Dim theInputStatusForm As frmReportPB
             Dim theMod As Integer
             Dim pageCount As Integer
             Dim theSuccess As Boolean
@@ -138,8 +138,10 @@ Public Class ReportOutPutpars
                                 Continue For
                             End If
                             ' The field name is the heading without its first and last
-                            ' character, so "[Name]" reads field Name. A heading with no
-                            ' matching column throws, and the report returns False.
+                            ' character, so "[Name]" reads field Name. A heading of two characters
+                            ' or fewer leaves the cell blank; one with no matching column throws,
+                            ' and the report returns False.
+                            If (columnHeadArray(colindex) & "").Length <= 2 Then Continue For
                             s = columnHeadArray(colindex).Substring(1, columnHeadArray(colindex).Length - 2)
                             ' DBNull values leave the cell blank.
                             If Not DataRow.Item(s) Is System.DBNull.Value Then
@@ -178,7 +180,11 @@ Public Class ReportOutPutpars
             theInputStatusForm = Nothing
             Return theSuccess
         Catch ex As Exception
-
+            If theInputStatusForm IsNot Nothing Then
+                theInputStatusForm.Close()
+                theInputStatusForm = Nothing
+            End If
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Also runs after the outer Catch, which leaves the function returning False, the
             ' Boolean default.
