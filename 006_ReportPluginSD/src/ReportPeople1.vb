@@ -37,7 +37,8 @@ Public Class ReportPeople1
 #Region "填充报表数据"
     ''' <summary>
     ''' Holds the module connection lock for the whole fill and releases it in Finally. A failure
-    ''' while filling returns False, and a failure in the query leaves the default False.
+    ''' while filling returns False. A failure in the query is shown in a message and leaves the
+    ''' default False.
     ''' </summary>
     Public Overrides Function WriteWorkSheet(ByVal cell As AxCELL50Lib.AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
 
@@ -46,9 +47,6 @@ Public Class ReportPeople1
 
             Dim dt As DataTable
 
-            Dim pb As frmReportPB = New frmReportPB
-            pb.Show()
-
             Dim pbSeek As Integer
             Dim strSQL As String
 
@@ -56,6 +54,9 @@ Public Class ReportPeople1
             ' it, so a node is listed before its children.
             strSQL = "select * from ProjTable where sortid=7 and left(treecode,8)='00010001' order by treecode"
             dt = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, strSQL).Tables(0)
+
+            Dim pb As frmReportPB = New frmReportPB
+            pb.Show()
 
             Try
                 With cell
@@ -140,14 +141,13 @@ Public Class ReportPeople1
                     End If
 
                     For Each drTmp As DataRow In dt.Rows
-                        ' Every column from 1 to the last but one must carry a bracketed tag
-                        ' naming a column of the query result. A shorter tag or an unknown name
-                        ' throws, and the fill returns False.
+                        ' A column whose tag is two characters or fewer stays blank. A tag naming
+                        ' no column of the query result throws, and the fill returns False.
                         For iColum = 1 To .GetCols(CShort(iSheet)) - 1
                             ''写左侧列头
                             If String.Concat(strFiled(1), "").Equals("[1]") And iColum = 1 Then
                                 .SetCellString(1, RowPoint, CShort(iSheet), CStr(RowPoint - row + 1))
-                            Else
+                            ElseIf String.Concat(strFiled(iColum), "").Length > 2 Then
                                 ' Strips the brackets, so "[name]" reads field name.
                                 strTmp = strFiled(iColum).Substring(1, strFiled(iColum).Length - 2)
                                 If Not drTmp.Item(strTmp) Is System.DBNull.Value Then
@@ -180,12 +180,14 @@ Public Class ReportPeople1
                 WriteWorkSheet = True
             Catch ex As Exception
                 WriteWorkSheet = False
+                pb.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             pb.Close()
             pb = Nothing
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
