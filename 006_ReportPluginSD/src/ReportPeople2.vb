@@ -49,11 +49,11 @@ Public Class ReportPeople2
         Try
             _module.LockConnection()
             p = New frmReportPB
-            p.Show()
 
             ' Ordering by treecode writes the items in tree order.
             sqlstr = "select * from ProjTable where sortid=7 and left(treecode,8)='00010002' order by treecode"
             dt = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sqlstr).Tables(0)
+            p.Show()
 
             Try
                 With cell
@@ -108,7 +108,7 @@ Public Class ReportPeople2
                                 ' The index column counts from the row held in publicEndColumn:
                                 ' with publicEndColumn 5, sheet row 5 gets "1" and row 6 gets "2".
                                 .SetCellString(1, intCurRow, intCurSheet, CStr(intCurRow - publicEndColumn + 1))
-                            Else
+                            ElseIf String.Concat(strFiled(DbColIndex), "").Length > 2 Then
 
                                 ' Strips the enclosing brackets of the field tag, so "[amount]"
                                 ' reads the column "amount".
@@ -143,9 +143,10 @@ Public Class ReportPeople2
                 End With
 
             Catch ex As Exception
-                ' Any failure while filling returns False, but the progress form is still closed
-                ' below.
+                ' Any failure while filling closes the progress form, is shown and returns False.
                 blnResult = False
+                p.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
 
             End Try
@@ -153,7 +154,7 @@ Public Class ReportPeople2
             p = Nothing
             WriteWorkSheet = blnResult
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' This runs even when the query or filling fails, so the connection lock is always
             ' released.
