@@ -44,6 +44,7 @@ Public Class ReportPriceMaterial
                 .loadData()
                 .ShowDialog()
                 Dim CurSetup As String = .strSetup
+                .Dispose()
                 If strSetup Is Nothing OrElse Not strSetup.Equals(CurSetup) Then
                     SaveOption(CurSetup)
                     Return True
@@ -157,8 +158,8 @@ Public Class ReportPriceMaterial
                     d = New Char() {","}
                     Dim st() As String
                     st = tempHead.Split(d)
-                    ' With a single entry, the template's column 5 is used as it stands. Three
-                    ' entries widen it into columns 5 to 7.
+                    ' With a single entry, the template's column 5 takes that entry (an empty
+                    ' list leaves it as it stands). Three entries widen it into columns 5 to 7.
                     If st.Length > 1 Then
 
                         .InsertCol(6, st.Length - 1, 0)
@@ -179,6 +180,12 @@ Public Class ReportPriceMaterial
                         .MergeCells(5, curRow - 2, 5 + st.Length - 1, curRow - 2)
                         .MergeCells(1, 1, .GetCols(index), 1)
                         .MergeCells(1, 2, .GetCols(index), 2)
+                    ElseIf st(0) <> "" Then
+                        .SetCellString(5, curRow - 1, index, st(0))
+                        If st(0) = "运杂费" Then
+                            st(0) = "driveSortFee"
+                        End If
+                        .SetCellString(5, curRow, index, "[" + st(0) + "]")
                     End If
                     ' Re-reads the layout so FormatS and dd include the inserted columns.
                     HeadTopIndex = 0
@@ -239,7 +246,7 @@ Public Class ReportPriceMaterial
                             ' above.
                             If (CStr(FormatS(1) + "") = "[1]") And i = 1 Then
                                 Continue For
-                            Else
+                            ElseIf (FormatS(i) & "").Length > 2 Then
                                 ' Strips "[" and "]" to get the DataRow column name.
                                 FieldItem = FormatS(i).Substring(1, FormatS(i).Length - 2)
                                 If Not row(FieldItem) Is DBNull.Value Then
@@ -273,13 +280,13 @@ Public Class ReportPriceMaterial
 
                 Return True
             Catch ex As Exception
-                ' Failures are reported only by this message, and True is still returned.
                 MessageBox.Show("材料单价表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return True
+                Return False
             Finally
             End Try
 
-        Catch
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Pairs with LockConnection before the query.
             _module.UnLockConnection()
