@@ -37,9 +37,9 @@ Partial Public Class ReportPriceTypeAnalyse001
 
                         shcp = .GetCellString(iCol, iProj, curSheet) & ""
                         szInput = shcp
-                        If InStr(shcp, "{") > 0 And InStr(shcp, "}") > 0 And InStr(shcp, "{") > 0 < InStr(shcp, "}") Then
+                        If InStr(shcp, "{") > 0 And InStr(shcp, "}") > 0 And InStr(shcp, "{") < InStr(shcp, "}") Then
                             ' Only the first {…} in a cell is replaced. Names are matched
-                            ' case-insensitively except {DECODEANDNUM}.
+                            ' case-insensitively.
                             Dim szItem As String = shcp.Substring(InStr(shcp, "{") - 1, InStr(shcp, "}") - InStr(shcp, "{") + 1)
                             Dim strDeUnit As String
                             If szItem.ToUpper = "{PRICE}".ToUpper Then
@@ -69,7 +69,7 @@ Partial Public Class ReportPriceTypeAnalyse001
                             ElseIf szItem.ToUpper = "{DECODE}" Then
                                 Dim strSql As String
 
-                                Dim strret As String
+                                Dim strret As String = ""
 
                                 ' For codes longer than two characters, up to two leading
                                 ' non-digits are removed: 'AB1234' becomes '1234'.
@@ -90,9 +90,9 @@ Partial Public Class ReportPriceTypeAnalyse001
 
                                 If strret.Length > 0 Then strret = Right(strret, strret.Length - 1)
                                 shcp = Replace(shcp, szItem, strret)
-                            ElseIf szItem = "{DECODEANDNUM}" Then
+                            ElseIf szItem.ToUpper = "{DECODEANDNUM}" Then
                                 Dim strSql As String
-                                Dim strJBGS As String
+                                Dim strJBGS As String = ""
                                 ' Lists each ration of the price as code*amount, comma separated,
                                 ' with codes trimmed as for {DECODE}, e.g. '1234*2,5678*0.5'.
                                 strSql = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B  where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
