@@ -35,8 +35,8 @@ Partial Public Class ReportPriceTypeAnalyse001
     ''' Fills the template with one sheet row for each unit price, each indicator-priced item and
     ''' each price type, plus section rows and a total row. Each unit price is split into these
     ''' blocks: minor materials, the part 1 list, main materials, dtHR items, dtMM items and five
-    ''' subtotals. Returns True whenever it has run, even after an early stop with a message.
-    ''' Returns False only when no report option can be loaded.
+    ''' subtotals. Returns True when it has run, even after an early stop with a message. Returns
+    ''' False when no report option can be loaded or an error stops the fill.
     ''' </summary>
     Public Overrides Function WriteWorkSheet(ByVal cell As AxCELL50Lib.AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
 
@@ -132,6 +132,7 @@ Partial Public Class ReportPriceTypeAnalyse001
 
         Dim SetJCYCLJ As New frmReportPB
         SetJCYCLJ.Show()
+        Try
         '------------------取材料的相关数据------------------------------
         Dim sql24 As String = " SELECT A.*,B.FeeSortID , [DBO].FUN_GetUnitPreNum(B.unit) unitnum, case c.sortid when 4 then 1 when 1 then 2 when 2 then 4 when 3 then 5 when 6 then 3  when 7 then 7 when 5 then 8 end as Aftersortid  FROM ProjTable A left join  ProjPrice B on  a.PriceID =B.priceID , ProjTablesort c  where   a.sortid=c.sortid and a.sortid in(1,4,6) order by Aftersortid ,A.Treecode "
         Dim dsCell As DataTable = DataLayer.SqlHelper.ExecuteDataset(_Module.Connection, CommandType.Text, sql24).Tables(0)
@@ -663,7 +664,9 @@ Partial Public Class ReportPriceTypeAnalyse001
         Dim dtUpdate As DataTable = DataLayer.SqlHelper.ExecuteDataset(_Module.Connection, CommandType.Text, updateSql).Tables(0)
         Dim strSaveValue As String = ""
         For intCol As Integer = 0 To dtUpdate.Columns.Count - 1
-            strSaveValue = strSaveValue & dtUpdate.Columns(intCol).ColumnName & "" & "= " & CType(dtUpdate.Rows(0).Item(intCol), String) & ","
+            Dim cellValue As Object = dtUpdate.Rows(0).Item(intCol)
+            If IsDBNull(cellValue) Then cellValue = 0
+            strSaveValue = strSaveValue & dtUpdate.Columns(intCol).ColumnName & "" & "= " & CType(cellValue, String) & ","
         Next
         strSaveValue = strSaveValue.Remove(strSaveValue.Length - 1, 1)
         Dim strChange As String = String.Format("Update #T set {0} where treeid=-1000", strSaveValue)
@@ -673,7 +676,6 @@ Partial Public Class ReportPriceTypeAnalyse001
         ' treecode order decides the sheet row order.
         dt = DataLayer.SqlHelper.ExecuteDataset(_Module.Connection, CommandType.Text, "select * from #T order by treecode").Tables(0)
 
-        Try
             With cell
                 Dim rowBeginSheet As Short, rowMaxSheet As Short
                 .PrintGetBottomTitle(rowBeginSheet, rowMaxSheet)
@@ -778,12 +780,12 @@ Partial Public Class ReportPriceTypeAnalyse001
                 Next
             End With
 
-            ' An error shows a message and still returns True. #T is dropped either way, and drop
+            ' An error shows a message and returns False. #T is dropped either way, and drop
             ' errors are ignored.
             project = True
         Catch ex As Exception
             MessageBox.Show("生成报表出现错误，请检查后重新生成！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            project = True
+            project = False
         Finally
             Try
                 DataLayer.SqlHelper.ExecuteNonQuery(_Module.Connection, CommandType.Text, "drop table #T")
@@ -840,6 +842,7 @@ Partial Public Class ReportPriceTypeAnalyse001
                 .loadSet(_Module.Connection, strWAI)
                 .ShowDialog()
                 newWAI = .strSetup
+                .Dispose()
             End With
 
             Dim fsetup101 As New frmSumGljSetup
@@ -851,6 +854,7 @@ Partial Public Class ReportPriceTypeAnalyse001
                 .loadSet(_Module.Connection, strSELF)
                 .ShowDialog()
                 newSELF = .strSetup
+                .Dispose()
             End With
 
 
@@ -863,6 +867,7 @@ Partial Public Class ReportPriceTypeAnalyse001
                 .loadData()
                 .ShowDialog()
                 newYHJ = .strSetup
+                .Dispose()
             End With
             ' Same part order that WriteWorkSheet reads.
             save = newSELF & "^" & newYHJ & "^" & newWAI
