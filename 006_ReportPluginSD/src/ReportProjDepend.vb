@@ -36,8 +36,8 @@ Public Class ReportProjDepend
 
 	''' <summary>
 	''' The connection stays locked for the whole fill and is unlocked in the outer Finally on
-	''' every path. Any exception outside the inner Try is swallowed, and the function then
-	''' returns False.
+	''' every path. Any exception outside the inner Try is shown in a message, and the function
+	''' then returns False.
 	''' </summary>
 	Public Overrides Function WriteWorkSheet(ByVal cell As AxCELL50Lib.AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
 		Try
@@ -77,12 +77,12 @@ Public Class ReportProjDepend
 			blnIsPercentChangeToAMount = Table_Pars.IsPrintPercentChangne
 			Dim forlevel As Integer
 			forlevel = Table_Pars.Level
-			Dim pb As New ReportPluginSD.frmReportPB
-			pb.Show()
-
 			SqlStr = "SELECT sortID, sortcode,sortname ,SortTotal,SortFixtureTotal  FROM ProjTableSort where sortid=5 "
 			dsSortName = SqlHelper.ExecuteDataset(Me._Module.Connection, CommandType.Text, SqlStr).Tables(0)
 			ds = SqlHelper.ExecuteDataset(Me._Module.Connection, CommandType.Text, "exec PR_Report_ProjTableFixture 5,1").Tables(0)
+
+			Dim pb As New ReportPluginSD.frmReportPB
+			pb.Show()
 
 			Try
 				With cell
@@ -165,7 +165,7 @@ Public Class ReportProjDepend
 								If (itemSetup(1) & "" = "[1]") And j = 1 Then
 									'如果是序号则按顺序号填
 									cell.SetCellString(1, intCurrentFillMainRow, TmpSheet, CStr(intCurrentFillMainRow - intMinMainRow + 1))
-								Else
+								ElseIf (itemSetup(j) & "").Length > 2 Then
 									strField = itemSetup(j)
 									' Template tokens wrap the field name in one character on
 									' each side, e.g. "[amount]" becomes "amount". itemSetup
@@ -221,12 +221,15 @@ Public Class ReportProjDepend
 				ReportInputData = True
 			Catch ee As Exception
 				ReportInputData = False
+				pb.Close()
+				MessageBox.Show(ee.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
 			Finally
 			End Try
 			pb.Close()
 			pb = Nothing
 			Return ReportInputData
 		Catch ex As Exception
+			MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
 		Finally
 			Me._Module.UnLockConnection()
 		End Try
@@ -399,6 +402,7 @@ Public Class ReportProjDepend
 		NewOptions = New frm_Table_Pars
 		NewOptions.IsPrintPercentChangne = f.blnPrintSon
 		NewOptions.Level = f.Level
+		f.Dispose()
 		Dim Pars As Object
 		Pars = NewOptions
 
