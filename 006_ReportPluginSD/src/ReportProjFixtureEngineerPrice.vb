@@ -72,7 +72,6 @@ Public Class ReportProjFixtureEngineerPrice
         Dim arrName() As String = templateOption.Split(","c)
         Dim valueCount = arrName.Length + 4 - 1 '4列表头
         Dim frmProgress As New frmReportPB
-        frmProgress.Show()
         Dim strSqlSubProj As String
         ' With IsShowUsed on, only prices used in ProjTable are listed. The per-item query gives
         ' one row per ProjTable entry with its unit multiplier. The other queries list each price
@@ -87,6 +86,7 @@ Public Class ReportProjFixtureEngineerPrice
         End If
 
         dt = DataLayer.SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, strSqlSubProj).Tables(0)
+        frmProgress.Show()
 
         Try
 
@@ -183,7 +183,7 @@ Public Class ReportProjFixtureEngineerPrice
                 unitNum = Val(row("unitNum") & "")
                 Dim yilei As Single
                 Dim strMechnicalNumName As String
-                Dim strMechnicalUsed As String
+                Dim strMechnicalUsed As String = ""
                 If True Then
                     Dim strSqlHeja As String
                     ' The procedure's first row holds the class-one amount in column 0 and the
@@ -195,8 +195,7 @@ Public Class ReportProjFixtureEngineerPrice
                     If dtHojia.Rows(0)(0) Is DBNull.Value = False Then
                         yilei = dtHojia.Rows(0)(0)
                     End If
-                    ' A Dim inside a loop without an initializer keeps its value between passes. A
-                    ' null here leaves the previous item's name in place.
+                    ' A null here leaves the name empty.
                     If dtHojia.Rows(0)(1) Is DBNull.Value = False Then
                         strMechnicalUsed = dtHojia.Rows(0)(1)
                     End If
@@ -276,6 +275,8 @@ Public Class ReportProjFixtureEngineerPrice
             m_Cell = Nothing
             Return True
         Catch ex As Exception
+            frmProgress.Close()
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         Finally
             frmProgress.Close()
@@ -383,6 +384,7 @@ Public Class ReportProjFixtureEngineerPrice
                 .loadData()
                 .ShowDialog()
                 strResult = .strSetup
+                .Dispose()
             End With
             ' The option is saved only when it is new or changed. Otherwise the function returns
             ' False. Callers reload the option instead of using this result.
