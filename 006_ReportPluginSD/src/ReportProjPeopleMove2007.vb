@@ -39,12 +39,11 @@ Public Class ReportProjPeopleMove2007
     Public Overrides Function WriteWorkSheet(ByVal cell As AxCELL50Lib.AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
         Try
             ' The connection stays locked for the whole fill and is unlocked in the Finally block.
-            ' An exception before the inner Try completes is swallowed, and the function returns
+            ' An exception outside the inner Try is shown in a message, and the function returns
             ' False.
             Me._module.LockConnection()
             Dim dtTable As DataTable
             Dim frmPB As New frmReportPB
-            frmPB.Show()
             Dim strSql, strTmpName, strTmpCode, rationCode, estType, strTmp As String
             Dim dtRow As DataRow
             Dim ColCount, RowCount, DigCount, i, j, OldCode3Digital As Integer
@@ -72,15 +71,16 @@ Public Class ReportProjPeopleMove2007
                                     " select @AllPeopleMoveFee=total from projtable where sortid=7 and len(treecode)=4  " & _
                                  "if @AllPeopleMoveFee=0 begin " & _
                                  " set @AllPeopleMoveFee=1 end" & _
-                        " select A.treecode ,A.code,A.name,A.total as totalA ,B.total as TotalB  ,A.total +B.total as totalALL ," & _
-                        "100*(A.total +B.total)/@AllPeopleMoveFee as PercentALL from (" & _
+                        " select isnull(A.treecode,B.treecode) as treecode ,isnull(A.code,B.code) as code,isnull(A.name,B.name) as name,A.total as totalA ,B.total as TotalB  ,isnull(A.total,0) +isnull(B.total,0) as totalALL ," & _
+                        "100*(isnull(A.total,0) +isnull(B.total,0))/@AllPeopleMoveFee as PercentALL from (" & _
                         " select treecode, code,name,total from projtable where sortid=7 and len(treecode)=12 and memo like '%{水库}%'" & _
-                        " )A ," & _
+                        " )A full outer join" & _
                         " (select treecode ,code,name,total from projtable where sortid=7 " & _
-                        "and len(treecode)=12 and memo like '%{枢纽}%' )B where A.name=B.name" & _
+                        "and len(treecode)=12 and memo like '%{枢纽}%' )B on A.name=B.name" & _
                         " union select'9999' as treecode, '' as code,'合计'as name ,@AllPeopleMoveFee01 as totalA,@AllPeopleMoveFee02 as totalB,@AllPeopleMoveFee as totalALL, 100 as PercentALL "
 
             dtTable = SqlHelper.ExecuteDataset(Me._module.Connection, CommandType.Text, strSql).Tables(0)
+            frmPB.Show()
 
             Try
                 With cell
@@ -106,7 +106,7 @@ Public Class ReportProjPeopleMove2007
                             ' field value.
                             If strFiled(1) & "" = "[1]" And colRow = 1 Then '序列号
                                 cell.SetCellString(1, CurrentRow, index, CStr(CurrentRow - mCurRows + 1)) '得到序列号
-                            Else
+                            ElseIf (strFiled(colRow) & "").Length > 2 Then
                                 ' Template tags wrap a field name in one character on each side,
                                 ' so "[code]" reads the field "code".
                                 strTmpCode = strFiled(colRow).Substring(1, strFiled(colRow).Length - 2)
@@ -147,9 +147,11 @@ Public Class ReportProjPeopleMove2007
                 IsChangeRow = True
 
             Catch ex As Exception
-                ' Any failure while filling returns False, and the progress window is still
-                ' closed.
+                ' Any failure while filling closes the progress window, is shown and returns
+                ' False.
                 IsChangeRow = False
+                frmPB.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
 
             Finally
             End Try
@@ -161,7 +163,7 @@ Public Class ReportProjPeopleMove2007
 
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             Me._module.UnLockConnection()
         End Try
