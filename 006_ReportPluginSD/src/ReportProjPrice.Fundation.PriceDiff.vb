@@ -77,6 +77,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff
             Dim frm As frmReportPriceSel = New frmReportPriceSel(dtTemp2)
             frm.ShowDialog()
             Dim colList As ArrayList = frm._selected
+            frm.Dispose()
 
 
             Dim frmRes As Boolean = True
@@ -297,7 +298,9 @@ Public Class ReportProjPrice_Fundation_PriceDiff
                 Next
                 book = Nothing
             Catch ex As Exception
-
+                bar.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return False
             Finally
             End Try
             ' Once at least one copy exists, the template rows the copies came from are removed.
@@ -309,6 +312,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff
             bar = Nothing
             Return frmRes
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
@@ -363,6 +367,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff
             End If
             ot.Setup = ._strPriceDiffFee
             objNew = ot
+            .Dispose()
         End With
 
         ' Save only when nothing is stored yet or the choice differs; the return value tells
@@ -390,10 +395,9 @@ Public Class ReportProjPrice_Fundation_PriceDiff
                     For i As Integer = 1 To .GetCols(curSheet) - 1
                         Dim strTemp As String = .GetCellString(i, j, curSheet) & ""
                         Dim strTempOld As String = strTemp
-                        If (InStr(strTemp, "{", CompareMethod.Binary) > 0 And InStr(strTemp, "}", CompareMethod.Binary) > 0 And InStr(strTemp, "{", CompareMethod.Binary) > 0 < InStr(strTemp, "}", CompareMethod.Binary)) Then
+                        If (InStr(strTemp, "{", CompareMethod.Binary) > 0 And InStr(strTemp, "}", CompareMethod.Binary) > 0 And InStr(strTemp, "{", CompareMethod.Binary) < InStr(strTemp, "}", CompareMethod.Binary)) Then
                             Dim tmp As String = strTemp.Substring(InStr(strTemp, "{", CompareMethod.Binary) - 1, InStr(strTemp, "}", CompareMethod.Binary) - InStr(strTemp, "{", CompareMethod.Binary) + 1)
-                            ' {deunit} and {DECODE} match in any case; {DECODEANDNUM} must match
-                            ' exactly.
+                            ' {deunit}, {DECODE} and {DECODEANDNUM} match in any case.
                             If tmp.ToUpper = "{deunit}".ToUpper Then strTemp = Replace(strTemp, tmp, CStr(dtRow(tmp.Substring(1, tmp.Length - 2))))
                             If tmp.ToUpper = "{DECODE}".ToUpper Then
                                 Dim s As String = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B " & _
@@ -401,7 +405,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff
                                 Dim dt As DataTable = DataLayer.SqlHelper.ExecuteDataset(item.Connection, System.Data.CommandType.Text, s).Tables(0)
                                 Dim drtmp As DataRow
                                 Dim rations As String
-                                Dim strration As String
+                                Dim strration As String = ""
                                 For Each drtmp In dt.Rows
                                     rations = Trim(CStr(drtmp(0)))
                                     strration = strration & "," & rations
@@ -410,13 +414,13 @@ Public Class ReportProjPrice_Fundation_PriceDiff
                                 If strration.Length > 0 Then strration = Microsoft.VisualBasic.Right(strration, strration.Length - 1)
                                 strTemp = Replace(strTemp, tmp, strration)
                             End If
-                            If tmp = "{DECODEANDNUM}" Then
+                            If tmp.ToUpper = "{DECODEANDNUM}" Then
                                 Dim s As String = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B " & _
                                     " where   a.rationid=B.rationid and  B.priceid=" & dtRow("priceId")
                                 Dim dt As DataTable = DataLayer.SqlHelper.ExecuteDataset(item.Connection, System.Data.CommandType.Text, s).Tables(0)
                                 Dim drtmp As DataRow
                                 Dim rations As String
-                                Dim strration As String
+                                Dim strration As String = ""
                                 For Each drtmp In dt.Rows
                                     rations = Trim(CStr(drtmp(0)))
                                     ' Each entry reads code*amount, for example "A1*2,B3*0.5".
@@ -480,7 +484,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff
                             End If
                         Else
                             ' DBNull leaves the cell empty.
-                            If DtRow.Item(strFile) IsNot DBNull.Value Then
+                            If DtRow.Table.Columns.Contains(strFile) AndAlso DtRow.Item(strFile) IsNot DBNull.Value Then
 
                                 ' With decimal places set, only values above zero are written,
                                 ' rounded to that many places; for example 3.14159 with 2 places
