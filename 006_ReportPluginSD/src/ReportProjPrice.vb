@@ -91,6 +91,7 @@ Public Class ReportProjPrice
             frmTemp = New frmReportPriceSel(prjdt)
             frmTemp.ShowDialog()
             TempList = frmTemp._selected
+            frmTemp.Dispose()
             bt = New frmReportPB
             bt.Show()
             Try
@@ -219,20 +220,20 @@ Public Class ReportProjPrice
                 Next
 
             Catch ex As Exception
-
+                bt.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return False
             End Try
             If AllSelectNum > 0 Then
                 cell.DeleteRow(1, RowH, 0)
 
             End If
-            ' Exceptions in the fill loop are caught above, so the progress form is still
-            ' closed and True is returned with the rows written so far.
             Result = True
             bt.Close()
             bt = Nothing
             Return Result
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' This releases the lock taken at the start on every path, including the dialogs
             ' shown while it was held.
@@ -280,7 +281,7 @@ Public Class ReportProjPrice
         If a.CheckBox2.Checked Then
             b = b + 2
         End If
-        a = Nothing
+        a.Dispose()
         If obj Is Nothing OrElse Not obj.Equals(b) Then
             Me.SaveOption(b)
             Return True
@@ -309,11 +310,10 @@ Public Class ReportProjPrice
                     StrCell = CStr(cell.GetCellString(j, i, curSheet) & "")
                     strCon = StrCell
                     ' Only the first brace pair in a cell is substituted.
-                    If InStr(StrCell, "{") > 0 And InStr(StrCell, "}") > 0 And InStr(StrCell, "{") > 0 < InStr(StrCell, "}") Then
+                    If InStr(StrCell, "{") > 0 And InStr(StrCell, "}") > 0 And InStr(StrCell, "{") < InStr(StrCell, "}") Then
                         '对于{}的直接替换
                         strFiled = StrCell.Substring(InStr(StrCell, "{") - 1, InStr(StrCell, "}") - InStr(StrCell, "{") + 1)
-                        ' {deunit} and {DECODE} match in any case. {DECODEANDNUM} must match
-                        ' exactly.
+                        ' {deunit}, {DECODE} and {DECODEANDNUM} match in any case.
                         If strFiled.ToUpper = "{deunit}".ToUpper Then
                             ' The name inside the braces is used as the column name on the
                             ' price row.
@@ -321,6 +321,7 @@ Public Class ReportProjPrice
                         ElseIf strFiled.ToUpper = "{DECODE}" Then
                             strOld = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B  where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                             dtList = SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, strOld).Tables(0)
+                            strDecode = ""
                             For Each dtraderRow As DataRow In dtList.Rows
                                 strTemp = Trim(dtraderRow(0))
                                 strDecode = strDecode & "," & strTemp
@@ -331,10 +332,10 @@ Public Class ReportProjPrice
                             End If
 
                             StrCell = Replace(StrCell, strFiled, strDecode)
-                        ElseIf strFiled = "{DECODEANDNUM}" Then
+                        ElseIf strFiled.ToUpper = "{DECODEANDNUM}" Then
                             strList = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B  where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                             dtList1 = SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, strList).Tables(0)
-
+                            strDecodeNum = ""
                             For Each dtraderRow As DataRow In dtList1.Rows
                                 strList1 = Trim(dtraderRow(0))
                                 ' Each ration is written as code*amount, e.g. "A1*2,B2*0.5".
@@ -392,12 +393,12 @@ Public Class ReportProjPrice
                             End If
                             ' Memos are matched by price and item name, and only the first
                             ' match is written.
-                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & DtRow("name") & "'"
+                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & CStr(DtRow("name") & "").Replace("'", "''") & "'"
                             If dtMemo.DefaultView.Count >= 1 Then
                                 .SetCellString(j, curRow, curSheet, dtMemo.DefaultView(0).Row("memo"))
                             End If
                         Else
-                            If DtRow(TypeField) IsNot DBNull.Value Then
+                            If DtRow.Table.Columns.Contains(TypeField) AndAlso DtRow(TypeField) IsNot DBNull.Value Then
                                 '如果是数字
                                 If IsNumeric(DtRow(TypeField)) And intNumDigital(j) > 0 Then
                                     '将数字处理成intNumDigital(j)个小数
