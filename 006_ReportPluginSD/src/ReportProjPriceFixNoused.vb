@@ -43,6 +43,7 @@ Public Class ReportProjPriceFixNoused
     ''' </summary>
     Dim dtMemo As DataTable
     Public Overrides Function WriteWorkSheet(ByVal cell As AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
+        Dim pb As frmReportPB = Nothing
         Try
 
             _module.LockConnection()
@@ -64,7 +65,8 @@ Public Class ReportProjPriceFixNoused
             Dim selForm As New frmReportPriceSel(dt)
             selForm.ShowDialog()
             Dim priceidlist As ArrayList = selForm._selected
-            Dim pb As New frmReportPB
+            selForm.Dispose()
+            pb = New frmReportPB
             pb.Show()
             Dim iCount As Integer = 1
             Dim intRowTop As Integer   '模板表头标题总行数
@@ -223,6 +225,7 @@ Public Class ReportProjPriceFixNoused
 
                 End With
             Catch ex As Exception
+                Throw
             End Try
             ' Removes the template block at the top once rowNum shows copies were made.
             If rowNum > 0 Then cell.DeleteRow(1, intRowTop, 0)
@@ -232,6 +235,9 @@ Public Class ReportProjPriceFixNoused
             Return blng
 
         Catch ex As Exception
+            If pb IsNot Nothing Then pb.Close()
+            MessageBox.Show(ex.Message)
+            Return False
         Finally
             _module.UnLockConnection()
 
@@ -266,13 +272,12 @@ Public Class ReportProjPriceFixNoused
                     For j = 1 To .GetCols(curSheet) - 1
                         str = .GetCellString(j, i, curSheet) & ""
                         strNewStr = str
-                        If InStr(str, "{", CompareMethod.Binary) > 0 And InStr(str, "}", CompareMethod.Binary) > 0 And InStr(str, "{", CompareMethod.Binary) > 0 < InStr(str, "}", CompareMethod.Binary) Then
+                        If InStr(str, "{", CompareMethod.Binary) > 0 And InStr(str, "}", CompareMethod.Binary) > 0 And InStr(str, "{", CompareMethod.Binary) < InStr(str, "}", CompareMethod.Binary) Then
                             ' Takes only the first {...} in a cell. "单位{deunit}" gives "{deunit}",
                             ' so a second placeholder in the same cell stays as written.
                             strType = str.Substring(InStr(str, "{", CompareMethod.Binary) - 1, InStr(str, "}", CompareMethod.Binary) - InStr(str, "{", CompareMethod.Binary) + 1)
 
-                            ' {deunit} and {DECODE} match in any case. {DECODEANDNUM} must match
-                            ' exactly.
+                            ' {deunit}, {DECODE} and {DECODEANDNUM} match in any case.
                             If strType.ToUpper = "{deunit}".ToUpper Then
                                 str = Replace(str, strType, dtRow(strType.Substring(1, strType.Length - 2)))
                             ElseIf strType.ToUpper = "{DECODE}" Then
@@ -293,7 +298,7 @@ Public Class ReportProjPriceFixNoused
                                 Next
                                 If strName.Length > 0 Then strName = Right(strName, strName.Length - 1)
                                 str = Replace(str, strType, strName)
-                            ElseIf strType = "{DECODEANDNUM}" Then
+                            ElseIf strType.ToUpper = "{DECODEANDNUM}" Then
                                 Dim strSql As String
                                 Dim dtItem As DataTable
                                 Dim drItem As DataRow
@@ -322,6 +327,7 @@ Public Class ReportProjPriceFixNoused
                 Next
             End With
         Catch ex As Exception
+            Throw
         End Try
     End Function
 
@@ -361,13 +367,13 @@ Public Class ReportProjPriceFixNoused
 
                                 Me.dtMemo = SqlHelper.ExecuteDataset(Me._module.Connection, CommandType.Text, strSql).Tables(0)
                             End If
-                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & DtRow("name") & "'"
+                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & (DtRow("name") & "").Replace("'", "''") & "'"
                             If dtMemo.DefaultView.Count >= 1 Then
                                 .SetCellString(cellColIndex, curRow, curSheet, dtMemo.DefaultView(0).Row("memo"))
                             End If
 
                         Else
-                            If DtRow(StrOut) Is DBNull.Value = False Then
+                            If DtRow.Table.Columns.Contains(StrOut) AndAlso DtRow(StrOut) Is DBNull.Value = False Then
                                 If IsNumeric(DtRow(StrOut)) And intNumDigital(cellColIndex) > 0 Then
                                     ' Only positive values are written, so zero and negative
                                     ' amounts leave the cell blank.
