@@ -93,9 +93,11 @@ Public Class ReportProjPrice_Fix_PriceDiff02
             Dim frmpriceslef As New frmReportPriceSel(dt_List)
             frmpriceslef.ShowDialog()
             arrAssort = frmpriceslef._selected
+            frmpriceslef.Dispose()
             Dim frm As New frmReportPB
             frm.Show()
             Dim PriceIDCount As Integer = 1
+            Dim blnFilled As Boolean = True
             Try
 
                 With cell
@@ -350,7 +352,9 @@ Public Class ReportProjPrice_Fix_PriceDiff02
                 End With
 
             Catch ex As Exception
-
+                blnFilled = False
+                frm.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             ' This removes the first RowPlus rows of sheet 0.
@@ -358,12 +362,13 @@ Public Class ReportProjPrice_Fix_PriceDiff02
                 cell.DeleteRow(1, RowPlus, 0)
             End If
 
-            Dim blnResult As Boolean = True
+            Dim blnResult As Boolean = blnFilled
 
             frm.Close()
             frm = Nothing
             Return blnResult
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' The connection locked at the start is unlocked here on every exit path.
             _module.UnLockConnection()
@@ -425,7 +430,7 @@ Public Class ReportProjPrice_Fix_PriceDiff02
             s.Setup = ._strPriceDiffFee
 
             retFrmDepart = s
-
+            .Dispose()
         End With
 
         ' The option is saved only when none was stored or the new one differs. A True return
@@ -449,13 +454,12 @@ Public Class ReportProjPrice_Fix_PriceDiff02
                     For j As Integer = 1 To .GetCols(curSheet) - 1
                         Dim MainCaption As String = .GetCellString(j, CurRow, curSheet) & ""
                         Dim oldCaption As String = MainCaption
-                        If InStr(MainCaption, "{") > 0 And InStr(MainCaption, "}") > 0 And InStr(MainCaption, "{") > 0 < InStr(MainCaption, "}") Then
+                        If InStr(MainCaption, "{") > 0 And InStr(MainCaption, "}") > 0 And InStr(MainCaption, "{") < InStr(MainCaption, "}") Then
                             ' Only the first "{...}" token in a cell is replaced. For
                             ' "编号:{DECODE}", It is "{DECODE}".
                             Dim It As String = MainCaption.Substring(InStr(MainCaption, "{") - 1, InStr(MainCaption, "}") - InStr(MainCaption, "{") + 1)
-                            ' For {deunit} the column name is the token without braces. {deunit}
-                            ' and {DECODE} match in any case, while {DECODEANDNUM} must match
-                            ' exactly.
+                            ' For {deunit} the column name is the token without braces. {deunit},
+                            ' {DECODE} and {DECODEANDNUM} match in any case.
                             If It.ToUpper = "{deunit}".ToUpper Then
                                 MainCaption = Replace(MainCaption, It, dtRow(It.Substring(1, It.Length - 2)))
                             ElseIf It.ToUpper = "{DECODE}" Then
@@ -463,7 +467,7 @@ Public Class ReportProjPrice_Fix_PriceDiff02
                                 Dim dtTemp As DataTable
                                 Dim dtTempRow As DataRow
                                 Dim StrTempV As String
-                                Dim strV As String
+                                Dim strV As String = ""
                                 TempSql = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B  where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                                 dtTemp = SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, TempSql).Tables(0)
                                 For Each dtTempRow In dtTemp.Rows
@@ -476,12 +480,12 @@ Public Class ReportProjPrice_Fix_PriceDiff02
                                 End If
 
                                 MainCaption = Replace(MainCaption, It, strV)
-                            ElseIf It = "{DECODEANDNUM}" Then
+                            ElseIf It.ToUpper = "{DECODEANDNUM}" Then
                                 Dim TempSql As String
                                 Dim dtTemp As DataTable
                                 Dim dtTempRow As DataRow
                                 Dim StrTempV As String
-                                Dim strV As String
+                                Dim strV As String = ""
                                 TempSql = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B  where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                                 dtTemp = SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, TempSql).Tables(0)
                                 For Each dtTempRow In dtTemp.Rows
@@ -552,12 +556,12 @@ Public Class ReportProjPrice_Fix_PriceDiff02
                                 Dim sql As String = "select b.priceID,a.gljcode,c.name,a.memo from ProjRationDetail A  , ProjPriceAndRation B , (select gljcode,name from PriceManual  union select gljcode,name from priceMaterial  union select gljcode,name from pricemachine  union select  gljcode,name from priceassort union select Pricecode gljcode,name from ProjPrice where pricesort=4) as C where a.rationid=b.rationid  and a.memo<>'' and ltrim(rtrim(a.memo))<>'' and a.gljcode=c.gljcode"
                                 Me.dtMemo = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sql).Tables(0)
                             End If
-                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & DtRow("name") & "'"
+                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & Replace(DtRow("name") & "", "'", "''") & "'"
                             If dtMemo.DefaultView.Count >= 1 Then
                                 .SetCellString(i, curRow, curSheet, dtMemo.DefaultView(0).Row("memo"))
                             End If
                         Else
-                            If DtRow(strF) IsNot System.DBNull.Value Then
+                            If DtRow.Table.Columns.Contains(strF) AndAlso DtRow(strF) IsNot System.DBNull.Value Then
                                 ' With a digit count above 0, only positive numbers are written.
                                 ' They are rounded to that many decimals, so 12.3456 with 2 gives
                                 ' 12.35, while 0 and negatives leave the cell empty.
