@@ -97,6 +97,7 @@ Public Class ReportProjPrice_Fundation
             Dim frmSel As New frmReportPriceSel(dt1)
             frmSel.ShowDialog()
             Dim selected As ArrayList = frmSel._selected
+            frmSel.Dispose()
 
             Dim frmPB As New frmReportPB
 
@@ -245,7 +246,8 @@ Public Class ReportProjPrice_Fundation
                 Next
 
             Catch ex As Exception
-
+                frmPB.Close()
+                Throw
             Finally
             End Try
 
@@ -260,7 +262,7 @@ Public Class ReportProjPrice_Fundation
             frmPB.Close()
             frmPB = Nothing
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
@@ -292,6 +294,7 @@ Public Class ReportProjPrice_Fundation
             frm = New option_report.frm_option
             frm.report = frmRP.blnReport
             obj = frm
+            .Dispose()
         End With
         ' The option is saved, and True returned, only when nothing was stored or Equals reports a
         ' change. Otherwise the result is False.
@@ -323,7 +326,7 @@ Public Class ReportProjPrice_Fundation
                 For FCol = 1 To cell.GetCols(curSheet) - 1
                     strItem = cell.GetCellString(FCol, CInt(FRow), CInt(curSheet)) + ""
                     strOldVal = strItem
-                    If InStr(strItem, "{", CompareMethod.Binary) > 0 And InStr(strItem, "}", CompareMethod.Binary) > 0 And InStr(strItem, "{", CompareMethod.Binary) > 0 < InStr(strItem, "}", CompareMethod.Binary) Then
+                    If InStr(strItem, "{", CompareMethod.Binary) > 0 And InStr(strItem, "}", CompareMethod.Binary) > 0 And InStr(strItem, "{", CompareMethod.Binary) < InStr(strItem, "}", CompareMethod.Binary) Then
                         straItem = strItem.Substring(InStr(strItem, "{", CompareMethod.Binary) - 1, InStr(strItem, "}", CompareMethod.Binary) - InStr(strItem, "{", CompareMethod.Binary) + 1)
                         ' The match is case-insensitive, and the text between the braces is used
                         ' as the column name.
@@ -347,7 +350,7 @@ Public Class ReportProjPrice_Fundation
                                 RationCode = Microsoft.VisualBasic.Right(RationCode, RationCode.Length - 1)
                             End If
                             strItem = Replace(strItem, straItem, RationCode, 1, -1, vbBinaryCompare)
-                        ElseIf straItem = "{DECODEANDNUM}" Then
+                        ElseIf straItem.ToUpper = "{DECODEANDNUM}" Then
                             Dim Sql As String = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B " & _
                                                 " where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                             Dim dtProjRation As DataTable
@@ -375,7 +378,7 @@ Public Class ReportProjPrice_Fundation
 
             Next
         Catch ex As Exception
-
+            Throw
         End Try
 
 
@@ -427,12 +430,12 @@ Public Class ReportProjPrice_Fundation
                                 dtMemo = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, Sql).Tables(0)
                             End If
                             ' Only the first memo matching this price and line name is written.
-                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & DtRow("name") & "'"
+                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & (DtRow("name") & "").Replace("'", "''") & "'"
                             If dtMemo.DefaultView.Count >= 1 Then
                                 .SetCellString(intCol, curRow, curSheet, dtMemo.DefaultView(0).Row.Item("memo"))
                             End If
                         Else
-                            If Not DtRow.Item(tempField) Is DBNull.Value Then
+                            If DtRow.Table.Columns.Contains(tempField) AndAlso Not DtRow.Item(tempField) Is DBNull.Value Then
                                 ' With a digit count set, only positive numbers are written,
                                 ' rounded to that many decimals. For example, 12.3456 with 2
                                 ' digits gives 12.35. Zero or negative values leave the cell
@@ -461,7 +464,7 @@ Public Class ReportProjPrice_Fundation
 
             End With
         Catch ex As Exception
-
+            Throw
         End Try
         Return TempInt
     End Function
