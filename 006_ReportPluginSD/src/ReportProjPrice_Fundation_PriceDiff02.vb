@@ -135,13 +135,15 @@ Public Class ReportProjPrice_Fundation_PriceDiff02
             frm = New frmReportPriceSel(dtOfCatagories)
             frm.ShowDialog()
             Dim arrPrices As ArrayList = frm._selected
+            frm.Dispose()
             Dim pb As frmReportPB
             pb = New frmReportPB
             pb.Show()
 
             Dim i As Integer = 1
-            ' Any error while filling jumps to the empty handler below. The progress form is
-            ' still closed and the function still returns True.
+            ' Any error while filling jumps to the handler below. The progress form is
+            ' still closed and the function returns False.
+            blnResult = True
             Try
                 ''对每个子目进行处理 逐个子目取数据
                 With cell
@@ -391,20 +393,21 @@ Public Class ReportProjPrice_Fundation_PriceDiff02
 
                 End With
             Catch ex As Exception
-
+                blnResult = False
+                pb.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
 
             If cntCopySheet > 0 Then
                 cell.DeleteRow(1, FromRowIndex, 0)
             End If
 
-            blnResult = True
             pb.Close()
             pb = Nothing
             Return blnResult
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' This pairs with LockConnection above, so the lock is released on every path.
             _module.UnLockConnection()
@@ -469,6 +472,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff02
             newFrmOption.Setup = ._strPriceDiffFee
             newOption = newFrmOption
         End With
+        _frmConfig.Dispose()
         ' The option is saved only when there was none or it changed; True tells the caller it
         ' was saved.
         If oldOption Is Nothing OrElse Not oldOption.Equals(newOption) Then
@@ -510,7 +514,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff02
                     For j = 1 To .GetCols(curSheet) - 1
                         SrcData = .GetCellString(j, i, curSheet) & ""
                         DestData = SrcData
-                        If InStr(SrcData, "{") > 0 And InStr(SrcData, "}") > 0 And InStr(SrcData, "{") > 0 < InStr(SrcData, "}") Then
+                        If InStr(SrcData, "{") > 0 And InStr(SrcData, "}") > 0 And InStr(SrcData, "{") < InStr(SrcData, "}") Then
                             ' Only the first keyword in a cell is handled: the text from the
                             ' first "{" to the first "}", e.g. "单位:{deunit}" gives "{deunit}".
                             keyWord = SrcData.Substring(InStr(SrcData, "{") - 1, InStr(SrcData, "}") - InStr(SrcData, "{") + 1)
@@ -522,6 +526,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff02
                                 sqlString = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B " & _
                                        " where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                                 dataset = SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, sqlString).Tables(0)
+                                newvalule = ""
                                 For Each row In dataset.Rows
                                     lastvalule = Trim(row.Item(0))
                                     ' The list is built with a leading comma that is cut off
@@ -530,10 +535,11 @@ Public Class ReportProjPrice_Fundation_PriceDiff02
                                 Next
                                 If newvalule.Length > 0 Then newvalule = Right(newvalule, newvalule.Length - 1)
                                 DestData = Replace(SrcData, keyWord, newvalule)
-                            ElseIf keyWord = "{DECODEANDNUM}" Then
+                            ElseIf keyWord.ToUpper = "{DECODEANDNUM}" Then
                                 sqlString = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B " & _
                                        " where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                                 datasetJx = SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, sqlString).Tables(0)
+                                newvaluleJx = ""
                                 For Each rowJx In datasetJx.Rows
                                     lastvaluleJx = Trim(rowJx(0))
                                     ' Each entry is "code*amount", e.g. "A1*2.5,B2*1".
@@ -551,7 +557,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff02
                 Next i
             End With
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
@@ -600,12 +606,12 @@ Public Class ReportProjPrice_Fundation_PriceDiff02
                                          "as C where a.rationid=b.rationid  and a.memo<>'' and ltrim(rtrim(a.memo))<>'' and a.gljcode=c.gljcode"
                                 dtMemo = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sql).Tables(0)
                             End If
-                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & DtRow("name") & "'"
+                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & Replace(DtRow("name") & "", "'", "''") & "'"
                             If dtMemo.DefaultView.Count >= 1 Then
                                 .SetCellString(ColIndex, curRow, curSheet, dtMemo.DefaultView(0).Row("memo"))
                             End If
                         Else
-                            If DtRow(strName) IsNot System.DBNull.Value Then
+                            If DtRow.Table.Columns.Contains(strName) AndAlso DtRow(strName) IsNot System.DBNull.Value Then
                                 ' When the column has decimal digits, only values above zero
                                 ' are written; zero and negative values leave the cell empty.
                                 ' Rounding goes through a format string, e.g. 12.344 with 2
