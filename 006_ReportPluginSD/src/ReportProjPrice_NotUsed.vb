@@ -54,6 +54,7 @@ Public Class ReportProjPrice_NotUsed
                 Dim frmSel As New frmReportPriceSel(dtABCD)
                 frmSel.ShowDialog()
                 arr = frmSel._selected
+                frmSel.Dispose()
 
                 Dim pb As New frmReportPB
                 pb.Show()
@@ -221,6 +222,9 @@ Public Class ReportProjPrice_NotUsed
 
                     End With
                 Catch ex As Exception
+                    pb.Close()
+                    MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                    Return False
                 Finally
                     '最后处理数量-减去一行,统一删掉
                 End Try
@@ -231,12 +235,12 @@ Public Class ReportProjPrice_NotUsed
 
                     cell.DeleteRow(1, headRows, 0)
                 End If
-                ' Also reached when the fill loop threw, since that exception is caught above.
+                ' Reached only when the fill loop finished without an error.
                 WriteWorkSheet = True
                 pb.Close()
                 pb = Nothing
             Catch ex As Exception
-
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
         Finally
             ' Releases the lock taken at the start on every path out of the method.
@@ -271,7 +275,7 @@ Public Class ReportProjPrice_NotUsed
                     For col = 1 To .GetCols(curSheet) - 1
                         s = .GetCellString(col, row, curSheet) & ""
                         s1 = s
-                        If InStr(s, "{") > 0 And InStr(s, "}") > 0 And InStr(s, "{") > 0 < InStr(s, "}") Then
+                        If InStr(s, "{") > 0 And InStr(s, "}") > 0 And InStr(s, "{") < InStr(s, "}") Then
                             ' Only the first {...} in a cell is taken.
                             sField = s.Substring(InStr(s, "{") - 1, InStr(s, "}") - InStr(s, "{") + 1)
                             ' Matched without regard to case. The column name is the
@@ -297,7 +301,7 @@ Public Class ReportProjPrice_NotUsed
                                     strDe = Microsoft.VisualBasic.Right(strDe, strDe.Length - 1)
                                 End If
                                 s = Replace(s, sField, strDe, 1, -1)
-                            ElseIf sField = "{DECODEANDNUM}" Then
+                            ElseIf sField.ToUpper = "{DECODEANDNUM}" Then
                                 Dim strDe As String = ""
                                 Dim sqlde As String
                                 sqlde = "select A.rationcode , B.amount " & _
@@ -326,7 +330,7 @@ Public Class ReportProjPrice_NotUsed
                 Next
             End With
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
@@ -379,7 +383,7 @@ Public Class ReportProjPrice_NotUsed
 
                             End If
                         Else
-                            If Not DtRow.Item(strTmp) Is DBNull.Value Then
+                            If DtRow.Table.Columns.Contains(strTmp) AndAlso Not DtRow.Item(strTmp) Is DBNull.Value Then
                                 If IsNumeric(DtRow.Item(strTmp)) And intNumDigital(j) > 0 Then
                                     ' Numeric fields are written only when above 0; zero or
                                     ' negative values leave the cell blank.
@@ -404,6 +408,7 @@ Public Class ReportProjPrice_NotUsed
                 Next
             End With
         Catch ex As Exception
+            Throw
         End Try
         Return intColListToCalAmount
     End Function
