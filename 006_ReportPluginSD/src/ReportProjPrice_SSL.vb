@@ -49,6 +49,7 @@ Public Class ReportProjPrice_SSL
             Dim frmPS As New frmReportPriceSel(dtpriceid)
             frmPS.ShowDialog()
             List1 = frmPS._selected
+            frmPS.Dispose()
             Dim i As Integer
             Dim TableColCount As Integer ' 列数
             Dim TableHeigh As Integer
@@ -194,21 +195,23 @@ Public Class ReportProjPrice_SSL
 
 
                 End With
+                blnReportLog = True
             Catch ex As Exception
                 blnReportLog = False
+                PB.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
+            PB.Close()
+            PB = Nothing
             If (LoopInfoNum > 0) Then
                 ' Deletes the template block at the top once at least one copy has been made.
                 cell.DeleteRow(1, TableHeigh, 0)
             End If
 
-            ' Also reached after the inner Catch, so this point always returns True.
-            blnReportLog = True
-            PB.Close()
-            PB = Nothing
+            ' False when the inner Catch was reached.
             Return blnReportLog
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             Me._module.UnLockConnection()
         End Try
@@ -232,7 +235,7 @@ Public Class ReportProjPrice_SSL
                     For j = 1 To .GetCols(curSheet) - 1
                         NewValue = .GetCellString(j, i, curSheet) & ""
                         OldValue = NewValue
-                        If InStr(NewValue, "{", CompareMethod.Binary) > 0 And InStr(NewValue, "}", CompareMethod.Binary) > 0 And InStr(NewValue, "{", CompareMethod.Binary) > 0 < InStr(NewValue, "}", CompareMethod.Binary) Then
+                        If InStr(NewValue, "{", CompareMethod.Binary) > 0 And InStr(NewValue, "}", CompareMethod.Binary) > 0 And InStr(NewValue, "{", CompareMethod.Binary) < InStr(NewValue, "}", CompareMethod.Binary) Then
                             ' InStr counts from 1 and Substring from 0, hence the -1;
                             ' "单位：{deunit}" gives "{deunit}". Only the first placeholder in a cell
                             ' is handled.
@@ -243,7 +246,7 @@ Public Class ReportProjPrice_SSL
                                 NewValue = Replace(NewValue, FindStr, dtRow(FindStr.Substring(1, FindStr.Length - 2)), 1, -1, CompareMethod.Binary)
                             ElseIf FindStr.ToUpper = "{DECODE}" Then
                                 Dim dt As DataTable
-                                Dim value As String
+                                Dim value As String = ""
                                 Dim strSql As String
                                 Dim strFindCode As String
                                 Dim dr As DataRow
@@ -260,9 +263,9 @@ Public Class ReportProjPrice_SSL
                                 End If
 
                                 NewValue = Replace(NewValue, FindStr, value, 1, -1, CompareMethod.Binary)
-                            ElseIf FindStr = "{DECODEANDNUM}" Then
+                            ElseIf FindStr.ToUpper = "{DECODEANDNUM}" Then
                                 Dim dt As DataTable
-                                Dim value As String
+                                Dim value As String = ""
                                 Dim strSql As String
                                 Dim strFindCode As String
                                 Dim dr As DataRow
@@ -330,14 +333,14 @@ Public Class ReportProjPrice_SSL
                                 Dim str As String = "select b.priceID,a.gljcode,c.name,a.memo from ProjRationDetail A  , ProjPriceAndRation B , (select gljcode,name from PriceManual  union select gljcode,name from priceMaterial  union select gljcode,name from pricemachine  union select  gljcode,name from priceassort union select Pricecode gljcode,name from ProjPrice where pricesort=4) as C where a.rationid=b.rationid  and a.memo<>'' and ltrim(rtrim(a.memo))<>'' and a.gljcode=c.gljcode"
                                 dtMemo = VbLibrary.DataLayer.SqlHelper.ExecuteDataset(Me._module.Connection, CommandType.Text, str).Tables(0)
                             End If
-                            dtMemo.DefaultView.RowFilter = "priceid = (" & CStr(PriceID) & ") and name='" & DtRow("name") & "'"
+                            dtMemo.DefaultView.RowFilter = "priceid = (" & CStr(PriceID) & ") and name='" & Replace(DtRow("name") & "", "'", "''") & "'"
                             If dtMemo.DefaultView.Count >= 1 Then
                                 ' Only the first memo that matches the price and row name is
                                 ' shown.
                                 .SetCellString(i, curRow, curSheet, dtMemo.DefaultView.Item(0).Row("memo"))
                             End If
 
-                        ElseIf DtRow.Item(strName) IsNot DBNull.Value Then
+                        ElseIf DtRow.Table.Columns.Contains(strName) AndAlso DtRow.Item(strName) IsNot DBNull.Value Then
                             ' Same rule as in the other tables: only positive numbers are written,
                             ' rounded to the column's digit count.
                             If IsNumeric(DtRow(strName)) And intNumDigital(i) > 0 Then
