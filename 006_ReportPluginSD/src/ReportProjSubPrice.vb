@@ -69,7 +69,6 @@ Public Class ReportProjSubPrice
         Dim cols As Integer = strTemp.Length + 4 - 1
 
         Dim frmPB As New frmReportPB
-        frmPB.Show()
 
         Dim sql As String
         Dim dtProjPrice As DataTable
@@ -91,6 +90,7 @@ Public Class ReportProjSubPrice
             sql = " select -1 as priceid,'' as  Pricecode,Feesort as name,0 as price,'' as unit,FeeSortID,1 as unitnum ,-1 as smallorder  from dbo.ItemFetchFeesort where  feesortid in (select distinct FeeSortID from ProjPrice where pricesort=1 )    union select  priceid,pricecode  ,name,price,case [DBO].FUN_GetUnitPreNum(unit) when 0 then unit  when 1 then  unit else right(ltrim(unit),len(ltrim(unit))-len([DBO].FUN_GetUnitPreNum(unit)))  end as unit,FeeSortID,[DBO].FUN_GetUnitPreNum(unit) as unitnum,smallorder from ProjPrice   where pricesort=1  order by FeeSortID, smallorder "
         End If
         dtProjPrice = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sql).Tables(0)
+        frmPB.Show()
 
         Dim bolResult As Boolean
         Try
@@ -190,7 +190,7 @@ Public Class ReportProjSubPrice
                     If frmPB.PBAdd(1) Then Exit For
                     Dim nPriceID As Integer
                     Dim nFeeSortID As Integer
-                    Dim sTempName As String
+                    Dim sTempName As String = Nothing
 
                     nPriceID = dr("priceid")
                     ' Appending "" turns DBNull into an empty string, which Val reads as 0.
@@ -313,9 +313,11 @@ Public Class ReportProjSubPrice
 
             bolResult = True
         Catch ex As Exception
-            ' Any error keeps what was already written and returns False. The progress form is
-            ' closed after the Try either way.
+            ' Any error keeps what was already written, is shown and returns False. The progress
+            ' form is closed first, so that it does not cover the message.
             bolResult = False
+            frmPB.Close()
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
         End Try
         frmPB.Close()
@@ -427,6 +429,7 @@ Public Class ReportProjSubPrice
                 .loadData()
                 .ShowDialog()
                 str = .strSetup
+                .Dispose()
             End With
             If Not o Is Nothing AndAlso o.Equals(str) Then
                 Return False
