@@ -42,8 +42,8 @@ Public Class ReportProjTable
     End Property
 
     ''' <summary>
-    ''' Returns True only when filling the sheet completes; any error in the outer block is
-    ''' swallowed and the default False is returned. The connection is unlocked in every case.
+    ''' Returns True only when filling the sheet completes; any error is shown and False is
+    ''' returned. The connection is unlocked in every case.
     ''' </summary>
     Overloads Overrides Function WriteWorkSheet(ByVal cell As AxCELL50Lib.AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
 
@@ -79,7 +79,6 @@ Public Class ReportProjTable
 
             Dim pb As frmReportPB
             pb = New frmReportPB()
-            pb.Show()
 
             Dim strSql As String
             ' Only sortid 1 is read, so the category loop below runs at most once.
@@ -95,6 +94,7 @@ Public Class ReportProjTable
             End If
 
             Dim ProjTableInfo_Fixture As DataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, strSql).Tables(0)
+            pb.Show()
             Dim result As Boolean
             Try
                 With cell
@@ -171,7 +171,7 @@ Public Class ReportProjTable
                                 ' number instead of a data field.
                                 If strfiled(1) & "" = "[1]" And columnId = 1 Then
                                     .SetCellString(1, _CurrentRow, SheetIndex, CStr(_CurrentRow - BeginPrintRow + 1))
-                                Else
+                                ElseIf Len(strfiled(columnId)) > 2 Then
                                     Dim strcol As String
                                     ' Field markers are stored in brackets, so "[amount]"
                                     ' becomes the column name "amount".
@@ -214,13 +214,14 @@ Public Class ReportProjTable
 
             Catch ex As Exception
                 result = False
-
+                pb.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
             pb.Close()
             pb = Nothing
             Return result
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
@@ -386,6 +387,7 @@ Public Class ReportProjTable
         '设置报表格式。
         Dim newobj As New frm_FBGS
         newobj.NotShowEndCode = frm.NotPrintSonCode
+        frm.Dispose()
 
         If obj Is Nothing OrElse Not obj.Equals(newobj) Then
             Me.SaveOption(newobj) '保存报表选项
