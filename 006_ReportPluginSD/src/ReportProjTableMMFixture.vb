@@ -47,7 +47,6 @@ Public Class ReportProjTableMMFixture
 			End If
 			Dim i_pr As Integer = CInt(i_fbgs.NotShowEndCode)
 			Dim frmpb As New frmReportPB
-			frmpb.Show()
                Dim strSQl As String
                ' Only sort 3 is read. Each returned row triggers its own header fill, row
                ' insertion and clear below.
@@ -60,6 +59,7 @@ Public Class ReportProjTableMMFixture
 				strSQl = "exec PR_Report_ProjTableFixture 3,0"
 			End If
 			DtDecode = VbLibrary.DataLayer.SqlHelper.ExecuteDataset(Me._module.Connection, CommandType.Text, strSQl).Tables(0)
+			frmpb.Show()
 
 			Dim blnOK As Boolean
 			Try
@@ -144,7 +144,7 @@ Public Class ReportProjTableMMFixture
                                        ' plus one. It continues across all sort rows because
                                        ' curRow is never reset.
                                        .SetCellString(1, curRow, CType((j), Short), CType((curRow - curLine + 1), String))
-                                   Else
+                                   ElseIf Len(strFiled(jj)) > 2 Then
                                        Dim strField As String
                                        ' Template tags carry one wrapper character on each side,
                                        ' e.g. "[code]". The inner name must be a column of the
@@ -186,8 +186,11 @@ Public Class ReportProjTableMMFixture
 				blnOK = True
 
 			Catch ex As Exception
-				' Any error while filling returns False once the progress form is closed.
+				' Any error while filling is shown once the progress form is closed, and returns
+				' False.
 				blnOK = False
+				frmpb.Close()
+				MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
 			Finally
 
 			End Try
@@ -196,6 +199,7 @@ Public Class ReportProjTableMMFixture
 			Return blnOK
 
 		Catch ex As Exception
+			MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
 			Return False
 		Finally
 			Me._module.UnLockConnection()
@@ -336,6 +340,7 @@ Public Class ReportProjTableMMFixture
            dlg.ShowDialog()
            Dim optNew As New option_report.frm_FBGS
            optNew.NotShowEndCode = dlg.NotPrintSonCode
+           dlg.Dispose()
            Dim oNew As Object
            oNew = optNew
            If o Is Nothing OrElse (o.Equals(oNew) = False) Then
@@ -449,7 +454,7 @@ End Class
                            For jj = 1 To .GetCols(CType((j), Short)) - 1
                                If (strFiled(1) & "" = "[1]" And jj = 1) Then '序号
                                    .SetCellString(1, curRow, CType((j), Short), CType((curRow - curLine + 1), String))
-                               Else
+                               ElseIf Len(strFiled(jj)) > 2 Then
                                    Dim strField As String
                                    strField = strFiled(jj).Substring(1, strFiled(jj).Length - 2)
                                    If dtR(strField) Is DBNull.Value = False Then
@@ -482,12 +487,13 @@ End Class
 
                Catch ex As Exception
                    MessageBox.Show("总概算表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                   Return True
+                   Return False
                Finally
 
                End Try
 
            Catch ex As Exception
+               MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                Return False
            Finally
                Me._module.UnLockConnection()
