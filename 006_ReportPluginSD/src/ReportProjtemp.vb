@@ -47,7 +47,6 @@ Public Class ReportProjtemp
             Dim NS As Integer
             NS = ROMO.NotShowEndCode
             Dim frmPB As New frmReportPB
-            frmPB.Show()
 
             Dim curSheet As Integer
             Dim strSql As String
@@ -67,6 +66,7 @@ Public Class ReportProjtemp
                 strSql = "exec PR_Report_ProjTableFixture 4,0"
             End If
             sumdt = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, strSql).Tables(0)
+            frmPB.Show()
 
             Try
                 With cell
@@ -146,7 +146,7 @@ Public Class ReportProjtemp
                                 ' "6".
                                 If CStr(SFields(1) & "") = "[1]" And j = 1 Then
                                     .SetCellString(1, beginRowNo, MSheet, CStr(beginRowNo - curRow + 1))
-                                Else
+                                ElseIf (SFields(j) & "").Length > 2 Then
                                     ' Template fields are bracketed: "[SortTotal]" becomes
                                     ' "SortTotal".
                                     Dim strFieldName As String = SFields(j).Substring(1, SFields(j).Length - 2)
@@ -189,6 +189,8 @@ Public Class ReportProjtemp
                 bResult = True
             Catch ex As Exception
                 bResult = False
+                frmPB.Close()
+                MessageBox.Show(ex.Message)
             Finally
 
             End Try
@@ -196,7 +198,7 @@ Public Class ReportProjtemp
             frmPB = Nothing
             WriteWorkSheet = bResult
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         Finally
 
             ' Runs even when filling fails, so the lock taken above is always released.
@@ -351,6 +353,7 @@ Public Class ReportProjtemp
         Dim N As Object
         N = cfo
 
+        frm.Dispose()
         frm = Nothing
         If O Is Nothing OrElse O.Equals(N) = False Then
             SaveOption(N)
