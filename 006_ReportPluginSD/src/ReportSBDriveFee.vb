@@ -100,7 +100,7 @@ Public Class ReportSBDriveFee
                             '序号列的处理
                             If strFiledCol(1) & "" = "[1]" And k = 1 Then
                                 .SetCellString(1, AbsoluteRow, TmpSheet, AbsoluteRow - nFh + 1)
-                            Else
+                            ElseIf Len(strFiledCol(k)) > 2 Then
                                 ' Field names are stored in brackets, e.g. "[SBFrom]" becomes
                                 ' "SBFrom".
                                 strFiled = strFiledCol(k).Substring(1, strFiledCol(k).Length - 2)
@@ -147,11 +147,12 @@ Public Class ReportSBDriveFee
                 End With
                 Return True
             Catch ex As Exception
-                ' The error is shown here and True is still returned.
                 MessageBox.Show("主要设备运杂费率计算表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return True
+                Return False
             End Try
         Catch ex As Exception
+            MessageBox.Show("主要设备运杂费率计算表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
         Finally
             Me._module.UnLockConnection()
         End Try
