@@ -70,7 +70,7 @@ Public Class ReportSFee
 
                     ' Rows(0) needs a C110030 record. Without one, the exception ends the report
                     ' with False.
-                    .SetCellString(1, 2, beginSheetIndex, CStr(tableInfo.Rows(0).Item(0)) & "")
+                    .SetCellString(1, 2, beginSheetIndex, Convert.ToString(tableInfo.Rows(0).Item(0)) & "")
                     .SetCellAlign(1, 2, beginSheetIndex, 33)
 
                     ' Template rows 4 to 11 form one sub-system block of eight rows. Block i spans
@@ -277,9 +277,9 @@ Public Class ReportSFee
 
                         Next
 
-                        ' With no sub-systems the string is empty and Remove throws, which ends
-                        ' the report with False.
-                        strSQLMain = strSQLMain.Remove(strSQLMain.Length - 1, 1)
+                        ' Drops the trailing "+" left by the last term. With no sub-systems the
+                        ' string is empty and stays so.
+                        If strSQLMain.Length > 0 Then strSQLMain = strSQLMain.Remove(strSQLMain.Length - 1, 1)
                         .SetCellString(2, .GetRows(Sheets) - 1, Sheets, strSQLMain)
 
                     Next
@@ -287,9 +287,11 @@ Public Class ReportSFee
                 End With
 
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         Finally
             Me._module.UnLockConnection()
