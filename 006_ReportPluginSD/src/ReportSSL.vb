@@ -91,7 +91,7 @@ Public Class ReportSSL
                         ' before the detail rows are written.
                         .ClearArea(1, nDataBeginRow, .GetCols(i), nDataBeginRow + nRowHeight, i, 1)
 
-                        sGljCode = tableSsl.Rows(i - beginSheetIndex).Item("gljcode")
+                        sGljCode = tableSsl.Rows(i).Item("gljcode")
                         Dim strSqlSSLData As String = ""
                         ' The SQL turns default factors (1, or 100 for totalpercent) into 0 so
                         ' they print blank, because only positive numbers are written below.
@@ -130,7 +130,7 @@ Public Class ReportSSL
                                 If arrColumns(1) & "" = "[1]" And iCol = 1 Then
                                     'S序号设置为：C9+ROW()-9写到SEETCELLSTRING
                                     .SetCellString(1, RowCurTable, sheetIndex, CStr(RowCurTable - nDataBeginRow + 1))
-                                Else
+                                ElseIf Len(arrColumns(iCol)) > 2 Then
                                     strfld = arrColumns(iCol).Substring(1, arrColumns(iCol).Length - 2)
                                     ' DBNull fields leave the cell untouched.
                                     If r.Item(strfld) IsNot DBNull.Value Then
@@ -171,9 +171,11 @@ Public Class ReportSSL
                 End With
                 Return True
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         Finally
             Me._module.UnLockConnection()
