@@ -49,6 +49,7 @@ Public Class ReportSumEngineer
         Dim _insertsqlSub As String
 
         Dim _insertSum As String
+        Dim frm As frmReportPB = Nothing
         Try
             _module.LockConnection()
             ' With no saved option the format dialog runs first. SetReportFormat always saves when
@@ -61,7 +62,7 @@ Public Class ReportSumEngineer
 
             Dim chose As option_report.frm_sumEngineer = CType(load, option_report.frm_sumEngineer)
 
-            Dim frm As New frmReportPB
+            frm = New frmReportPB
 
             frm.Show()
 
@@ -283,7 +284,7 @@ Public Class ReportSumEngineer
                             ' starting at 1.
                             If (datafileds(1) & "") = "[1]" And col = 1 Then
                                 .SetCellString(1, dataCurrentRowIndex, sheetIndex, dataCurrentRowIndex - dataRowBeginIndex + 1)
-                            Else
+                            ElseIf Len(datafileds(col)) > 2 Then
 
                                 ' Stripping the brackets turns "[type3]" into "type3", the column
                                 ' name in the query result.
@@ -319,7 +320,7 @@ Public Class ReportSumEngineer
                     ' The total goes on the row after the last item.
                     For col = 1 To .GetCols(sheetIndex) - 1
 
-                        If (datafileds(1) & "") = "[1]" And col = 1 Then Continue For
+                        If (datafileds(1) & "") = "[1]" And col = 1 OrElse Len(datafileds(col)) <= 2 Then Continue For
 
                         tmpstr = datafileds(col).Substring(1, datafileds(col).Length - 2)
 
@@ -400,11 +401,15 @@ Public Class ReportSumEngineer
 
             Catch ex As Exception
                 result = False
+                frm.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
             frm.Close()
             frm = Nothing
             WriteWorkSheet = result
         Catch ex As Exception
+            If frm IsNot Nothing Then frm.Close()
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             Try
                 ' Dropped here so the next run's SELECT INTO can create #T again. Errors are
@@ -443,6 +448,7 @@ Public Class ReportSumEngineer
 
         Dim thereport As New option_report.frm_sumEngineer
         thereport.IsPrintEndSon = frm_set.blnPrintSon
+        frm_set.Dispose()
         Dim newobj As Object = thereport
 
         If oldobj Is Nothing OrElse Not (oldobj.Equals(newobj)) Then
