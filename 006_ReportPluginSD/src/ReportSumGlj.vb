@@ -98,6 +98,7 @@ Public Class ReportSumGlj
                                         strfld = (arrColumns(i)).Substring(1, arrColumns(i).Length - 2)
                                     Catch ex As Exception
                                         oEx = ex
+                                        Continue For
                                     End Try
 
                                     strValue = Trim(r(strfld) & "")
@@ -110,7 +111,7 @@ Public Class ReportSumGlj
                                         sNumFmt = New String("0", arrDigitals(i))
 
                                         Dim decValue As Decimal
-                                        decValue = CDec(Format(Val(strValue), "#." & sNumFmt))
+                                        decValue = CDec(Format(Val(strValue), "0." & sNumFmt))
                                         ' Zero and negative results are not written, so those
                                         ' cells keep what the template had.
                                         If decValue > 0 Then
@@ -154,6 +155,8 @@ Public Class ReportSumGlj
                 End With
                 Return True
             Catch ex As Exception
+                frm.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             Finally
                 ' The progress form closes whether filling succeeded or failed.
@@ -161,6 +164,7 @@ Public Class ReportSumGlj
                 frm = Nothing
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return False
         Finally
             Me._module.UnLockConnection()
