@@ -11,8 +11,9 @@ Partial Public Class frmFbGS
 
     '设置是否打印末级项目编号
     Public Sub loadSet(ByVal Notprint As Boolean)
-        ' Presets the checkbox only; NotPrintSonCode is written only on OK.
+        ' Presets the checkbox and NotPrintSonCode; OK overwrites NotPrintSonCode.
         ckbObtain.Checked = Notprint
+        NotPrintSonCode = Notprint
     End Sub
 
     '返回是否打印末级子项编号给打印窗体
@@ -26,7 +27,7 @@ Partial Public Class frmFbGS
     End Sub
 
     ''' <summary>
-    ''' Cancel keeps NotPrintSonCode, False on a new form, whatever loadSet passed.
+    ''' Cancel keeps NotPrintSonCode as loadSet passed it, False on a new form.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Me.Close()
