@@ -61,16 +61,16 @@ Public Class frmPriceDiffSet
         PriceFeeDiffTable = SqlHelper.ExecuteDataset(conn, CommandType.Text, sqlPriceFeeDiff).Tables(0)
 
         Dim ie As IDictionaryEnumerator = hs.GetEnumerator
-        Dim i As Integer = 1, j As Integer
+        Dim i As Integer = 0, j As Integer
         While ie.MoveNext
             c1FeeDiffItem.Rows.Add()
-            c1FeeDiffItem.SetData(i, 1, ie.Key)
+            c1FeeDiffItem.SetData(i, 0, ie.Key)
             Dim al As ArrayList = ie.Value
             j = 1
             For abc As Integer = 0 To al.Count - 1
-                c1Sel.Rows.Add()
                 Dim rs() As DataRow = PriceFeeDiffTable.Select("gljcode = '" & al(abc) & "'")
                 If rs.Length >= 1 Then
+                    c1Sel.Rows.Add()
                     c1Sel.SetData(j, "gljcode", rs(0)("gljcode"))
                     c1Sel.SetData(j, "unit", rs(0)("unit"))
                     c1Sel.SetData(j, "Name", rs(0)("Name"))
