@@ -14,6 +14,7 @@ Public Class frmReportProjPrice
     End Sub
 
     Public Sub loadSet()
+        Me.CheckBox1.Checked = blnReport
         Me.CheckBox2.Checked = blnDEunit
     End Sub
 
@@ -30,6 +31,7 @@ Public Class frmReportProjPrice
         fPrice.ShowDialog()
         ' Read whatever the dialog's result, so strPriceDiffFee always takes strSetup.
         Me.strPriceDiffFee = fPrice.strSetup
+        fPrice.Dispose()
     End Sub
 
     Public Property _strPriceDiffFee() As String
