@@ -18,18 +18,12 @@ Public Class frmReportSubentrySum
         End If
         ' A setup holding only the two flags, with no fee checked, is replaced by the default
         ' list. The flag values are kept.
-        If strSetup Is Nothing OrElse strSetup = "_False,_UsedFalse" Then
+        If strSetup Is Nothing Then strSetup = "_False,_UsedFalse"
+        If strSetup.TrimStart(","c).StartsWith("_") Then
             If intLx = 1 Then
-                strSetup = ",单价,人工费,材料费,机械使用费,其他直接费,现场经费,间接费,企业利润,利润,税金,小计,_False,_UsedFalse"
+                strSetup = ",单价,人工费,材料费,机械使用费,其他直接费,现场经费,间接费,企业利润,利润,税金,小计," & strSetup.TrimStart(","c)
             Else
-                strSetup = ",单价,人工费,材料费,机械使用费,其他直接费,现场经费,间接费,企业利润,利润,税金,_False,_UsedFalse"
-            End If
-        End If
-        If strSetup Is Nothing OrElse strSetup = "_True,_UsedTrue" Then
-            If intLx = 1 Then
-                strSetup = ",单价,人工费,材料费,机械使用费,其他直接费,现场经费,间接费,企业利润,利润,税金,小计,_True,_UsedTrue"
-            Else
-                strSetup = ",单价,人工费,材料费,机械使用费,其他直接费,现场经费,间接费,企业利润,利润,税金,_True,_UsedTrue"
+                strSetup = ",单价,人工费,材料费,机械使用费,其他直接费,现场经费,间接费,企业利润,利润,税金," & strSetup.TrimStart(","c)
             End If
         End If
         ' When intLx or intLx001 is 100, the saved setup is always overwritten. intLx001 is tested
@@ -167,10 +161,14 @@ Public Class frmReportSubentrySum
         '需首先满足选择位置不等于第一位置[0]的条件
         With chkLst
             If .SelectedIndex > 0 Then
+                Dim blnChk1 As Boolean = .GetItemChecked(.SelectedIndex)
+                Dim blnChk2 As Boolean = .GetItemChecked(.SelectedIndex - 1)
                 strTemp1 = .Items(.SelectedIndex)
                 strTemp2 = .Items(.SelectedIndex - 1)
                 .Items(.SelectedIndex) = strTemp2
                 .Items(.SelectedIndex - 1) = strTemp1
+                .SetItemChecked(.SelectedIndex, blnChk2)
+                .SetItemChecked(.SelectedIndex - 1, blnChk1)
                 ' Moving the selection with the item keeps it selected and raises
                 ' SelectedIndexChanged, which resets the buttons.
                 .SelectedIndex = .SelectedIndex - 1
@@ -187,10 +185,14 @@ Public Class frmReportSubentrySum
         '需首先满足选择位置不等于最后一个项目的条件
         With chkLst
             If .SelectedIndex >= 0 AndAlso .SelectedIndex < .Items.Count - 1 Then
+                Dim blnChk1 As Boolean = .GetItemChecked(.SelectedIndex)
+                Dim blnChk2 As Boolean = .GetItemChecked(.SelectedIndex + 1)
                 strTemp1 = .Items(.SelectedIndex)
                 strTemp2 = .Items(.SelectedIndex + 1)
                 .Items(.SelectedIndex) = strTemp2
                 .Items(.SelectedIndex + 1) = strTemp1
+                .SetItemChecked(.SelectedIndex, blnChk2)
+                .SetItemChecked(.SelectedIndex + 1, blnChk1)
                 .SelectedIndex = .SelectedIndex + 1
             End If
         End With
