@@ -132,6 +132,7 @@ Public Class frmSumGljSetup
                 Next
             End With
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         End Try
         setDetailColWith()
         Cursor.Current = Cursors.Default
@@ -146,7 +147,7 @@ Public Class frmSumGljSetup
 
     Private Sub c1Sort_AfterRowColChange(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RangeEventArgs) Handles c1Sort.AfterRowColChange
         With c1Sort
-            If .Row > 0 Then
+            If .Row >= 0 Then
                 lblGlj.Text = "【" & .GetData(.Row, 0) & "】人材机列表："
                 If lx = 4 Then
                     ' For lx 4 the "其他材料" category takes no detail items; btnOK requires it to
@@ -303,6 +304,15 @@ Public Class frmSumGljSetup
 
     Private Sub txtKey_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtKey.TextChanged
         loadGlj()
+        ' Items already in c1Sel are taken out of the reloaded list, so they cannot be picked twice.
+        For b As Integer = c1Detail.Rows.Count - 1 To 1 Step -1
+            For j As Integer = 1 To c1Sel.Rows.Count - 1
+                If Trim(c1Detail.GetData(b, 1) & "") = Trim(c1Sel.GetData(j, 1) & "") Then
+                    c1Detail.RemoveItem(b)
+                    Exit For
+                End If
+            Next
+        Next
     End Sub
 
     ''' <summary>
@@ -315,6 +325,7 @@ Public Class frmSumGljSetup
             Dim i As Integer
             Dim j As Short
             With c1Detail
+                If .Row < .Rows.Fixed Then Exit Sub
                 c1Sel.Rows.Add()
                 For i = 0 To .Cols.Count - 1
                     c1Sel.SetData(c1Sel.Rows.Count - 1, i, .GetData(.Row, i))
