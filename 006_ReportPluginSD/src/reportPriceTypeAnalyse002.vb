@@ -122,10 +122,10 @@ Public Class ReportPriceTypeAnalyse002
         Dim arrSumGljParam() As String = strOrbyID.Split(","c)
 
         Dim frmPb As New frmReportPB()
-        frmPb.Show()
 
         Dim strTreeSql As String = " SELECT A.*,B.FeeSortID , [DBO].FUN_GetUnitPreNum(B.unit) unitnum, case c.sortid when 4 then 1 when 1 then 2 when 2 then 4 when 3 then 5 when 6 then 3  when 7 then 7 when 5 then 8 end as Aftersortid  FROM ProjTable A left join  ProjPrice B on  a.PriceID =B.priceID , ProjTablesort c  where   a.sortid=c.sortid and a.sortid in(1,4,6) order by Aftersortid ,A.Treecode "
         Dim dtTreeid As DataTable = SqlHelper.ExecuteDataset(Me._module.Connection, CommandType.Text, strTreeSql).Tables(0)
+        frmPb.Show()
 
         '新建临时表格
 
@@ -252,6 +252,7 @@ Public Class ReportPriceTypeAnalyse002
         ' SELECT INTO without FROM creates #T with one dummy row, which the delete removes. #T
         ' lives only in this session, so every later statement reaches it only through this same
         ' connection.
+        Try
         strsql = "select 0 as sortid, 0 as treeid,  cast(''as varchar(100)) as treecode ,  cast(''as varchar(100)) as code ,  cast(''as varchar(100)) as unit  ,cast(''as varchar(100)) as name , " & strColName & ",cast(0 as decimal(18,2)) as Amount,cast(0 as decimal(18,2)) as Price,cast(0 as decimal(18,2)) as total ,-1 as TypeName  into #T"
         SqlHelper.ExecuteNonQuery(Me._module.Connection, CommandType.Text, strsql)
         SqlHelper.ExecuteNonQuery(Me._module.Connection, CommandType.Text, strsql2)
@@ -774,7 +775,9 @@ Public Class ReportPriceTypeAnalyse002
         Dim strupdateInser As String = ""
         For intCol As Integer = 0 To dtsuiji.Columns.Count - 1
 
-            strupdateInser &= dtsuiji.Columns(intCol).ColumnName & "= " & CStr(dtsuiji.Rows(0)(intCol)) & ","
+            Dim objSum As Object = dtsuiji.Rows(0)(intCol)
+            If IsDBNull(objSum) Then objSum = 0
+            strupdateInser &= dtsuiji.Columns(intCol).ColumnName & "= " & CStr(objSum) & ","
 
 
         Next
@@ -790,7 +793,6 @@ Public Class ReportPriceTypeAnalyse002
 
         dtReport = SqlHelper.ExecuteDataset(Me._module.Connection, CommandType.Text, "select * from #T order by treecode").Tables(0)
 
-        Try
             With cell
                 Dim intUpRow As Int16
                 Dim intDownRow As Int16
@@ -893,7 +895,7 @@ Public Class ReportPriceTypeAnalyse002
             blnSuccess = True
         Catch ex As Exception
             MessageBox.Show("生成报表出现错误，请检查后重新生成！", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            blnSuccess = True
+            blnSuccess = False
         Finally
             Try
                 SqlHelper.ExecuteNonQuery(Me._module.Connection, CommandType.Text, "drop table #T")
@@ -956,6 +958,7 @@ Public Class ReportPriceTypeAnalyse002
                 .loadSet(Me._module.Connection, GLJ2)
                 .ShowDialog()
                 strMainSetup = .strSetup
+                .Dispose()
 
             End With
 
@@ -967,6 +970,7 @@ Public Class ReportPriceTypeAnalyse002
                 .loadSet(Me._module.Connection, otherGLJ1)
                 .ShowDialog()
                 otherGLJ2 = .strSetup
+                .Dispose()
             End With
 
 
@@ -980,6 +984,7 @@ Public Class ReportPriceTypeAnalyse002
                 .loadData()
                 .ShowDialog()
                 strSortSetup = .strSetup
+                .Dispose()
             End With
 
             ' Parts are stored as secondary^fees^main, matching the indices 0, 1 and 2 that
@@ -1017,7 +1022,7 @@ Public Class ReportPriceTypeAnalyse002
                         '(1)表内列计算
                         Dim strCellText As String = .GetCellString(Col, Row, curSheet) & ""
                         Dim strCellText_Old As String = strCellText
-                        If InStr(strCellText, "{") > 0 And InStr(strCellText, "}") > 0 And CInt(InStr(strCellText, "{") > 0) < InStr(strCellText, "}") Then
+                        If InStr(strCellText, "{") > 0 And InStr(strCellText, "}") > 0 And InStr(strCellText, "{") < InStr(strCellText, "}") Then
 
                             ' Only the first {…} placeholder in a cell is replaced.
                             Dim strFiled As String = strCellText.Substring(InStr(strCellText, "{") - 1, (InStr(strCellText, "}") - InStr(strCellText, "{")) + 1)
@@ -1075,13 +1080,13 @@ Public Class ReportPriceTypeAnalyse002
                                 End If
                                 strCellText = Replace(strCellText, strFiled, strTempPriceCode)
 
-                            ElseIf strFiled = "{DECODEANDNUM}" Then
+                            ElseIf strFiled.ToUpper = "{DECODEANDNUM}" Then
 
                                 Dim strSQl As String = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B  where   a.rationid=B.rationid and  B.priceid=@priceId"
 
                                 Dim dtPriceGLj As DataTable = SqlHelper.ExecuteDataset(conn, CommandType.Text, strSQl, New SqlParameter("@priceId", dtRow("priceId"))).Tables(0)
 
-                                Dim strTempPriceCode As String
+                                Dim strTempPriceCode As String = ""
                                 For Each dr As DataRow In dtPriceGLj.Rows
                                     Dim name As String = Trim(dr(0))
                                     If name.Length > 2 Then
