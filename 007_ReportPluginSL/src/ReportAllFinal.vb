@@ -128,7 +128,7 @@ Public Class ReportAllFinal
                         ' replaces it with the unit name.
                         For row As Integer = BodyRows - 2 To BodyRows
                             s11 = .GetCellString(col, row, ReportSheetIndex)
-                            If s11.IndexOf("RMB") > 0 Then
+                            If s11.IndexOf("RMB") >= 0 Then
                                 ' A CalcluteUnit of 1 shows yuan, and any other value shows
                                 ' ten-thousand yuan. The value is compared with a tolerance
                                 ' because it is a Double.
@@ -183,6 +183,7 @@ Public Class ReportAllFinal
                                 Continue For
                             End If
 
+                            If (ColumnName(j) & "").Length <= 2 Then Continue For
                             Dim sColumnName As String
                             ' This strips the enclosing brackets from the template's column tag,
                             ' e.g. "[Code]" becomes "Code".
@@ -241,10 +242,10 @@ Public Class ReportAllFinal
                 Return True
             Catch ex As Exception
                 MessageBox.Show("总概算表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return True
+                Return False
             End Try
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
