@@ -30,7 +30,7 @@ Public Class ReportMachine01
 
     Public Overrides Function WriteWorkSheet(ByVal cell As AxCELL50Lib.AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
         Try
-            ' Released in the outer Finally, so it is unlocked even when an error is swallowed.
+            ' Released in the outer Finally, so it is unlocked even after an error.
             _module.LockConnection()
             Dim retValue As Boolean
             Dim boolHasAddDetail As Boolean
@@ -66,14 +66,20 @@ Public Class ReportMachine01
 
             pv = New frmReportPB
             pv.Show()
-            estr = "exec PR_Report_PriceMachineSelectAllMachineUsed"
-            detailTotal = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, estr).Tables(0)
-            If boolHasAddDetail Then
-                estr = "exec PR_Report_PriceMachineSelectDistinctDetail 1"
-            Else
-                estr = "exec PR_Report_PriceMachineSelectDistinctDetail 0"
-            End If
-            detailUsed = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, estr).Tables(0)
+            Try
+                estr = "exec PR_Report_PriceMachineSelectAllMachineUsed"
+                detailTotal = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, estr).Tables(0)
+                If boolHasAddDetail Then
+                    estr = "exec PR_Report_PriceMachineSelectDistinctDetail 1"
+                Else
+                    estr = "exec PR_Report_PriceMachineSelectDistinctDetail 0"
+                End If
+                detailUsed = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, estr).Tables(0)
+            Catch
+                pv.Close()
+                pv = Nothing
+                Throw
+            End Try
 
             Try
                 Dim currentSheetIndex As Short
@@ -264,14 +270,17 @@ Public Class ReportMachine01
                 cell = Nothing
                 retValue = True
             Catch ex As Exception
-                ' Any fill error returns False, but the progress window is still closed below.
+                ' Any fill error returns False. The progress window is closed before the message.
                 retValue = False
+                pv.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
             End Try
             pv.Close()
             pv = Nothing
             Return retValue
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
