@@ -38,7 +38,7 @@ Public Class ReportMoneyFlowMain
     ''' <summary>
     ''' Shows the level dialog and stores its four levels. Returns True only when a setting was
     ''' stored, which happens when none existed or the new one differs by Equals. The dialog result
-    ''' is not checked, so closing the dialog still stores the values it shows.
+    ''' is not checked; Cancel gives back the levels it was loaded with.
     ''' </summary>
     Public Overrides Function SetReportFormat() As Boolean
         Dim objValueSave As Object
@@ -48,7 +48,7 @@ Public Class ReportMoneyFlowMain
 
 
         ' With no stored setting every level starts at 2. Otherwise the stored levels go into the
-        ' spin boxes: o1 foundation, o2 people, o3 depend, o4 fix.
+        ' spin boxes and the levels: o1 foundation, o2 people, o3 depend, o4 fix.
         If objValue Is Nothing Then
             frm.PeopleLevel = 2
             frm.foundationLevel = 2
@@ -60,6 +60,10 @@ Public Class ReportMoneyFlowMain
                 frm.nupPeople.Value = .o2
                 frm.nupdepend.Value = .o3
                 frm.nupFix.Value = .o4
+                frm.foundationLevel = .o1
+                frm.PeopleLevel = .o2
+                frm.DependLevel = .o3
+                frm.FixeLevel = .o4
             End With
         End If
 
@@ -72,6 +76,7 @@ Public Class ReportMoneyFlowMain
         objSave.o3 = frm.DependLevel
         objSave.o4 = frm.FixeLevel
         objValueSave = objSave
+        frm.Dispose()
         frm = Nothing
         If objValue Is Nothing OrElse objValue.Equals(objValueSave) = False Then
             SaveOption(objValueSave)
@@ -83,7 +88,7 @@ Public Class ReportMoneyFlowMain
     Public Overrides Function WriteWorkSheet(ByVal cell As AxCELL50Lib.AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
         Try
             ' The Finally below releases this lock on every exit, including the Return statements.
-            ' A failure before drawing starts is swallowed by the outer Catch with no message, and
+            ' A failure before drawing starts is reported by the outer Catch with a message, and
             ' the method then returns False.
             _module.LockConnection()
 
@@ -203,12 +208,11 @@ Public Class ReportMoneyFlowMain
 
                     Dim strFormat As String = ""
                     ' Header rows 1 to rowEnd - 2 get the money unit: a CalcluteUnit of 1 gives 元
-                    ' and any other value gives 万元. IndexOf must be above zero, so a cell whose
-                    ' text starts with "RMB" is left unchanged.
+                    ' and any other value gives 万元.
                     For n As Integer = 1 To .GetCols(sheetIndex) - 1
                         For m As Integer = 1 To rowEnd - 2
                             strFormat = .GetCellString(n, m, sheetIndex)
-                            If strFormat.IndexOf("RMB") > 0 Then
+                            If strFormat.IndexOf("RMB") >= 0 Then
                                 If Math.Abs(_module.m_PrjProperty.CalcluteUnit - 1) < 0.00001 Then
                                     strFormat = strFormat.Replace("RMB", "元")
                                 Else
@@ -291,7 +295,7 @@ Public Class ReportMoneyFlowMain
                             ' number instead of data.
                             If sdisp(1) & "" = "[1]" And N = 1 Then
                                 .SetCellString(1, rowIndex, sheetIndex, CStr(rowIndex - rowEnd + 1))
-                            Else
+                            ElseIf (sdisp(N) & "").Length > 2 Then
                                 ' Template fields are bracketed, so "[Totalmoney]" reads the
                                 ' Totalmoney column. A field the query does not return throws and
                                 ' ends in the error message.
@@ -325,11 +329,12 @@ Public Class ReportMoneyFlowMain
                 Return True
             Catch ex As Exception
                 MessageBox.Show("资金流量表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                ' Even after a drawing error the method returns True once the message is shown.
-                Return True
+                Return False
             End Try
 
         Catch ex As Exception
+            MessageBox.Show("资金流量表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Return False
         Finally
             _module.UnLockConnection()
         End Try
