@@ -38,8 +38,8 @@ Public Class ReportMoneyYear
 
     ''' <summary>
     ''' Shows the level dialog and stores its four levels. Returns True only when none were stored
-    ''' before or the new setting differs by Equals. The dialog result is ignored, so closing the
-    ''' dialog still stores what it shows.
+    ''' before or the new setting differs by Equals. The dialog result is ignored; Cancel gives back
+    ''' the levels it was loaded with.
     ''' </summary>
     Public Overrides Function SetReportFormat() As Boolean
         Dim objValueSave As Object
@@ -49,7 +49,7 @@ Public Class ReportMoneyYear
 
 
         ' With no stored setting all four levels start at 2. Otherwise o1 to o4 fill the
-        ' foundation, people, depend and fix spin boxes.
+        ' foundation, people, depend and fix spin boxes and levels.
         If objValue Is Nothing Then
             frm.PeopleLevel = 2
             frm.foundationLevel = 2
@@ -61,6 +61,10 @@ Public Class ReportMoneyYear
                 frm.nupPeople.Value = .o2
                 frm.nupdepend.Value = .o3
                 frm.nupFix.Value = .o4
+                frm.foundationLevel = .o1
+                frm.PeopleLevel = .o2
+                frm.DependLevel = .o3
+                frm.FixeLevel = .o4
             End With
         End If
 
@@ -73,6 +77,7 @@ Public Class ReportMoneyYear
         objSave.o3 = frm.DependLevel
         objSave.o4 = frm.FixeLevel
         objValueSave = objSave
+        frm.Dispose()
         frm = Nothing
         If objValue Is Nothing OrElse objValue.Equals(objValueSave) = False Then
             SaveOption(objValueSave)
@@ -85,8 +90,8 @@ Public Class ReportMoneyYear
                                                 ByVal beginSheetIndex As Integer, _
                                                 ByVal endSheetIndex As Integer) As Boolean
         Try
-            ' The Finally below always releases this lock. Failures before drawing are swallowed
-            ' by the outer Catch with no message, and the method returns False.
+            ' The Finally below always releases this lock. Failures before drawing are reported
+            ' by the outer Catch with a message, and the method returns False.
             _module.LockConnection()
 
             Dim objValue As Object = LoadOption()
@@ -237,12 +242,11 @@ Public Class ReportMoneyYear
                                                         rowLast, rowEnd, sdisp, nGroup, False)
 
                     Dim strFormat As String = ""
-                    ' Header rows 1 to rowEnd - 2 get 元 when CalcluteUnit is 1 and 万元 otherwise. A
-                    ' cell starting with "RMB" is skipped, since IndexOf must exceed zero.
+                    ' Header rows 1 to rowEnd - 2 get 元 when CalcluteUnit is 1 and 万元 otherwise.
                     For n As Integer = 1 To .GetCols(sheetIndex) - 1
                         For m As Integer = 1 To rowEnd - 2
                             strFormat = .GetCellString(n, m, sheetIndex)
-                            If strFormat.IndexOf("RMB") > 0 Then
+                            If strFormat.IndexOf("RMB") >= 0 Then
                                 If Math.Abs(_module.m_PrjProperty.CalcluteUnit - 1) < 0.00001 Then
                                     strFormat = strFormat.Replace("RMB", "元")
                                 Else
@@ -312,7 +316,7 @@ Public Class ReportMoneyYear
                             ' A first template field of "[1]" makes column 1 a running number.
                             If sdisp(1) & "" = "[1]" And N = 1 Then
                                 .SetCellString(1, rowIndex, sheetIndex, CStr(rowIndex - rowEnd + 1))
-                            Else
+                            ElseIf (sdisp(N) & "").Length > 2 Then
                                 ' "[code]" becomes "code". A field missing from the query result
                                 ' throws, and the error message is shown.
                                 Dim strField As String = sdisp(N).Substring(1, sdisp(N).Length - 2)
@@ -349,11 +353,12 @@ Public Class ReportMoneyYear
                 Return True
             Catch ex As Exception
                 MessageBox.Show("分年度投资表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                ' The method still returns True after showing this message.
-                Return True
+                ' The method returns False after showing this message.
+                Return False
             End Try
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
