@@ -49,6 +49,7 @@ Public Class ReportPriceMaterial03
                 .loadData()
                 .ShowDialog()
                 newSetup = .strSetup
+                .Dispose()
             End With
             ' OrElse keeps Equals from being called on a missing setup.
             If ss Is Nothing OrElse ss.Equals(newSetup) = False Then
@@ -272,7 +273,7 @@ Public Class ReportPriceMaterial03
                             ' A "[1]" header in column 1 marks the sequence column, which is
                             ' filled above rather than from the data row.
                             If (arrayHeadOfBody(1) & "" = "[1]" And j = 1) Then
-                            Else
+                            ElseIf (arrayHeadOfBody(j) & "").Length > 2 Then
                                 Dim colName As String
                                 ' Headers are bracketed field names such as "[Price]". Stripping
                                 ' the brackets gives the result column to read, and a name missing
@@ -332,12 +333,13 @@ Public Class ReportPriceMaterial03
                 End With
             Catch ex As Exception
                 MessageBox.Show("材料单价表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                WriteWorkSheet = True
+                WriteWorkSheet = False
             Finally
 
             End Try
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            WriteWorkSheet = False
         Finally
             _module.UnLockConnection()
         End Try
@@ -386,6 +388,7 @@ Public Class ReportPriceMaterial
                 .loadData()
                 .ShowDialog()
                 newSetup = .strSetup
+                .Dispose()
             End With
             If ss Is Nothing OrElse ss.Equals(newSetup) = False Then
                 SaveOption(newSetup)
@@ -550,9 +553,9 @@ Public Class ReportPriceMaterial
                     currRow = titleRow : currSeq = 1
                     Dim strDriveSortFee() As String
                     strDriveSortFee = strSetup.Split(",")
-                    ' One fee item uses template column 5 unchanged and its header is not
-                    ' rewritten. With n items, n-1 columns are inserted at column 6 so the items
-                    ' fill columns 5 to 5+n-1.
+                    ' One fee item takes template column 5. With n items, n-1 columns are
+                    ' inserted at column 6 so the items fill columns 5 to 5+n-1. An empty setup
+                    ' keeps the template's column.
                     If strDriveSortFee.Length > 1 Then
                         .InsertCol(6, strDriveSortFee.Length - 1, 0)
 
@@ -573,6 +576,12 @@ Public Class ReportPriceMaterial
                         .MergeCells(5, titleRow - 2, 5 + strDriveSortFee.Length - 1, titleRow - 2)
                         .MergeCells(1, 1, .GetCols(SheetIndex), 1)
                         .MergeCells(1, 2, .GetCols(SheetIndex), 2)
+                    ElseIf strDriveSortFee(0) <> "" Then
+                        .SetCellString(5, titleRow - 1, SheetIndex, strDriveSortFee(0))
+                        If strDriveSortFee(0) = "运杂费" Then
+                            strDriveSortFee(0) = "driveSortFee"
+                        End If
+                        .SetCellString(5, titleRow, SheetIndex, "[" & strDriveSortFee(0) & "]")
                     End If
                     titleRow = 0
                     ' Read again after inserting columns, so the header array and decimal lengths
@@ -619,7 +628,7 @@ Public Class ReportPriceMaterial
                         End If
                         For j = 1 To .GetCols(SheetIndex) - 1
                             If (arrayHeadOfBody(1) & "" = "[1]" And j = 1) Then
-                            Else
+                            ElseIf (arrayHeadOfBody(j) & "").Length > 2 Then
                                 Dim colName As String
                                 colName = arrayHeadOfBody(j).Substring(1, arrayHeadOfBody(j).Length - 2)
                                 If Not dr.Item(colName) Is DBNull.Value Then
@@ -653,12 +662,13 @@ Public Class ReportPriceMaterial
 
             Catch ex As Exception
                 MessageBox.Show("材料单价表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                WriteWorkSheet = True
+                WriteWorkSheet = False
             Finally
 
             End Try
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            WriteWorkSheet = False
         Finally
             _module.UnLockConnection()
         End Try
