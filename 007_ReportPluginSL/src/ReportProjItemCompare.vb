@@ -55,7 +55,6 @@ Public Class ReportProjItemCompare
 
         Dim step1 As New Dialog.stepGysItemCompare(gysDb, _module)
         Dim pp As New frmReportPB
-        pp.Show()
 
         ' Same length as gysDb, so name w pairs with suffix w on field names such as "[Total1]".
         ' Appending "" turns a null name into an empty string.
@@ -66,6 +65,7 @@ Public Class ReportProjItemCompare
         Next
 
         ' Eight progress steps, one per sheet handled below.
+        pp.Show()
         pp.setPB(8, 0)
         Try
 
@@ -74,7 +74,7 @@ Public Class ReportProjItemCompare
                 Dim i1 As Integer
                 For i1 = 0 To 7
                     ' A True return from PBAdd leaves at once, and the function returns False.
-                    If pp.PBAdd(1) Then Exit Function
+                    If pp.PBAdd(1) Then Exit Try
                     Dim titleTop As Int16, titleBottom As Int16
                     .PrintGetBottomTitle(titleTop, titleBottom)
                     Dim beginCol As Integer = 1
@@ -267,11 +267,14 @@ Public Class ReportProjItemCompare
             ' Any exception, such as a missing column or an index past the field array, makes the
             ' report return False.
             WriteWorkSheet = False
+            pp.Close()
+            pp = Nothing
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
 
         End Try
-        ' pp is still set only when the Try block did not finish, so this closes the progress form
-        ' after an exception.
+        ' pp is still set only when the Try block was left by a cancel, so this closes the progress
+        ' form then.
         If Not pp Is Nothing Then
             pp.Close()
             pp = Nothing
@@ -329,6 +332,7 @@ Public Class ReportProjItemCompare
                     ' The field text minus its first and last characters names the DataTable
                     ' column, so "[Total1]" reads column "Total1". A name missing from the table
                     ' throws, and WriteWorkSheet then returns False.
+                    If (strFiled(j) & "").Length <= 2 Then Continue For
                     colName = strFiled(j).Substring(1, strFiled(j).Length - 2)
                     Dim decTemp As Decimal
                     If Not dr(colName) Is DBNull.Value Then
