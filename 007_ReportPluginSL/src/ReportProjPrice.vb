@@ -86,6 +86,7 @@ Public Class ReportProjPrice
             frm.ShowDialog()
             ' An empty selection means every row of dtMain is printed (see the check below).
             arrSortType = frm._selected
+            frm.Dispose()
 
             Dim frmMain As New frmReportPB()
             frmMain.Show()
@@ -114,6 +115,14 @@ Public Class ReportProjPrice
                     Dim dataTotal As DataTable
                     Dim flagP As Boolean = True
                     Dim arrayFeeId As New ArrayList
+                    Dim pageSubTotal As New Hashtable
+                    Dim pagePriceIds(priceNum - 1) As Integer
+                    Dim lastIndex As Integer = dtMain.Rows.Count - 1
+                    If arrSortType.Count > 0 Then
+                        Do While lastIndex >= 0 AndAlso arrSortType.IndexOf(CInt(dtMain.Rows(lastIndex).Item("priceid"))) < 0
+                            lastIndex -= 1
+                        Loop
+                    End If
                     For rowIndex As Integer = 0 To dtMain.Rows.Count - 1
                         Dim row As DataRow = dtMain.Rows(rowIndex)
                         If frmMain.PBAdd(1) Then
@@ -137,8 +146,8 @@ Public Class ReportProjPrice
                         Else
                             flagP = True
                         End If
-                        ' The last row still goes in so that a half-filled page is written out.
-                        If flagP Or rowIndex = dtMain.Rows.Count - 1 Then
+                        ' The last selected row still goes in so a half-filled page is written out.
+                        If flagP Or rowIndex = lastIndex Then
                             Dim SubTotalPrice As New Hashtable
                             If flagP Then
                                 Dim feeId As Integer = row.Item("FeesortId")
@@ -146,14 +155,16 @@ Public Class ReportProjPrice
                                 useprice.TheModule = _module
                                 useprice.FeeSortID = feeId
                                 useprice.GenPriceReportTable(ID, ds, dataTotal, SubTotalPrice)
+                                MergePageCodes(pageSubTotal, SubTotalPrice)
                                 dtArray(pricecics) = ds
                                 dtArrayIsFrm(pricecics) = dataTotal
                                 dtRow(pricecics) = row
+                                pagePriceIds(pricecics) = ID
                                 pricecics = pricecics + 1
                             End If
                             ' A page is written once priceNum items are gathered or the rows run
                             ' out.
-                            If pricecics = priceNum Or rowIndex = dtMain.Rows.Count - 1 Then
+                            If pricecics = priceNum Or (rowIndex = lastIndex And pricecics > 0) Then
                                 pricecics = 0
                                 ' Merges the items into the first table as amount_n/total_n
                                 ' columns. Rows matched by name share one line.
@@ -194,14 +205,14 @@ Public Class ReportProjPrice
                                 For Each rowds1 As DataRow In ds.Rows
                                     If rowds1.Item("ISSHOW") = True Then
                                         Dim strcode As String
-                                        strcode = SubTotalPrice.Item(rowds1.Item("name"))
+                                        strcode = pageSubTotal.Item(rowds1.Item("name"))
                                         If strcode <> "" And strcode <> FetchFeeType.OtherConstantFees.ToString Then
                                             ' strcode must be a comma-separated list that is valid
                                             ' inside a DataView IN expression.
                                             dataTotal.DefaultView.RowFilter = "GljSort in (" & strcode & ")"
                                             For j As Integer = 0 To dataTotal.DefaultView.Count - 1
                                                 InsertCopy(cell, curSheet, rows, curRowOther, headRows, bottomRows, ColHeadBottom, ColCount, False)
-                                                isTotal = FillCellData(cell, curSheet, dataTotal.DefaultView.Item(j).Row, curRowOther, ColCount, strFiled, intNumDigital, ID, priceNum)
+                                                isTotal = FillCellData(cell, curSheet, dataTotal.DefaultView.Item(j).Row, curRowOther, ColCount, strFiled, intNumDigital, ReportProjPrice_Fundation.PageMemoPriceId(dataTotal.DefaultView.Item(j).Row, pagePriceIds, ID), priceNum)
                                                 curRowOther = curRowOther + 1
                                             Next
                                         End If
@@ -212,16 +223,20 @@ Public Class ReportProjPrice
                                 For Each rowds As DataRow In ds.Rows
                                     If rowds.Item("ISSHOW") = True Then
                                         InsertCopy(cell, curSheet, rows, curRowOther, headRows, bottomRows, ColHeadBottom, ColCount, False)
-                                        isTotal = FillCellData(cell, curSheet, rowds, curRowOther, ColCount, strFiled, intNumDigital, ID, priceNum)
+                                        isTotal = FillCellData(cell, curSheet, rowds, curRowOther, ColCount, strFiled, intNumDigital, ReportProjPrice_Fundation.PageMemoPriceId(rowds, pagePriceIds, ID), priceNum)
                                         curRowOther = curRowOther + 1
                                     End If
                                 Next
                                 curRowOther = curRowOther + 1
+                                pageSubTotal = New Hashtable
                             End If
                         End If
                     Next
                 End With
             Catch ex As Exception
+                frmMain.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return False
             Finally
                 Try
                     With cell
@@ -244,19 +259,20 @@ Public Class ReportProjPrice
                 End Try
 
             End Try
+            frmMain.Close()
+            frmMain = Nothing
             ' Once at least one page block exists, the template rows at the top are removed.
             If rows > 0 Then
                 cell.DeleteRow(1, headRows, 0)
             End If
 
             WriteWorkSheet = True
-            frmMain.Close()
-            frmMain = Nothing
 
             Exit Function
 
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Pairs with LockConnection and runs on every exit path.
             _module.UnLockConnection()
@@ -289,6 +305,7 @@ Public Class ReportProjPrice
         Dim option_report As New option_report.frm_option
         option_report.report = frm.blnReport
         option_report.dblprice = frm.dblPriceNum
+        frm.Dispose()
         Dim newOption As Object = option_report
         If retOption Is Nothing OrElse Not retOption.Equals(newOption) Then
             SaveOption(newOption)
@@ -319,7 +336,7 @@ Public Class ReportProjPrice
                     For curCol = 1 To .GetCols(curSheet) - 1
                         TempStr = .GetCellString(curCol, curRow, curSheet) & ""
                         oldValue = TempStr
-                        If InStr(TempStr, "{") > 0 And InStr(TempStr, "}") > 0 And (InStr(TempStr, "{") > 0) < InStr(TempStr, "}") Then
+                        If InStr(TempStr, "{") > 0 And InStr(TempStr, "}") > 0 And InStr(TempStr, "{") < InStr(TempStr, "}") Then
                             FailedCol = curCol
                             Exit For
                         End If
@@ -329,20 +346,19 @@ Public Class ReportProjPrice
                     For curCol = 1 To FailedCol
                         TempStr = .GetCellString(curCol, curRow, curSheet) & ""
                         newValue = TempStr
-                        If InStr(TempStr, "{") > 0 And InStr(TempStr, "}") > 0 And (InStr(TempStr, "{") > 0) < InStr(TempStr, "}") Then
+                        If InStr(TempStr, "{") > 0 And InStr(TempStr, "}") > 0 And InStr(TempStr, "{") < InStr(TempStr, "}") Then
 
                             Dim fieldStr As String
                             ' InStr is 1-based and Substring is 0-based. For "单位{deunit}",
                             ' positions 3 and 10 give Substring(2, 8) = "{deunit}".
                             fieldStr = TempStr.Substring(InStr(TempStr, "{") - 1, InStr(TempStr, "}") - InStr(TempStr, "{") + 1)
-                            ' {deunit} and {DECODE} match in any case, but {DECODEANDNUM} only in
-                            ' upper case.
+                            ' {deunit}, {DECODE} and {DECODEANDNUM} match in any case.
                             If fieldStr.ToUpper() = "{deunit}".ToUpper Then
                                 TempStr = Replace(TempStr, fieldStr, dtRow.Item(fieldStr.Substring(1, fieldStr.Length - 2)))
                             ElseIf fieldStr.ToUpper = "{DECODE}" Then
                                 Dim str As String
                                 Dim dtNew As DataTable
-                                Dim str1, strall As String
+                                Dim str1 As String, strall As String = ""
                                 Dim dsnew As DataRow
                                 ' Lists the ration codes linked to this price item, joined as
                                 ' "code1,code2".
@@ -352,13 +368,13 @@ Public Class ReportProjPrice
                                     str1 = Trim(dsnew.Item(0))
                                     strall &= "," & str1
                                 Next
-                                If strall.Length > 0 Then
+                                If Len(strall) > 0 Then
                                     ' Drops the leading comma.
                                     strall = Right(strall, strall.Length - 1)
                                 End If
                                 TempStr = Replace(TempStr, fieldStr, strall)
-                            ElseIf fieldStr = "{DECODEANDNUM}" Then
-                                Dim str, strall As String
+                            ElseIf fieldStr.ToUpper = "{DECODEANDNUM}" Then
+                                Dim str As String, strall As String = ""
                                 Dim dtNew As DataTable
                                 Dim str1 As String
                                 Dim dsnew As DataRow
@@ -370,7 +386,7 @@ Public Class ReportProjPrice
                                     ' Val turns an empty amount into 0.
                                     strall &= "," & str1 & "*" & Val(Trim(dsnew.Item(1) & ""))
                                 Next
-                                If strall.Length > 0 Then
+                                If Len(strall) > 0 Then
                                     strall = Right(strall, strall.Length - 1)
                                 End If
                                 TempStr = Replace(TempStr, fieldStr, strall)
@@ -427,7 +443,7 @@ Public Class ReportProjPrice
                             End If
                         Else
                             '表示不为空的时候
-                            If Not DtRow.Item(strFieldName) Is DBNull.Value Then
+                            If DtRow.Table.Columns.Contains(strFieldName) AndAlso Not DtRow.Item(strFieldName) Is DBNull.Value Then
                                 '处理小数点的显示
                                 If IsNumeric(DtRow.Item(strFieldName)) And intNumDigital(curCol) > 0 Then
                                     ' Zero and negative values leave the cell empty.
@@ -521,4 +537,19 @@ Public Class ReportProjPrice
         tbArray.Rows.InsertAt(dtNewRow, 0)
     End Sub
 
+    ''' <summary>
+    ''' Adds one price's GljSort codes per summary name to the page's map, so a page with several
+    ''' prices lists the resource rows of all of them.
+    ''' </summary>
+    Friend Shared Sub MergePageCodes(ByVal page As Hashtable, ByVal price As Hashtable)
+        For Each key As Object In price.Keys
+            Dim code As String = CStr(price(key))
+            Dim had As String = CStr(page(key))
+            If had = "" OrElse (had = FetchFeeType.OtherConstantFees.ToString AndAlso code <> "") Then
+                page(key) = code
+            ElseIf code <> "" AndAlso code <> FetchFeeType.OtherConstantFees.ToString AndAlso code <> had Then
+                page(key) = had & "," & code
+            End If
+        Next
+    End Sub
 End Class
