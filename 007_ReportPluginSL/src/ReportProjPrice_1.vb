@@ -75,12 +75,14 @@ Public Class ReportProjPrice_1
             Dim frmSelDlg As New frmReportPriceSel(dt)
             frmSelDlg.ShowDialog()
             Dim selPriceIDs As ArrayList = frmSelDlg._selected
+            frmSelDlg.Dispose()
 
             frmPB = New frmReportPB
             frmPB.Show()
 
 
             CurSheet = 1
+            Dim blnFilled As Boolean = True
 
             Try
                 With cell
@@ -255,6 +257,9 @@ Public Class ReportProjPrice_1
                 End With
 
             Catch ex As Exception
+                blnFilled = False
+                frmPB.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
                 Try
                     With cell
@@ -272,19 +277,20 @@ Public Class ReportProjPrice_1
                 End Try
             End Try
 
+            frmPB.Close()
+            frmPB = Nothing
             ' Removes the first lngRows rows of sheet 0 once at least one page was copied.
             If k > 0 Then
                 cell.DeleteRow(1, lngRows, 0)
             End If
 
-            Dim blnSave As Boolean = True
+            Dim blnSave As Boolean = blnFilled
 
-            frmPB.Close()
-            frmPB = Nothing
             ' Reached only without an outer exception; an exception makes the function return
             ' False.
             Return blnSave
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _Module.UnLockConnection()
         End Try
@@ -328,6 +334,7 @@ Public Class ReportProjPrice_1
             report1.dblprice = ofrm.dblPriceNum
             report1.isEndTotal = ofrm.IsendTotal
             report = report1
+            .Dispose()
         End With
 
 
@@ -351,8 +358,7 @@ Public Class ReportProjPrice_1
     End Function
     ''' <summary>
     ''' Fills {deunit}, {DECODE} and {DECODEANDNUM} in header and footer rows only, and only the
-    ''' first brace pair per cell. {deunit} and {DECODE} match in any case, {DECODEANDNUM} only in
-    ''' upper case. Errors are swallowed.
+    ''' first brace pair per cell. All three match in any case. Errors are swallowed.
     ''' </summary>
     Public Shared Function ReportFillHeadBottonOther(ByVal item As ZalbeRex.PrjModule, ByVal cell As AxCELL50Lib.AxCell, ByVal curSheet As Integer, ByVal dtRow As DataRow, ByVal RowHeadBegin As Integer, ByVal RowHeadEnd As Integer, ByVal RowBottonBegin As Integer, ByVal RowBottonEnd As Integer)
         Try
@@ -365,7 +371,7 @@ Public Class ReportProjPrice_1
                     For jj = 1 To .GetCols(curSheet) - 1
                         tmp = .GetCellString(jj, ii, curSheet) & ""
                         Dim tmpF1 As String = tmp
-                        If InStr(tmp, "{") > 0 And InStr(tmp, "}") > 0 And InStr(tmp, "{") > 0 < InStr(tmp, "}") Then
+                        If InStr(tmp, "{") > 0 And InStr(tmp, "}") > 0 And InStr(tmp, "{") < InStr(tmp, "}") Then
                             Dim filed As String = tmp.Substring(InStr(tmp, "{") - 1, InStr(tmp, "}") - InStr(tmp, "{") + 1)
                             If filed.ToUpper = "{deunit}".ToUpper Then
                                 tmp = Replace(tmp, filed, dtRow(filed.Substring(1, filed.Length - 2)))
@@ -385,7 +391,7 @@ Public Class ReportProjPrice_1
                                 End If
                                 tmp = Replace(tmp, filed, strtemp)
 
-                            ElseIf filed = "{DECODEANDNUM}" Then
+                            ElseIf filed.ToUpper = "{DECODEANDNUM}" Then
                                 Dim strsql As String = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B  where   a.rationid=B.rationid and  B.priceid=" & dtRow("priceId")
                                 Dim dt As DataTable = SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, strsql).Tables(0)
                                 Dim strtemp As String = ""
@@ -419,7 +425,8 @@ Public Class ReportProjPrice_1
     ''' <summary>
     ''' Field names arrive bracketed, such as "[name]", and entries of 2 characters or fewer are
     ''' skipped. strFiled and intNumDigital need indexes up to ColCount. Returns {unit column,
-    ''' amount column, 0}, with -1 when a column is absent. An error leaves a partly filled row.
+    ''' amount column, 0}, with -1 when a column is absent. A field DtRow lacks is skipped; an
+    ''' error leaves a partly filled row.
     ''' </summary>
     Function FillCellData(ByVal cell As AxCELL50Lib.AxCell, ByVal curSheet As Integer, ByVal DtRow As DataRow, ByVal curRow As Integer, ByVal ColCount As Integer, ByVal strFiled() As String, ByVal intNumDigital() As Integer, ByVal PriceID As Integer) As Integer()
         Dim strFiledNoZK As String
@@ -464,7 +471,7 @@ Public Class ReportProjPrice_1
                             Continue For
                         End If
 
-                        If DtRow(strFiledNoZK) Is System.DBNull.Value Then
+                        If Not DtRow.Table.Columns.Contains(strFiledNoZK) OrElse DtRow(strFiledNoZK) Is System.DBNull.Value Then
                             Continue For
                         End If
 
