@@ -114,6 +114,7 @@ Public Class ReportProjPrice_Fundation
             Dim frmPriceSel As New frmReportPriceSel(dtAllmaterial)
             frmPriceSel.ShowDialog()
             _selected = frmPriceSel._selected
+            frmPriceSel.Dispose()
 
             _pb = New frmReportPB
             _pb.Show()
@@ -130,6 +131,8 @@ Public Class ReportProjPrice_Fundation
 
 
                     Dim arrIDs As New ArrayList
+                    Dim PageReationAnanmoun As New Hashtable()
+                    Dim PagePriceIds(dtprojPrice - 1) As Integer
                     Dim AddRow As Boolean = True
                     Dim arridx As Integer = 0
                     For i = 0 To dtAllmaterial.Rows.Count - 1
@@ -138,7 +141,7 @@ Public Class ReportProjPrice_Fundation
                         PriceId = row("priceid")
 
                         ' An empty selection means every price is shown.
-                        If (_selected.Count > 0) AndAlso _selected.IndexOf(PriceId) < 0 Then Continue For '选择性显示内容
+                        If (_selected.Count > 0) AndAlso _selected.IndexOf(PriceId) < 0 AndAlso i < dtAllmaterial.Rows.Count - 1 Then Continue For '选择性显示内容
 
 
                         ' When Isreport is 0, a PriceId repeated in the source is laid out only
@@ -153,12 +156,13 @@ Public Class ReportProjPrice_Fundation
                         Else
                             AddRow = True
                         End If
+                        If (_selected.Count > 0) AndAlso _selected.IndexOf(PriceId) < 0 Then AddRow = False
                         ' The last row is always let through, even when it is a duplicate, so the
                         ' pending page gets flushed.
                         If AddRow = True Or _
                          i = dtAllmaterial.Rows.Count - 1 Then
-                            ' A new hashtable is made on every pass, so at flush time it holds
-                            ' only entries added for the row that triggered the flush.
+                            ' A new hashtable is made on every pass, and its entries are copied
+                            ' into the page map used at flush time.
                             Dim TmpAlReationAnanmoun As New Hashtable()
                             If AddRow = True Then
                                 Dim IN_Feesortid As Integer = row("FeesortId")  '当前行的费用类型ID
@@ -166,16 +170,20 @@ Public Class ReportProjPrice_Fundation
                                 priceReportInstance.TheModule = Me._module
                                 priceReportInstance.FeeSortID = IN_Feesortid
                                 priceReportInstance.GenPriceReportTable(PriceId, dtReationTable, dtAmmountTable, TmpAlReationAnanmoun)
+                                For Each de As DictionaryEntry In TmpAlReationAnanmoun
+                                    PageReationAnanmoun(de.Key) = de.Value
+                                Next
 
                                 dtAmmountTable_change_total_frm(arridx) = dtReationTable
                                 dtAmmountTable_change_total_bas(arridx) = dtAmmountTable
                                 TempRowsDatas(arridx) = row
+                                PagePriceIds(arridx) = PriceId
                                 arridx += 1
                             End If
                             ' The last source row forces a flush, so a final page with fewer than
                             ' dtprojPrice prices is still written.
                             If arridx = dtprojPrice Or _
-                        i = dtAllmaterial.Rows.Count - 1 Then
+                        (i = dtAllmaterial.Rows.Count - 1 And arridx > 0) Then
                                 arridx = 0
                                 dtReationTable = getSpecialTable(dtprojPrice, dtAmmountTable_change_total_frm, True)
                                 dtAmmountTable = getSpecialTable(dtprojPrice, dtAmmountTable_change_total_bas, False)
@@ -222,15 +230,14 @@ Public Class ReportProjPrice_Fundation
                                 For Each _row As DataRow In dtReationTable.Rows
                                     If _row("ISSHOW") = True Then
                                         Dim _num As String
-                                        _num = TmpAlReationAnanmoun.Item(_row.Item("name"))
+                                        _num = PageReationAnanmoun.Item(_row.Item("name"))
                                         If _num <> "" And _num <> ZalbeRex.Static.FetchFeeType.OtherConstantFees.ToString Then
                                             dtAmmountTable.DefaultView.RowFilter = "GljSort in (" & _num & ")"
                                             For j As Integer = 0 To dtAmmountTable.DefaultView.Count - 1
                                                 ReportCommon.InsertCopy(cell, curSheet, BeginSheetIndexOfPage, curRow, RowNum, HeadRowEnd, DataEndRow, Cols, False)
-                                                ' PriceId is the row that triggered the flush, so
-                                                ' memo lookups in FillCellData use that price for
-                                                ' the whole page.
-                                                arrindex = FillCellData(cell, curSheet, dtAmmountTable.DefaultView(j).Row, curRow, Cols, FormatList, numList, PriceId, dtprojPrice)
+                                                ' Memo lookups in FillCellData use the page price
+                                                ' that has an amount on this line.
+                                                arrindex = FillCellData(cell, curSheet, dtAmmountTable.DefaultView(j).Row, curRow, Cols, FormatList, numList, PageMemoPriceId(dtAmmountTable.DefaultView(j).Row, PagePriceIds, PriceId), dtprojPrice)
                                                 curRow = curRow + 1
                                             Next
                                         End If
@@ -246,6 +253,7 @@ Public Class ReportProjPrice_Fundation
                                         curRow = curRow + 1
                                     End If
                                 Next
+                                PageReationAnanmoun.Clear()
                                 curRow = curRow + 1
 
                             End If
@@ -256,6 +264,8 @@ Public Class ReportProjPrice_Fundation
                 End With
 
             Catch ex As Exception
+                _pb.Close()
+                Throw
             Finally
                 '说明：固定金额项目格式化
                 Try
@@ -277,6 +287,8 @@ Public Class ReportProjPrice_Fundation
             End Try
 
 
+            _pb.Close()
+            _pb = Nothing
             ' BeginSheetIndexOfPage is never assigned in this method, so it is above zero only if
             ' InsertCopy changes it. In that case the first RowNum rows of sheet 0 are deleted.
             If BeginSheetIndexOfPage > 0 Then
@@ -284,10 +296,9 @@ Public Class ReportProjPrice_Fundation
             End If
 
             isSuccess = True
-            _pb.Close()
-            _pb = Nothing
             Return isSuccess
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             Me._module.UnLockConnection()
         End Try
@@ -312,6 +323,7 @@ Public Class ReportProjPrice_Fundation
             Dim option1 As New option_report.frm_option
             option1.report = f.blnReport
             option1.dblprice = f.dblPriceNum
+            .Dispose()
 
             Dim optNew As Object = option1
 
@@ -358,7 +370,7 @@ Public Class ReportProjPrice_Fundation
                     ' ColCount ends as the column of the first placeholder in this row. A row
                     ' without one keeps the previous row's value, and it is 0 before any is found.
                     If (InStr(str_num, "{") > 0 And InStr(str_num, "}") > 0 And _
-                        (InStr(str_num, "{") > 0) < InStr(str_num, "}")) Then
+                        InStr(str_num, "{") < InStr(str_num, "}")) Then
                         ColCount = j
                         Exit For
                     End If
@@ -368,11 +380,10 @@ Public Class ReportProjPrice_Fundation
                 For j = 1 To ColCount
                     str = cell.GetCellString(j, i, curSheet) & ""
                     curEnd = str
-                    If (InStr(str, "{") > 0 And InStr(str, "}") > 0 And (InStr(str, "{") > 0) < InStr(str, "}")) Then
+                    If (InStr(str, "{") > 0 And InStr(str, "}") > 0 And InStr(str, "{") < InStr(str, "}")) Then
 
                         curBegin = str.Substring(InStr(str, "{") - 1, InStr(str, "}") - InStr(str, "{") + 1)
-                        ' The match is case-insensitive here and for {DECODE}, while
-                        ' {DECODEANDNUM} must match exactly.
+                        ' {deunit}, {DECODE} and {DECODEANDNUM} match in any case.
                         If curBegin.ToUpper = "{deunit}".ToUpper Then
                             str = Replace(str, curBegin, dtRow(curBegin.Substring(1, curBegin.Length - 2)))
                         ElseIf curBegin.ToUpper = "{DECODE}" Then
@@ -393,7 +404,7 @@ Public Class ReportProjPrice_Fundation
 
                             End If
                             str = Replace(str, curBegin, strReation)
-                        ElseIf curBegin = "{DECODEANDNUM}" Then
+                        ElseIf curBegin.ToUpper = "{DECODEANDNUM}" Then
                             strRationType = ""
                             Sqls = "select A.rationcode , B.amount " & _
                               " from ProjRation A, ProjPriceAndRation B " & _
@@ -480,13 +491,13 @@ Public Class ReportProjPrice_Fundation
                             End If
                             ' Only the first memo matching this price and resource name is
                             ' written.
-                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & DtRow("name") & "'"
+                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & Replace(DtRow("name") & "", "'", "''") & "'"
                             If dtMemo.DefaultView.Count >= 1 Then
                                 .SetCellString(j, curRow, curSheet, CStr(dtMemo.DefaultView(0).Row("memo")))
                             End If
                         Else
 
-                            If DtRow(fldName) IsNot DBNull.Value Then
+                            If DtRow.Table.Columns.Contains(fldName) AndAlso DtRow(fldName) IsNot DBNull.Value Then
                                 ' Positive numbers are rounded to the column's digit count; for
                                 ' example, 1.23456 with 3 digits becomes 1.235. Zero and negative
                                 ' values leave the cell blank. With 0 digits, the value is written
@@ -574,6 +585,15 @@ Public Class ReportProjPrice_Fundation
             End If
         End If
     End Sub
+
+    Friend Shared Function PageMemoPriceId(ByVal dr As DataRow, ByVal priceIds() As Integer, ByVal fallback As Integer) As Integer
+        For k As Integer = 0 To priceIds.Length - 1
+            Dim col As String = "amount"
+            If k > 0 Then col = "amount_" & CStr(k + 1)
+            If priceIds(k) <> 0 AndAlso dr.Table.Columns.Contains(col) AndAlso dr(col) IsNot DBNull.Value Then Return priceIds(k)
+        Next
+        Return fallback
+    End Function
 
     Public Sub changedrow(ByVal PpricenumID As Integer, ByRef dtRow As DataRow)
     End Sub
