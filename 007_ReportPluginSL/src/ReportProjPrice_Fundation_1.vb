@@ -35,13 +35,12 @@ Public Class ReportProjPrice_Fundation_1
 
     ''' <summary>
     ''' Fills one block per selected unit price on beginSheetIndex. Returns True on normal
-    ''' completion; a swallowed exception returns False.
+    ''' completion; an exception returns False.
     ''' </summary>
     Public Overrides Function WriteWorkSheet(ByVal cell As AxCELL50Lib.AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
         Try
 
-            ' Held for the whole run. It is released in the outer Finally even when an exception
-            ' is swallowed.
+            ' Held for the whole run. It is released in the outer Finally even after an exception.
             _module.LockConnection()
 
             Dim intCol(2) As Integer 'Fee.Rate:userRemark
@@ -93,11 +92,13 @@ Public Class ReportProjPrice_Fundation_1
             Dim frmSel As New frmReportPriceSel(dtTotal)
             frmSel.ShowDialog()
             selectedRows = frmSel._selected
+            frmSel.Dispose()
 
             Dim fr As New frmReportPB()
             fr.Show()
             Dim reportNum As Integer
             Dim HeadRowHigh As Integer
+            Dim blnFailed As Boolean = False
             Try
 
                 Dim FirstBlankRow As Integer
@@ -250,6 +251,9 @@ Public Class ReportProjPrice_Fundation_1
                 Next
 
             Catch ex As Exception
+                blnFailed = True
+                fr.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
                 Try
                     ' This runs in Finally, so it also applies after a cancel or error. An amount
@@ -263,14 +267,15 @@ Public Class ReportProjPrice_Fundation_1
                 Catch ex As Exception
                 End Try
             End Try
+            fr.Close()
+            fr = Nothing
             ' reportNum is only ever passed to InsertCopy. While it stays zero, the template block
             ' at the top of sheet 0 is kept; otherwise its first HeadRowHigh rows are deleted.
             If reportNum > 0 Then cell.DeleteRow(1, HeadRowHigh, 0)
-            Dim ret As Boolean = True
-            fr.Close()
-            fr = Nothing
+            Dim ret As Boolean = Not blnFailed
             Return ret
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
@@ -299,6 +304,7 @@ Public Class ReportProjPrice_Fundation_1
         retOpt.report = frm.blnReport
         retOpt.dblprice = frm.dblPriceNum
         retOpt.isEndTotal = frm.IsendTotal
+        frm.Dispose()
         Dim newOpt As Object = retOpt
         Dim str As String = "0"
 
@@ -336,7 +342,7 @@ Public Class ReportProjPrice_Fundation_1
                     For col = 1 To (.GetCols(curSheet) - 1)
                         strold = .GetCellString(col, row, curSheet) & ""
                         strDeal = strold
-                        If (InStr(strold, "{") > 0 And InStr(strold, "}") > 0 And (InStr(strold, "{") > 0) < InStr(strold, "}")) Then
+                        If (InStr(strold, "{") > 0 And InStr(strold, "}") > 0 And InStr(strold, "{") < InStr(strold, "}")) Then
                             strKeyWord = strold.Substring(InStr(strold, "{") - 1, InStr(strold, "}") - InStr(strold, "{") + 1)
                             ' {deunit} matches in any case and is replaced by the row's deunit
                             ' column.
@@ -349,7 +355,7 @@ Public Class ReportProjPrice_Fundation_1
                                 " from ProjRation A, ProjPriceAndRation B " & _
                                 " where   a.rationid=B.rationid and  B.priceid=" & dtRow("priceId")
                                 dtrom = DataLayer.SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, strsql).Tables(0)
-                                Dim strtemp As String
+                                Dim strtemp As String = ""
                                 Dim dtRtemp As DataRow
                                 Dim strsmall As String
                                 For Each dtRtemp In dtrom.Rows
@@ -360,14 +366,14 @@ Public Class ReportProjPrice_Fundation_1
                                 ' by an empty string.
                                 If Len(strtemp) > 0 Then strtemp = Microsoft.VisualBasic.Right(strtemp, strtemp.Length - 1)
                                 strDeal = Replace(strold, strKeyWord, strtemp)
-                            ElseIf strKeyWord = "{DECODEANDNUM}" Then
+                            ElseIf strKeyWord.ToUpper = "{DECODEANDNUM}" Then
                                 Dim dtrom As DataTable
                                 Dim strsql As String
                                 strsql = "select A.rationcode , B.amount " & _
                                 " from ProjRation A, ProjPriceAndRation B " & _
                                 " where   a.rationid=B.rationid and  B.priceid=" & dtRow("priceId")
                                 dtrom = DataLayer.SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, strsql).Tables(0)
-                                Dim strtemp As String
+                                Dim strtemp As String = ""
                                 Dim dtRtemp As DataRow
                                 Dim strsmall As String
                                 For Each dtRtemp In dtrom.Rows
@@ -394,7 +400,7 @@ Public Class ReportProjPrice_Fundation_1
 
     ''' <summary>
     ''' Field names are wrapped in one character on each side, e.g. [unit]. Returns the column of
-    ''' unit in slot 0 and amount in slot 1, or -1 when absent.
+    ''' unit in slot 0 and amount in slot 1, or -1 when absent. A field DtRow lacks is skipped.
     ''' </summary>
     Public Function FillCellData(ByVal cell As AxCELL50Lib.AxCell, ByVal curSheet As Integer, ByVal DtRow As DataRow, ByVal curRow As Integer, ByVal ColCount As Integer, ByVal strFiled() As String, ByVal intNumDigital() As Integer, ByVal PriceID As Integer) As Integer()
         Dim retCol(2) As Integer
@@ -425,7 +431,7 @@ Public Class ReportProjPrice_Fundation_1
                                 .SetCellString(col, curRow, curSheet, dtMemo.DefaultView(0).Row("memo"))
                             End If
                         Else
-                            If DtRow.Item(strFile) IsNot DBNull.Value Then
+                            If DtRow.Table.Columns.Contains(strFile) AndAlso DtRow.Item(strFile) IsNot DBNull.Value Then
                                 If IsNumeric(DtRow.Item(strFile)) And intNumDigital(col) > 0 Then
                                     ' Only positive numbers are written, so zero and negative
                                     ' values leave the cell blank.
