@@ -100,6 +100,7 @@ Public Class ReportProjPrice_Fundation_11
             Dim frm As New frmReportPriceSel(dsItem)
             frm.ShowDialog()
             _selectPrice = frm._selected
+            frm.Dispose()
 
             Dim frmPBScreen As New frmReportPB
             frmPBScreen.Show()
@@ -252,6 +253,9 @@ Public Class ReportProjPrice_Fundation_11
                     tempcurRow += 1
                 Next
             Catch ex As Exception
+                frmPBScreen.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return False
             Finally
                 Try
                     With cell
@@ -268,16 +272,15 @@ Public Class ReportProjPrice_Fundation_11
 
                 End Try
             End Try
+            frmPBScreen.Close()
+            frmPBScreen = Nothing
             If dtg_page > 0 Then
                 cell.DeleteRow(1, RowCountPerPrice, 0)
             End If
-            ' Errors inside the loop are swallowed by the inner Try, so a partly filled sheet
-            ' still returns True. Only a failure outside it returns False.
             WriteWorkSheet = True
-            frmPBScreen.Close()
-            frmPBScreen = Nothing
             Return WriteWorkSheet
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
@@ -309,6 +312,7 @@ Public Class ReportProjPrice_Fundation_11
             frm_option.dblprice = f.dblPriceNum
             frm_option.isEndTotal = f.IsendTotal
             obj_report = frm_option
+            .Dispose()
         End With
 
         '费率部分显示取费基础
@@ -381,7 +385,7 @@ Public Class ReportProjPrice_Fundation_11
                                 strTempCode = Right(strTempCode, strTempCode.Length - 1)
                             End If
                             strValue = Replace(strTemp, strGetValue, strTempCode)
-                        ElseIf strGetValue = "{DECODEANDNUM}" Then
+                        ElseIf strGetValue.ToUpper = "{DECODEANDNUM}" Then
                             Dim dtDecode As DataTable
                             Dim tmpDecode As String
                             Dim rowDecode As DataRow
@@ -468,7 +472,7 @@ Public Class ReportProjPrice_Fundation_11
                             If (dtMemo.DefaultView.Count >= 1) Then
                                 .SetCellString(i, curRow, curSheet, dtMemo.DefaultView.Item(0).Row("memo"))
                             End If
-                        ElseIf DtRow.Item(strTemp) Is System.DBNull.Value = False Then
+                        ElseIf DtRow.Table.Columns.Contains(strTemp) AndAlso DtRow.Item(strTemp) Is System.DBNull.Value = False Then
                             If IsNumeric(DtRow.Item(strTemp)) And intNumDigital(i) > 0 Then
                                 ' Only positive numbers are written, so zero and negative values
                                 ' leave the cell blank.
