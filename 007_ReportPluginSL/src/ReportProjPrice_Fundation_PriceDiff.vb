@@ -29,8 +29,8 @@ Public Class ReportProjPrice_Fundation_PriceDiff
 
     ''' <summary>
     ''' Fills one analysis block per selected price item, one below another, on sheet
-    ''' beginSheetIndex. Any error inside is swallowed and the connection is always unlocked at the
-    ''' end.
+    ''' beginSheetIndex. An error is shown and False returned; the connection is always unlocked at
+    ''' the end.
     ''' </summary>
     Public Overrides Function WriteWorkSheet(ByVal cell As AxCELL50Lib.AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
         Try
@@ -85,6 +85,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff
             pricezu.ShowDialog()
             Dim oSelectPrice As ArrayList
             oSelectPrice = pricezu._selected
+            pricezu.Dispose()
 
             Dim frm As New frmReportPB
             frm.Show()
@@ -286,6 +287,8 @@ Public Class ReportProjPrice_Fundation_PriceDiff
                     Next
                 End With
             Catch ex As Exception
+                frm.Close()
+                Throw
             Finally
                 Try
                     With cell
@@ -302,18 +305,18 @@ Public Class ReportProjPrice_Fundation_PriceDiff
                 Catch ex As Exception
                 End Try
             End Try
+            frm.Close()
+            frm = Nothing
             ' Removes the first RowAdd rows, the template block the copies were made from, once at
             ' least one block exists.
             If CurrentRowCount > 0 Then
                 cell.DeleteRow(1, RowAdd, 0)
             End If
             Dim blnVisible As Boolean = True
-            frm.Close()
-            frm = Nothing
 
             WriteWorkSheet = blnVisible
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
@@ -360,6 +363,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff
             frm.report = .blnReport
             frm.dblprice = .dblPriceNum
             frm.Setup = ._strPriceDiffFee
+            .Dispose()
         End With
         Dim addStr As String = "0"
         If MessageBox.Show("费率部分显示取费基础?", "报表选项", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1) = Windows.Forms.DialogResult.Yes Then
@@ -388,13 +392,14 @@ Public Class ReportProjPrice_Fundation_PriceDiff
                     Dim k1, k2, FiledCode As String
                     k1 = cell.GetCellString(j, i, curSheet) & ""
                     k2 = k1
-                    If InStr(k1, "{") > 0 And InStr(k1, "}") > 0 And CInt(InStr(k1, "{") > 0) < CInt(InStr(k1, "}")) Then
+                    If InStr(k1, "{") > 0 And InStr(k1, "}") > 0 And InStr(k1, "{") < InStr(k1, "}") Then
                         FiledCode = k1.Substring(InStr(k1, "{") - 1, InStr(k1, "}") - InStr(k1, "{") + 1)
                         If FiledCode.ToUpper = "{deunit}".ToUpper Then
                             ' {deunit} takes the same-named column of the price row.
                             k1 = Replace(k1, FiledCode, dtRow(FiledCode.Substring(1, FiledCode.Length - 2)))
                         ElseIf FiledCode.ToUpper = "{DECODE}" Then
                             Dim sRationCode, sRationCodes, sql As String
+                            sRationCodes = ""
                             sql = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B " & _
                                 " where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                             Dim rationDt As DataTable
@@ -408,8 +413,9 @@ Public Class ReportProjPrice_Fundation_PriceDiff
                                 sRationCodes = Microsoft.VisualBasic.Right(sRationCodes, sRationCodes.Length - 1)
                             End If
                             k1 = Replace(k1, FiledCode, sRationCodes)
-                        ElseIf FiledCode = "{DECODEANDNUM}" Then
+                        ElseIf FiledCode.ToUpper = "{DECODEANDNUM}" Then
                             Dim sRationCode, sCodeNums, sql As String
+                            sCodeNums = ""
                             sql = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B " & _
                                 " where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                             Dim rationDt As DataTable
@@ -439,7 +445,7 @@ Public Class ReportProjPrice_Fundation_PriceDiff
     ''' <summary>
     ''' Writes one row for columns 1..ColCount, taking the field names from strFiled with the
     ''' brackets stripped. Returns the column positions of unit and amount, or -1 for a missing one.
-    ''' Errors are swallowed.
+    ''' A field DtRow lacks is skipped; other errors are swallowed.
     ''' </summary>
     Public Function FillCellData(ByVal cell As AxCELL50Lib.AxCell, ByVal curSheet As Integer, ByVal DtRow As DataRow, ByVal curRow As Integer, ByVal ColCount As Integer, ByVal strFiled() As String, ByVal intNumDigital() As Integer, ByVal PriceID As Integer) As Integer()
         Dim RetPos(2) As Integer
@@ -463,12 +469,12 @@ Public Class ReportProjPrice_Fundation_PriceDiff
                                 dtMemo = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sql).Tables(0)
 
                             End If
-                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & DtRow("name") & "'"
+                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & (DtRow("name") & "").Replace("'", "''") & "'"
                             If dtMemo.DefaultView.Count >= 1 Then
                                 .SetCellString(i, curRow, curSheet, dtMemo.DefaultView(0).Row("memo"))
                             End If
 
-                        ElseIf DtRow(f) IsNot DBNull.Value Then
+                        ElseIf DtRow.Table.Columns.Contains(f) AndAlso DtRow(f) IsNot DBNull.Value Then
                             If IsNumeric(DtRow(f)) And intNumDigital(i) > 0 Then
                                 ' With digits set, zero or negative numbers leave the cell blank.
                                 If DtRow(f) > 0 Then
