@@ -89,6 +89,7 @@ Public Class ReportProjPrice_Pricediff
             sel = New frmReportPriceSel(dt)
             sel.ShowDialog()
             selectedPriceId = sel._selected
+            sel.Dispose()
             Dim w As frmReportPB
             w = New frmReportPB()
             w.Show()
@@ -333,6 +334,9 @@ Public Class ReportProjPrice_Pricediff
                     Next
                 End With
             Catch ex As Exception
+                w.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return False
             Finally
                 Try
                     Dim i As Integer, j As Integer
@@ -351,17 +355,16 @@ Public Class ReportProjPrice_Pricediff
                 End Try
             End Try
 
+            w.Close()
+            w = Nothing
             ' Rows 1 to TotalRow of sheet 0 are the template block. They are removed only when
             ' k is above zero.
             If k > 0 Then cell.DeleteRow(1, TotalRow, 0)
             Dim isf As Boolean = True
-            w.Close()
-            w = Nothing
 
-            ' Exceptions inside the fill are swallowed, so a partly filled sheet still returns
-            ' True. Only an exception outside that inner block returns False.
             Return isf
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
@@ -394,6 +397,7 @@ Public Class ReportProjPrice_Pricediff
             minute.dblprice = oFormReportProjPrice.dblPriceNum
             minute.Setup = ._strPriceDiffFee
             newOption = minute
+            .Dispose()
         End With
         Dim feeAddpar As String = "0"
         ' The fee-basis question is asked on every call, and its answer is saved apart from
@@ -437,18 +441,17 @@ Public Class ReportProjPrice_Pricediff
                     For col = 1 To .GetCols(curSheet) - 1
                         CellValue = .GetCellString(col, row, curSheet) & ""
                         StrValue = CellValue
-                        If InStr(CellValue, "{") > 0 And InStr(CellValue, "}") > 0 And InStr(CellValue, "{") > 0 < InStr(CellValue, "}") Then
+                        If InStr(CellValue, "{") > 0 And InStr(CellValue, "}") > 0 And InStr(CellValue, "{") < InStr(CellValue, "}") Then
                             ' Only the first {...} in a cell is handled.
                             strTemp = CellValue.Substring(InStr(CellValue, "{") - 1, InStr(CellValue, "}") - InStr(CellValue, "{") + 1)
-                            ' {deunit} and {DECODE} match in any case; {DECODEANDNUM} matches
-                            ' only in upper case.
+                            ' {deunit}, {DECODE} and {DECODEANDNUM} match in any case.
                             If strTemp.ToUpper = ("{deunit}").ToUpper Then
                                 ' The field name is the placeholder without its braces, so
                                 ' {deunit} reads dtRow("deunit").
                                 CellValue = Replace(CellValue, strTemp, dtRow(strTemp.Substring(1, strTemp.Length - 2)))
                             ElseIf strTemp.ToUpper = "{DECODE}" Then                '扩署
                                 Dim dtMater As DataTable
-                                Dim strMaterList, sqlMater, Materstr As String
+                                Dim sqlMater, Materstr As String, strMaterList As String = ""
                                 ' The ration codes of this price item are joined with commas,
                                 ' for example "A,B".
                                 sqlMater = "select A.rationcode , B.amount " & _
@@ -460,15 +463,15 @@ Public Class ReportProjPrice_Pricediff
                                     Materstr = Trim(rowItemDR(0))
                                     strMaterList = strMaterList & "," & Materstr
                                 Next
-                                If strMaterList.Length > 0 Then
+                                If Not strMaterList Is Nothing AndAlso strMaterList.Length > 0 Then
                                     ' This drops the leading comma added before the first
                                     ' code.
                                     strMaterList = Right(strMaterList, strMaterList.Length - 1)
                                 End If
                                 CellValue = Replace(CellValue, strTemp, strMaterList)
-                            ElseIf strTemp = "{DECODEANDNUM}" Then  '扩署有数量{DECODEANDNUM}
+                            ElseIf strTemp.ToUpper = "{DECODEANDNUM}" Then  '扩署有数量{DECODEANDNUM}
                                 Dim dtMater As DataTable
-                                Dim strMaterList, sqlMater, Materstr As String
+                                Dim sqlMater, Materstr As String, strMaterList As String = ""
                                 sqlMater = "select A.rationcode , B.amount " & _
                                             " from ProjRation A, ProjPriceAndRation B " & _
                                             " where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
@@ -481,7 +484,7 @@ Public Class ReportProjPrice_Pricediff
                                     ' amount into 0.
                                     strMaterList = strMaterList & "," & Materstr & "*" & Val(Trim(rowItemDR(1) & ""))
                                 Next
-                                If strMaterList.Length > 0 Then
+                                If Not strMaterList Is Nothing AndAlso strMaterList.Length > 0 Then
                                     strMaterList = Right(strMaterList, strMaterList.Length - 1)
                                 End If
                                 CellValue = Replace(CellValue, strTemp, strMaterList)
@@ -539,13 +542,13 @@ Public Class ReportProjPrice_Pricediff
                             End If
                             ' A memo is matched on price ID and row name, and the first match
                             ' is shown.
-                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & DtRow("name") & "'"
+                            dtMemo.DefaultView.RowFilter = "priceid = (" & PriceID & ") and name='" & Replace(DtRow("name") & "", "'", "''") & "'"
                             If dtMemo.DefaultView.Count >= 1 Then
                                 .SetCellString(j, curRow, curSheet, dtMemo.DefaultView(0).Row("memo"))
                             End If
                         Else
-                            ' A DBNull value leaves the cell as it was cleared.
-                            If DtRow(strFieldName) Is System.DBNull.Value Then
+                            ' A missing field or a DBNull value leaves the cell as it was cleared.
+                            If Not DtRow.Table.Columns.Contains(strFieldName) OrElse DtRow(strFieldName) Is System.DBNull.Value Then
                             Else
                                 ' Numeric values with a digit count above zero are written as
                                 ' numbers rounded to that many places, so 3.14159 with 2
