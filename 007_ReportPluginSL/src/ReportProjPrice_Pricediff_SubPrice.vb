@@ -67,6 +67,7 @@ Public Class ReportProjPrice_Pricediff_SubPrice : Inherits ZalbeRex.DataAccess.P
             Dim curOffset As Integer = 1
             Dim RowsPerID, RowBottonBegin, RowBottonEnd As Integer
             Dim j As Integer
+            Dim blnFillOk As Boolean = True
             Try
                 With cell
                     Dim ColsCount As Integer
@@ -279,6 +280,9 @@ Public Class ReportProjPrice_Pricediff_SubPrice : Inherits ZalbeRex.DataAccess.P
                     Next
                 End With
             Catch ex As Exception
+                blnFillOk = False
+                Pb.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
                 Try
                     With cell
@@ -294,14 +298,15 @@ Public Class ReportProjPrice_Pricediff_SubPrice : Inherits ZalbeRex.DataAccess.P
                 Catch ex As Exception
                 End Try
             End Try
+            Pb.Close()
+            Pb = Nothing
             If j > 0 Then
                 cell.DeleteRow(1, RowsPerID, 0) ''套模板的第一页，把格式页删除掉
             End If
-            ' Reached even when the inner fill threw, because that exception is caught above.
-            WriteWorkSheet = True
-            Pb.Close()
-            Pb = Nothing
+            ' Reached even when the inner fill threw; blnFillOk then makes the result False.
+            WriteWorkSheet = blnFillOk
         Catch E As Exception
+            MessageBox.Show(E.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
@@ -348,6 +353,7 @@ Public Class ReportProjPrice_Pricediff_SubPrice : Inherits ZalbeRex.DataAccess.P
             oldStr = frmOption
 
         End With
+        frmInit.Dispose()
         strShowProgress = "0"
         If MessageBox.Show("费率部分显示取费基础?", "报表选项", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1) = DialogResult.Yes Then strShowProgress = "1"
         SaveOptionAddPar(strShowProgress)
@@ -376,7 +382,7 @@ Public Class ReportProjPrice_Pricediff_SubPrice : Inherits ZalbeRex.DataAccess.P
                     For Col = 1 To .GetCols(curSheet) - 1
                         CellText = .GetCellString(Col, Row, curSheet) & "" ''此句是为了增加""，是为了防止出现空的单元格而出现key not find
                         OldText = CellText
-                        If (InStr(CellText, "{") > 0 And InStr(CellText, "}") > 0 And InStr(CellText, "{") > 0 < InStr(CellText, "}")) Then
+                        If (InStr(CellText, "{") > 0 And InStr(CellText, "}") > 0 And InStr(CellText, "{") < InStr(CellText, "}")) Then
                             Dim redata As String
                             ' Only the text from the first "{" to the first "}" is replaced. A
                             ' second placeholder in the same cell is left as is.
@@ -389,7 +395,7 @@ Public Class ReportProjPrice_Pricediff_SubPrice : Inherits ZalbeRex.DataAccess.P
                                 Dim sqlstr As String
                                 Dim rowss As DataRow
                                 Dim txt As String
-                                Dim feetxt As String
+                                Dim feetxt As String = ""
                                 Dim Dt As DataTable
                                 sqlstr = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B  where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                                 Dt = SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, sqlstr).Tables(0)
@@ -402,11 +408,11 @@ Public Class ReportProjPrice_Pricediff_SubPrice : Inherits ZalbeRex.DataAccess.P
                                     feetxt = Right(feetxt, feetxt.Length - 1)
                                 End If
                                 CellText = Replace(CellText, redata, feetxt)
-                            ElseIf redata = "{DECODEANDNUM}" Then '增加乘以系数
+                            ElseIf redata.ToUpper = "{DECODEANDNUM}" Then '增加乘以系数
                                 Dim sqlstr As String
                                 Dim rowss As DataRow
                                 Dim txt As String
-                                Dim feetxt As String
+                                Dim feetxt As String = ""
                                 Dim Dt As DataTable
                                 sqlstr = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B  where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                                 Dt = SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, sqlstr).Tables(0)
@@ -438,7 +444,7 @@ Public Class ReportProjPrice_Pricediff_SubPrice : Inherits ZalbeRex.DataAccess.P
 
     ''' <summary>
     ''' Writes one data row across template columns 1 to ColCount inclusive. It returns the unit and
-    ''' amount column indices, or -1 where the template lacks them.
+    ''' amount column indices, or -1 where the template lacks them. A field DtRow lacks is skipped.
     ''' </summary>
     Function FillCellData(ByVal cell As AxCELL50Lib.AxCell, ByVal curSheet As Integer, ByVal DtRow As DataRow, ByVal curRow As Integer, ByVal ColCount As Integer, ByVal strFiled() As String, ByVal intNumDigital() As Integer, ByVal PriceID As Integer) As Integer()
         Dim Cells(2) As Integer
@@ -472,7 +478,7 @@ Public Class ReportProjPrice_Pricediff_SubPrice : Inherits ZalbeRex.DataAccess.P
                             If dtMemo.DefaultView.Count >= 1 Then
                                 .SetCellString(col, curRow, curSheet, dtMemo.DefaultView(0).Row("memo"))
                             End If
-                        ElseIf DtRow(strtext) IsNot DBNull.Value Then
+                        ElseIf DtRow.Table.Columns.Contains(strtext) AndAlso DtRow(strtext) IsNot DBNull.Value Then
                             ' A numeric value whose column has 0 digits falls through and is
                             ' written as text.
                             If IsNumeric(DtRow(strtext)) And intNumDigital(col) > 0 Then
