@@ -49,8 +49,8 @@ Public Class ReportProjPrice_SSL
 
     ''' <summary>
     ''' Order matters: the rows are read, the user picks prices, and each full group of prices is
-    ''' merged into one table and written as one block. Errors are swallowed, and the connection
-    ''' lock is always released in the outer Finally.
+    ''' merged into one table and written as one block. A failed fill returns False, and the
+    ''' connection lock is always released in the outer Finally.
     ''' </summary>
     Public Overrides Function WriteWorkSheet(ByVal cell As AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
 
@@ -106,6 +106,7 @@ Public Class ReportProjPrice_SSL
             frmSel.ShowDialog()
             ' An empty selection means every price is printed.
             cIDs = frmSel._selected
+            frmSel.Dispose()
 
             '开始打开进度条
             Dim frm As New frmReportPB
@@ -119,6 +120,7 @@ Public Class ReportProjPrice_SSL
             Dim strFiled() As String
 
             Dim numDigital() As Integer
+            Dim blnFillOk As Boolean = True
             Try
 
                 ReportCommon.ReportGetTableProperty(cell, CType(beginSheetIndex, Short), curRows, rowCount, ColCount, rowBegin, strFiled, numDigital, True)
@@ -129,6 +131,8 @@ Public Class ReportProjPrice_SSL
                 Dim dataIndex As Integer = 0
                 Dim masterID As Integer
                 Dim al As New ArrayList
+                Dim pageDic As New Hashtable
+                Dim pagePriceIds(rid - 1) As Integer
                 For i As Integer = 0 To dt.Rows.Count - 1
 
                     Dim tempdr As DataRow
@@ -139,14 +143,17 @@ Public Class ReportProjPrice_SSL
                     If frm.PBAdd(1) Then
                         Exit For
                     End If
-                    masterID = CType(tempdr.Item("priceid"), Integer)
-                    If cIDs.Count > 0 AndAlso cIDs.IndexOf(masterID) < 0 Then
+                    Dim skipRow As Boolean = cIDs.Count > 0 AndAlso cIDs.IndexOf(CType(tempdr.Item("priceid"), Integer)) < 0
+                    If skipRow AndAlso (i < dt.Rows.Count - 1 OrElse dataIndex = 0) Then
                         Continue For
                     End If
+                    If Not skipRow Then masterID = CType(tempdr.Item("priceid"), Integer)
 
-                    ' In this mode a priceid already seen only triggers a flush on the last row;
-                    ' it does not take a slot.
-                    If Sheetgroy = 0 Then
+                    ' An unselected last row, and in this mode a priceid already seen, only
+                    ' triggers a flush on the last row; it does not take a slot.
+                    If skipRow Then
+                        copyHead = False
+                    ElseIf Sheetgroy = 0 Then
                         If al.Contains(masterID) Then
                             copyHead = False
                         Else
@@ -168,11 +175,13 @@ Public Class ReportProjPrice_SSL
                             prg.FeeSortID = FeeSortId
 
                             prg.GenPriceReportTable(masterID, dtInstall, dtOther, dic)
+                            ReportProjPrice.MergePageCodes(pageDic, dic)
 
                             tableArray(dataIndex) = dtInstall
                             tblLast(dataIndex) = dtOther
 
                             DataRows(dataIndex) = tempdr
+                            pagePriceIds(dataIndex) = masterID
                             dataIndex = dataIndex + 1
                         End If
                         If dataIndex = rid Or i = dt.Rows.Count - 1 Then
@@ -214,18 +223,18 @@ Public Class ReportProjPrice_SSL
                             cell.ClearArea(1, est, ColCount, est + rowCount - 1, CShort(beginSheetIndex), 1)
 
 
-                            ' Resource rows come first, picked by the GljSort list that dic maps
-                            ' to each visible summary name.
+                            ' Resource rows come first, picked by the GljSort list that the block's
+                            ' prices map to each visible summary name.
                             For Each row As DataRow In dtInstall.Rows
                                 If row.Item("ISSHOW") = True Then
-                                    ' A name missing from dic gives "", so it is skipped.
-                                    Dim strKey As String = CStr(dic(row.Item("name")))
+                                    ' A name missing from pageDic gives "", so it is skipped.
+                                    Dim strKey As String = CStr(pageDic(row.Item("name")))
                                     If strKey <> "" And strKey <> ZalbeRex.[Static].FetchFeeType.OtherConstantFees.ToString Then
                                         dtOther.DefaultView.RowFilter = "GljSort in (" & strKey & ")"
                                         For i1 As Integer = 0 To dtOther.DefaultView.Count - 1
                                             ReportCommon.InsertCopy(cell, CType(beginSheetIndex, Short), curRow, est, curRows, rowCount, rowBegin, ColCount, False)
 
-                                            RowCode = FillCellData(cell, CShort(beginSheetIndex), dtOther.DefaultView(i1).Row, est, ColCount, strFiled, numDigital, masterID, rid)
+                                            RowCode = FillCellData(cell, CShort(beginSheetIndex), dtOther.DefaultView(i1).Row, est, ColCount, strFiled, numDigital, ReportProjPrice_Fundation.PageMemoPriceId(dtOther.DefaultView(i1).Row, pagePriceIds, masterID), rid)
                                             est = est + 1
                                         Next
                                     End If
@@ -241,11 +250,15 @@ Public Class ReportProjPrice_SSL
                                 End If
                             Next
                             est = est + 1
+                            pageDic = New Hashtable
                         End If
                     End If
 
                 Next
             Catch ex As Exception
+                blnFillOk = False
+                frm.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
                 Try
                     With cell
@@ -260,13 +273,14 @@ Public Class ReportProjPrice_SSL
                 Catch ex As Exception
                 End Try
             End Try
+            frm.Close()
+            frm = Nothing
             If curRow > 0 Then
                 cell.DeleteRow(1, curRows, 0)
             End If
-            WriteWorkSheet = True
-            frm.Close()
-            frm = Nothing
+            WriteWorkSheet = blnFillOk
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
@@ -316,7 +330,7 @@ Public Class ReportProjPrice_SSL
                     For rColumnBegin = 1 To .GetCols(curSheet) - 1
                         cellValue = .GetCellString(rColumnBegin, ColumnBegin, curSheet) & ""
                         str1 = cellValue
-                        If (InStr(cellValue, "{") > 0) And (InStr(cellValue, "}") > 0) And (InStr(cellValue, "{") > 0) < InStr(cellValue, "}") Then
+                        If (InStr(cellValue, "{") > 0) And (InStr(cellValue, "}") > 0) And InStr(cellValue, "{") < InStr(cellValue, "}") Then
                             placeholderCol = rColumnBegin
                             Exit For
                         End If
@@ -325,7 +339,7 @@ Public Class ReportProjPrice_SSL
                     For strs = 1 To placeholderCol
                         cellvalueI = .GetCellString(strs, ColumnBegin, curSheet) & ""
                         cellvalueOut = cellvalueI
-                        If (InStr(cellvalueI, "{") > 0) And (InStr(cellvalueI, "}") > 0) And (InStr(cellvalueI, "{") > 0) < InStr(cellvalueI, "}") Then
+                        If (InStr(cellvalueI, "{") > 0) And (InStr(cellvalueI, "}") > 0) And InStr(cellvalueI, "{") < InStr(cellvalueI, "}") Then
                             strWhere = cellvalueI.Substring(InStr(cellvalueI, "{") - 1, InStr(cellvalueI, "}") - InStr(cellvalueI, "{") + 1)
                             If strWhere.ToUpper = "{deunit}".ToUpper Then
                                 ' The token minus its braces is read from dtRow; the query aliases
@@ -334,6 +348,7 @@ Public Class ReportProjPrice_SSL
                             ElseIf strWhere.ToUpper = "{DECODE}" Then
                                 ityX = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B  where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                                 dtlist = SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, ityX).Tables(0)
+                                units = ""
                                 For Each dtrowX In dtlist.Rows
                                     ationname = Trim(CStr(dtrowX(0)))
                                     units = units & "," & ationname
@@ -343,9 +358,10 @@ Public Class ReportProjPrice_SSL
                                     units = Right(units, units.Length - 1)
                                 End If
                                 cellvalueI = Replace(cellvalueI, strWhere, units)
-                            ElseIf strWhere = "{DECODEANDNUM}" Then
+                            ElseIf strWhere.ToUpper = "{DECODEANDNUM}" Then
                                 itymeX = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B  where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                                 dtlist1 = SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, itymeX).Tables(0)
+                                cbd = ""
                                 For Each drXme In dtlist1.Rows
                                     Retem = Trim(CStr(drXme(0)))
                                     ' Each quota code is followed by its amount, e.g. "A*2,B*0.5".
@@ -374,8 +390,8 @@ Public Class ReportProjPrice_SSL
 
 
     ''' <summary>
-    ''' Writes one data row and returns the unit and amount column indexes; any error stops the row
-    ''' and returns what was found so far.
+    ''' Writes one data row and returns the unit and amount column indexes. A field DtRow lacks is
+    ''' skipped; any other error stops the row and returns what was found so far.
     ''' </summary>
     Function FillCellData(ByVal cell As AxCell, ByVal curSheet As Integer, ByVal DtRow As DataRow, ByVal curRow As Integer, _
                 ByVal ColCount As Integer, ByVal strFiled() As String, ByVal intNumDigital() As Integer, ByVal PriceID As Integer, ByVal PpriceNum As Integer) As Integer()
@@ -434,7 +450,7 @@ Public Class ReportProjPrice_SSL
                         End If
 
                         ' DBNull leaves the cell as it is.
-                        If DtRow(filedValue) Is System.DBNull.Value Then
+                        If Not DtRow.Table.Columns.Contains(filedValue) OrElse DtRow(filedValue) Is System.DBNull.Value Then
                             Continue For
                         End If
                         If IsNumeric(DtRow(filedValue)) And CInt(intNumDigital(iBeginColumn)) > 0 Then
@@ -487,6 +503,7 @@ Public Class ReportProjPrice_SSL
         Dim frmOption As New frm_option
         frmOption.report = frmRep.blnReport
         frmOption.dblprice = frmRep.dblPriceNum
+        frmRep.Dispose()
         Dim oSave As Object = frmOption
         If oFrm Is Nothing OrElse Not oFrm.Equals(oSave) Then
             SaveOption(oSave)
