@@ -61,6 +61,7 @@ Public Class ReportProjPrice_SSL_1
             Dim frmSel As New frmReportPriceSel(dt)
             frmSel.ShowDialog()
             Dim Selected As ArrayList = frmSel._selected
+            frmSel.Dispose()
 
             Dim frm As New frmReportPB
             frm.Show()
@@ -201,6 +202,8 @@ Public Class ReportProjPrice_SSL_1
                 End With
             Catch ex As Exception
                 isadd = False
+                frm.Close()
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             Finally
                 Try
                     With cell
@@ -219,14 +222,15 @@ Public Class ReportProjPrice_SSL_1
             End Try
 
 
+            frm.Close()
             ' This only runs when copyReportCount1 is above zero. It deletes rows 1 to lngCols on
             ' sheet 0.
             If copyReportCount1 > 0 Then cell.DeleteRow(1, lngCols, 0)
 
-            isadd = True
-            frm.Close()
             Return isadd
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
+            Return False
         Finally
             _module.UnLockConnection()
         End Try
@@ -262,13 +266,13 @@ Public Class ReportProjPrice_SSL_1
                     For j = 1 To .GetCols(curSheet) - 1
                         strCellText = .GetCellString(j, i, curSheet) & ""
                         strCellTextInput = strCellText
-                        If InStr(strCellText, "{") > 0 And InStr(strCellText, "}") > 0 And InStr(strCellText, "{") > 0 < InStr(strCellText, "}") Then
+                        If InStr(strCellText, "{") > 0 And InStr(strCellText, "}") > 0 And InStr(strCellText, "{") < InStr(strCellText, "}") Then
                             ' Only the text from the first "{" to the first "}" is handled. A
                             ' second placeholder in the same cell stays as it is.
                             strTemp = strCellText.Substring(InStr(strCellText, "{") - 1, InStr(strCellText, "}") - InStr(strCellText, "{") + 1)
-                            ' {deunit} and {DECODE} are matched in any case, and {DECODEANDNUM}
-                            ' only in upper case. For {deunit}, the text inside the braces is used
-                            ' as the column name in dtRow.
+                            ' {deunit}, {DECODE} and {DECODEANDNUM} are matched in any case. For
+                            ' {deunit}, the text inside the braces is used as the column name in
+                            ' dtRow.
                             If strTemp.ToUpper() = "{deunit}".ToUpper Then
                                 strCellText = Replace(strCellText, strTemp, dtRow(strTemp.Substring(1, strTemp.Length - 2)))
                             ElseIf strTemp.ToUpper() = "{DECODE}" Then
@@ -290,7 +294,7 @@ Public Class ReportProjPrice_SSL_1
                                 strCellText = Replace(strCellText, strTemp, code)
 
 
-                            ElseIf strTemp = "{DECODEANDNUM}" Then
+                            ElseIf strTemp.ToUpper() = "{DECODEANDNUM}" Then
                                 '获取编码和数量
                                 sql = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B " _
                                 & " where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
@@ -325,7 +329,8 @@ Public Class ReportProjPrice_SSL_1
     End Function
     ''' <summary>
     ''' Writes one row from the [field] names in strFiled, columns 1 to ColCount. It returns the
-    ''' unit and amount column indexes, with -1 where a field is absent. Errors are swallowed.
+    ''' unit and amount column indexes, with -1 where a field is absent. A field DtRow lacks is
+    ''' skipped. Errors are swallowed.
     ''' </summary>
     Function FillCellData(ByVal cell As AxCELL50Lib.AxCell, ByVal curSheet As Integer, ByVal DtRow As DataRow, ByVal curRow As Integer, ByVal ColCount As Integer, ByVal strFiled() As String, ByVal intNumDigital() As Integer, ByVal PriceID As Integer) As Integer()
         Dim CellIndex(2) As Integer
@@ -362,7 +367,7 @@ Public Class ReportProjPrice_SSL_1
                                 .SetCellString(I, curRow, curSheet, dtMemo.DefaultView.Item(0).Row("memo"))
                             End If
                         Else
-                            If DtRow.Item(str) IsNot System.DBNull.Value Then
+                            If DtRow.Table.Columns.Contains(str) AndAlso DtRow.Item(str) IsNot System.DBNull.Value Then
                                 If IsNumeric(DtRow.Item(str)) And intNumDigital(I) > 0 Then
                                     ' Numeric fields with digits set are written only when
                                     ' positive. Zero and negative values leave the cell empty.
@@ -421,6 +426,7 @@ Public Class ReportProjPrice_SSL_1
         tempOption.report = frmSelOption.blnReport
         tempOption.dblprice = frmSelOption.dblPriceNum
         tempOption.isEndTotal = frmSelOption.IsendTotal
+        frmSelOption.Dispose()
         ' Options are saved only when none exist or they differ by Equals. True means they were
         ' saved.
         If objOption Is Nothing OrElse Not objOption.Equals(tempOption) Then
