@@ -76,6 +76,7 @@ Public Class ReportProjPrice_SSL_2
             selDlg.ShowDialog()
             Dim selectedPrice As ArrayList
             selectedPrice = selDlg._selected
+            selDlg.Dispose()
             Dim pb As frmReportPB
             pb = New frmReportPB
             pb.Show()
@@ -85,6 +86,7 @@ Public Class ReportProjPrice_SSL_2
             Dim feeSortID As Integer
             Dim shtIndex As Short
 
+            blnResult = True
             Try
                 With cell
                     shtIndex = beginSheetIndex
@@ -231,6 +233,8 @@ Public Class ReportProjPrice_SSL_2
                 End With
             Catch ex As Exception
                 blnResult = False
+                pb.Close()
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation)
             Finally
                 Try
                     Dim intRow As Integer
@@ -248,16 +252,16 @@ Public Class ReportProjPrice_SSL_2
 
                 End Try
             End Try
+            pb.Close()
+            pb = Nothing
             ' The first block of intRowheadEnd rows on sheet 0 is deleted only when numSheet is
             ' above zero.
             If numSheet > 0 Then
                 cell.DeleteRow(1, intRowheadEnd, 0)
             End If
-            blnResult = True
-            pb.Close()
-            pb = Nothing
             Return blnResult
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         Finally
             _module.UnLockConnection()
         End Try
@@ -282,7 +286,7 @@ Public Class ReportProjPrice_SSL_2
                         s = .GetCellString(col, row, curSheet) & ""
                         Dim OldStr, tmes As String
                         OldStr = s
-                        If InStr(s, "{") > 0 And InStr(s, "}") > 0 And ((InStr(s, "{") > 0) < InStr(s, "}")) Then
+                        If InStr(s, "{") > 0 And InStr(s, "}") > 0 And (InStr(s, "{") < InStr(s, "}")) Then
                             ' Takes only the first {…} token in the cell, so one placeholder per
                             ' cell is replaced. InStr is 1-based, hence the -1: for "单位:{deunit}",
                             ' "{" is at 4 and "}" at 11, giving Substring(3, 8) = "{deunit}".
@@ -308,7 +312,7 @@ Public Class ReportProjPrice_SSL_2
                                 ' the text stays empty.
                                 If strCodeName.Length > 0 Then strCodeName = VB.Right(strCodeName, strCodeName.Length - 1)
                                 s = Replace(s, tmes, strCodeName)
-                            ElseIf tmes = "{DECODEANDNUM}" Then
+                            ElseIf tmes.ToUpper = "{DECODEANDNUM}" Then
                                 Dim strTmp As String
                                 strTmp = "select A.rationcode , B.amount " & " from ProjRation A, ProjPriceAndRation B " & " where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                                 Dim tbGljycl As DataTable
@@ -371,7 +375,7 @@ Public Class ReportProjPrice_SSL_2
                             If dtMemo.DefaultView.Count >= 1 Then
                                 .SetCellString(I, curRow, curSheet, CType(dtMemo.DefaultView(0).Row("memo"), String))
                             End If
-                        ElseIf Not (DtRow(strCol) Is DBNull.Value) Then
+                        ElseIf DtRow.Table.Columns.Contains(strCol) AndAlso Not (DtRow(strCol) Is DBNull.Value) Then
                             If IsNumeric(DtRow(strCol)) And intNumDigital(I) > 0 Then
                                 Dim dec As Decimal
                                 ' Only positive values are written, so zero or negative numbers
@@ -429,6 +433,7 @@ Public Class ReportProjPrice_SSL_2
             formotSet.isEndTotal = .IsendTotal
             objSave = formotSet
         End With
+        tmpOptionForm.Dispose()
 
         ' The options are saved, and True is returned, only when none existed before or the new
         ' options differ from the saved ones.
