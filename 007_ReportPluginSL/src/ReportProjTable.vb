@@ -45,7 +45,6 @@ Public Class ReportProjTable
             If myOption.NotShowEndCode = True Then notPrintZeroItem = -1
 
             Dim ReportInfo As New frmReportPB
-            ReportInfo.Show()
 
             Dim DtSortAndProjName As DataTable
             Dim dtProjTableFixture As DataTable
@@ -60,6 +59,7 @@ Public Class ReportProjTable
                 sqlstr = "exec PR_Report_ProjTableFixture 1,0"
             End If
             dtProjTableFixture = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sqlstr).Tables(0)
+            ReportInfo.Show()
 
             Try
                 With cell
@@ -95,7 +95,7 @@ Public Class ReportProjTable
                         ' "RMB" placeholder.
                         For j = curRow - 2 To curRow
                             tmpStr = .GetCellString(i, j, HeadSheet)
-                            If tmpStr.IndexOf("RMB") > 0 Then
+                            If tmpStr.IndexOf("RMB") >= 0 Then
                                 ' The tolerance is needed because CalcluteUnit is compared as a
                                 ' floating value. A unit of 1 shows "元", and any other unit shows
                                 ' "万元".
@@ -176,7 +176,7 @@ Public Class ReportProjTable
                                 ElseIf (strFiled(i) = "[DECODEANDNUM]") Or (strFiled(i) = "[DECODE]") Then
                                     fillFiledValue = getDeCodeNum(_module, myprojRow, strFiled(i))
                                     .SetCellString(i, LastRowNum, curSheet, fillFiledValue)
-                                Else
+                                ElseIf Len(strFiled(i)) > 2 Then
 
                                     ' Strips the brackets from the field tag, so "[amount]"
                                     ' becomes "amount".
@@ -216,13 +216,14 @@ Public Class ReportProjTable
                 bResult = True
             Catch myex As Exception
                 bResult = False
-
+                ReportInfo.Close()
+                System.Windows.Forms.MessageBox.Show(myex.Message)
             End Try
             ReportInfo.Close()
             ReportInfo = Nothing
             Return bResult
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show(ex.Message)
         Finally
             ' This pairs with LockConnection and runs even when an exception is caught. An
             ' exception caught by the outer handler makes the function return False.
@@ -411,6 +412,7 @@ Public Class ReportProjTable
 
         Dim newOption As New option_report.frm_FBGS
         newOption.NotShowEndCode = myFRM.NotPrintSonCode
+        myFRM.Dispose()
 
         ' The option is saved and True is returned only when none existed or Equals reports a
         ' change. In every other case the function returns False.
