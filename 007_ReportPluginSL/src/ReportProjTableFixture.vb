@@ -56,9 +56,10 @@ Public Class ReportProjTableFixture : Inherits DataAccess.PrjReport.ReportClass.
         Dim dt As DataTable
         Dim intCurSheet As Short
         Dim tableTotal As Decimal
+        Dim frm As frmReportPB = Nothing
         Try
             ' The lock is released in the outer Finally, so it is freed even when writing fails.
-            ' The outer Catch swallows errors, and the function then returns False.
+            ' The outer Catch shows the error, and the function then returns False.
             _module.LockConnection()
 
             ' If no option is saved yet, the format dialog runs first to save one, and the option
@@ -72,7 +73,7 @@ Public Class ReportProjTableFixture : Inherits DataAccess.PrjReport.ReportClass.
             frmOption = CType(objOption, frm_FBGS)
 
             nodecode = CInt(frmOption.NotShowEndCode)
-            Dim frm As New frmReportPB
+            frm = New frmReportPB
             frm.Show()
 
             '1、概算表
@@ -103,7 +104,7 @@ Public Class ReportProjTableFixture : Inherits DataAccess.PrjReport.ReportClass.
                             ' In the header rows just above the data, RMB becomes 元 when the
                             ' calculation unit is 1 and 万元 otherwise. The tolerance allows for a
                             ' floating-point unit.
-                            If strValue.IndexOf("RMB") > 0 Then
+                            If strValue.IndexOf("RMB") >= 0 Then
                                 If Math.Abs(_module.m_PrjProperty.CalcluteUnit - 1) < 0.00001 Then
                                     strValue = strValue.Replace("RMB", "元")
                                 Else
@@ -172,7 +173,7 @@ Public Class ReportProjTableFixture : Inherits DataAccess.PrjReport.ReportClass.
                                 ElseIf StrFiled(icol) = "[DECODEANDNUM]" Or StrFiled(icol) = "[DECODE]" Then
                                     strTableColName = getDeCodeNum(_module, datarowdetail, StrFiled(icol))
                                     .SetCellString(icol, SheetTotalRow, CInt(intCurSheet), strTableColName)
-                                Else
+                                ElseIf Len(StrFiled(icol)) > 2 Then
                                     Dim StrColName As String
                                     ' A field marker "[name]" names a column, so "[amount]" reads
                                     ' column "amount".
@@ -209,6 +210,8 @@ Public Class ReportProjTableFixture : Inherits DataAccess.PrjReport.ReportClass.
                 WriteWorkSheet = True
             Catch ee As Exception
                 WriteWorkSheet = False
+                frm.Close()
+                MessageBox.Show(ee.Message)
             Finally
 
             End Try
@@ -216,7 +219,8 @@ Public Class ReportProjTableFixture : Inherits DataAccess.PrjReport.ReportClass.
             frm.Close()
             frm = Nothing
         Catch ex As Exception
-
+            If frm IsNot Nothing Then frm.Close()
+            MessageBox.Show(ex.Message)
         Finally
             _module.UnLockConnection()
         End Try
@@ -452,7 +456,7 @@ Public Class ReportProjTableFixture : Inherits DataAccess.PrjReport.ReportClass.
         Dim objNewOption As Object
         objNewOption = newoption
 
-
+        frmOption.Dispose()
         frmOption = Nothing
 
         If objOption Is Nothing Then
