@@ -27,6 +27,7 @@ Public Class ReportProjTableMMFixture
         End Get
     End Property
     Public Overrides Function WriteWorkSheet(ByVal cell As AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
+        Dim pb As frmReportPB = Nothing
         Try
             Me._module.LockConnection()
             Dim option_Rpt As option_report.frm_FBGS
@@ -42,7 +43,7 @@ Public Class ReportProjTableMMFixture
             option_Rpt = CType(theObj, option_report.frm_FBGS)
             ' A nonzero NotShowEndCode passes 0 instead of 1 as the procedure's second argument.
             Dim beginRC As Int32 = CInt(option_Rpt.NotShowEndCode)
-            Dim pb As New frmReportPB
+            pb = New frmReportPB
             pb.Show()
 
             Dim strsqlsub As String = "SELECT sortID, sortcode,sortname ,SortTotal,SortFixtureTotal  FROM ProjTableSort where sortid=3"
@@ -75,9 +76,7 @@ Public Class ReportProjTableMMFixture
                             tmp = .GetCellString(i, j, CurSheet)
 
                             ' The three header rows that end at the data offset row are searched.
-                            ' A label that starts with "RMB" at position 0 is not replaced,
-                            ' because the match must come after position 0.
-                            If tmp.IndexOf("RMB") > 0 Then
+                            If tmp.IndexOf("RMB") >= 0 Then
                                 ' CalcluteUnit is compared with a tolerance. A value of 1 means
                                 ' yuan, and any other value means ten-thousand yuan.
                                 If Math.Abs(Me._module.m_PrjProperty.CalcluteUnit - 1) < 0.00001 Then
@@ -154,7 +153,7 @@ Public Class ReportProjTableMMFixture
                                     Dim strValue As String
                                     strValue = getDeCodeNum(Me._module, dtRow, strTitle(j))
                                     cell.SetCellString(j, DataStartRow, CurSheet, strValue)
-                                Else
+                                ElseIf Len(strTitle(j)) > 2 Then
                                     Dim key As String
                                     ' A title token such as "[SortTotal]" gives the column name
                                     ' "SortTotal" once the brackets are stripped.
@@ -193,14 +192,18 @@ Public Class ReportProjTableMMFixture
                 End With
                 blnRet = True
             Catch ex As Exception
-                ' A failure while filling returns False, and the progress form is still closed.
+                ' A failure while filling returns False, and the progress form is closed before the
+                ' message.
                 blnRet = False
+                pb.Close()
+                MessageBox.Show(ex.Message)
             End Try
             pb.Close()
             pb = Nothing
             Return blnRet
         Catch ex As Exception
-
+            If pb IsNot Nothing Then pb.Close()
+            MessageBox.Show(ex.Message)
         Finally
             ' The connection locked at the start is always released here.
             Me._module.UnLockConnection()
@@ -399,6 +402,7 @@ Public Class ReportProjTableMMFixture
             ret.NotShowEndCode = frm.NotPrintSonCode
             srp2 = ret
         End With
+        frm.Dispose()
 
         If theObj Is Nothing OrElse theObj.Equals(srp2) = False Then
             MyBase.SaveOption(srp2)
