@@ -49,7 +49,6 @@ Public Class ReportProjtemp
             intNotPrintSonCode = CType(frmfbgs.NotShowEndCode, Integer)
 
             Dim frm As New frmReportPB()
-            frm.Show()
             strSql = "SELECT sortID, sortcode,sortname ,SortTotal,SortFixtureTotal  FROM ProjTableSort where sortid=4 "
             dt = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, strSql).Tables(0)
 
@@ -62,6 +61,7 @@ Public Class ReportProjtemp
             Dim dtSheetFujian As DataTable
             dtSheetFujian = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sql1).Tables(0)
 
+            frm.Show()
             Try
                 With cell
                     Dim curRow As Integer
@@ -91,9 +91,7 @@ Public Class ReportProjtemp
                         ' count. The unit scan reads that row and the two rows above it.
                         For j As Integer = ColCount - 2 To ColCount
                             SongSheji = .GetCellString(i, j, curSheet)
-                            ' Only text where "RMB" comes after the first character is replaced,
-                            ' so a cell that starts with "RMB" is left unchanged.
-                            If SongSheji.IndexOf("RMB") > 0 Then
+                            If SongSheji.IndexOf("RMB") >= 0 Then
                                 ' A calculation unit of 1 prints amounts in 元; any other unit
                                 ' prints them in 万元.
                                 If Math.Abs(_module.m_PrjProperty.CalcluteUnit - 1) < 0.00001 Then
@@ -171,7 +169,7 @@ Public Class ReportProjtemp
                                     bb = getDeCodeNum(_module, ItemRow, strFiled(i))
                                     .SetCellString(i, intTempRow, curSheet, bb)
 
-                                Else
+                                ElseIf Len(strFiled(i)) > 2 Then
                                     Dim tmp As String
                                     Dim cellValue As String
                                     ' The field tag keeps its column name between the brackets, so
@@ -212,6 +210,8 @@ Public Class ReportProjtemp
                 End With
                 Return True
             Catch ex As Exception
+                frm.Close()
+                MessageBox.Show(ex.Message)
                 Return False
             Finally
                 '记得关闭的哦
@@ -219,6 +219,7 @@ Public Class ReportProjtemp
                 frm = Nothing
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         Finally
             _module.UnLockConnection()
         End Try
@@ -322,7 +323,7 @@ Public Class ReportProjtemp
                 Next
             End With
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Function
@@ -422,6 +423,7 @@ Public Class ReportProjtemp
 
         Dim s As New option_report.frm_FBGS
         s.NotShowEndCode = frm.NotPrintSonCode
+        frm.Dispose()
         Dim r As Object = s
 
         If v Is Nothing OrElse Not v.Equals(r) Then
