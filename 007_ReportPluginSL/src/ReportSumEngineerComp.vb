@@ -29,6 +29,7 @@ Public Class ReportSumEngineerComp
     End Property
     Public Overrides Function WriteWorkSheet(cell As AxCELL50Lib.AxCell, beginSheetIndex As Integer,
                                              endSheetIndex As Integer) As Boolean
+        Dim pb As frmReportPB = Nothing
         Try
             ' #T is a session temp table, so creating, filling, reading and dropping it must
             ' all happen on the same connection. The lock is held until the outer Finally.
@@ -44,7 +45,7 @@ Public Class ReportSumEngineerComp
             ' CInt rounds to the nearest whole number, with halves going to even. A stored
             ' 30.5 becomes 30 and 31.5 becomes 32.
             Dim perengprice As Integer = CInt(objval.num)
-            Dim pb As New frmReportPB()
+            pb = New frmReportPB()
             pb.Show()
             pb.setPB(5, 0)
 
@@ -140,7 +141,7 @@ Public Class ReportSumEngineerComp
                             If usercol(1) & "" = "[1]" And i = 1 Then
                                 .SetCellString(1, asa, beg, CStr(asa - headbottom + 1))
 
-                            Else
+                            ElseIf Len(usercol(i)) > 2 Then
                                 ' Template column tags are field names in square brackets.
                                 ' Stripping the first and last character gives the DataRow
                                 ' column name.
@@ -171,6 +172,8 @@ Public Class ReportSumEngineerComp
                 End With
                 Return True
             Catch ex As Exception
+                pb.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             Finally
                 pb.Close()
@@ -185,7 +188,8 @@ Public Class ReportSumEngineerComp
             End Try
 
         Catch ex As Exception
-
+            If pb IsNot Nothing Then pb.Close()
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             Try
                 VbLibrary.DataLayer.SqlHelper.ExecuteNonQuery(_module.Connection, CommandType.Text, "drop table #T")
@@ -347,6 +351,7 @@ Public Class ReportSumEngineerComp
         frm.ShowDialog()
         Dim newobj As New option_report.frm_CompFee
         newobj.num = frm.num
+        frm.Dispose()
 
         Dim res As Boolean
         ' The comparison uses the option type's Equals. Saving happens only on the first run
@@ -412,6 +417,7 @@ Public Class ReportsecondMaterial
         frm.ShowDialog()
         Dim newobj As New option_report.frm_SecondMaterial
         newobj.PrintType = frm.SecondMaterialType
+        frm.Dispose()
 
         Dim res As Boolean
         If obj Is Nothing OrElse obj.Equals(newobj) = False Then
@@ -519,7 +525,7 @@ Public Class ReportsecondMaterial
                             '是第一列，赋值序号为自然序号
                             If usercol(1) & "" = "[1]" And i = 1 Then
                                 .SetCellString(1, maxbottomrow, beg, CStr(maxbottomrow - headbottom + 1))
-                            Else
+                            ElseIf Len(usercol(i)) > 2 Then
                                 Dim columnname As String = usercol(i).Substring(1, usercol(i).Length - 2)
                                 If row(columnname) Is DBNull.Value = False Then
                                     If IsNumeric(row(columnname)) = True And userwidth(i) > 0 Then
@@ -545,13 +551,13 @@ Public Class ReportsecondMaterial
             Catch ex As Exception
                 MessageBox.Show("材料单价表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, _
                                 MessageBoxIcon.Error)
-                Return True
+                Return False
             Finally
 
             End Try
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection() '解锁
         End Try
