@@ -106,7 +106,7 @@ Public Class ReportAllGys02
                             ' The currency marker follows the project unit. A CalcluteUnit within
                             ' 0.00001 of 1 gives 元, and any other value gives 万元. The {ItemName}
                             ' placeholder is only replaced in cells with no currency marker.
-                            If strTmp.IndexOf("RMB") > 0 Then
+                            If strTmp.IndexOf("RMB") >= 0 Then
                                 If Math.Abs(_module.m_PrjProperty.CalcluteUnit - 1) < 0.00001 Then
                                     strTmp = strTmp.Replace("RMB", "元")
                                 Else
@@ -155,12 +155,12 @@ Public Class ReportAllGys02
                             ' iHeadBottomLvl + 1.
                             If (CStr(tbl_info(1) & "") = "[1]" And i = 1) Then
                                 .SetCellString(1, RowCount, sheetIndex, CStr(RowCount - iHeadBottomLvl + 1))
-                            Else
+                            ElseIf Len(tbl_info(i)) > 2 Then
                                 ' tbl_info entries are bracketed column keys, and the first and
-                                ' last characters are stripped, so "[code]" becomes "code". Each
-                                ' entry needs at least two characters and must name a column of
-                                ' the result row. Otherwise the row lookup throws and the outer
-                                ' handler ends the fill.
+                                ' last characters are stripped, so "[code]" becomes "code". Shorter
+                                ' entries are skipped. A key that names no column of the result
+                                ' row makes the row lookup throw, and the outer handler ends the
+                                ' fill.
                                 Dim strKey As String = tbl_info(i).Substring(1, tbl_info(i).Length - 2)
                                 If theDataRow(strKey) IsNot DBNull.Value Then
                                     ' Numeric values in columns with decimals are rounded through
@@ -210,16 +210,16 @@ Public Class ReportAllGys02
                 End With
                 Return True
             Catch ex As Exception
-                ' The error message is shown and True is still returned, so the caller gets the
-                ' same result as a completed fill.
+                ' The error message is shown and False is returned.
                 MessageBox.Show("总概算表生成过程中出现了错误！" & vbCr & "请检查资金流部分是计算完毕。", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return True
+                Return False
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Runs on every exit path, including the Return inside the inner Try, so the lock
             ' taken at the start is always released. An exception outside the inner Try is
-            ' swallowed, and the function then returns False.
+            ' shown in a message, and the function then returns False.
             _module.UnLockConnection()
         End Try
     End Function
@@ -257,6 +257,7 @@ Public Class ReportAllGys02
             allGysSet.Level = frmLvl.Level
             newSet = allGysSet
         End With
+        frmLvl.Dispose()
         ' Saves and reports a change only when nothing was stored before or the new settings
         ' differ by Equals. The dialog values are read back however the dialog was closed.
         If tempObj Is Nothing OrElse Not tempObj.Equals(newSet) Then
@@ -365,7 +366,7 @@ Public Class ReportAllGys01
                         ' a cell is written back only when it held the marker.
                         For j = iHeadBottomLvl - 2 To iHeadBottomLvl
                             strTmp = .GetCellString(i, j, sheetIndex)
-                            If strTmp.IndexOf("RMB") > 0 Then
+                            If strTmp.IndexOf("RMB") >= 0 Then
                                 If Math.Abs(_module.m_PrjProperty.CalcluteUnit - 1) < 0.00001 Then
                                     strTmp = strTmp.Replace("RMB", "元")
                                 Else
@@ -397,7 +398,7 @@ Public Class ReportAllGys01
                         For i = 1 To .GetCols(sheetIndex) - 1
                             If (CStr(tbl_info(1) & "") = "[1]" And i = 1) Then
                                 .SetCellString(1, RowCount, sheetIndex, CStr(RowCount - iHeadBottomLvl + 1))
-                            Else
+                            ElseIf Len(tbl_info(i)) > 2 Then
                                 Dim strKey As String = tbl_info(i).Substring(1, tbl_info(i).Length - 2)
                                 If theDataRow(strKey) IsNot DBNull.Value Then
                                     If IsNumeric(theDataRow(strKey)) And Column_Decimals(i) > 0 Then
@@ -422,9 +423,10 @@ Public Class ReportAllGys01
                 Return True
             Catch ex As Exception
                 MessageBox.Show("总概算表生成过程中出现了错误！" & vbCr & "请检查资金流部分是计算完毕。", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return True
+                Return False
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
@@ -457,6 +459,7 @@ Public Class ReportAllGys01
             allGysSet.Level = frmLvl.Level
             newSet = allGysSet
         End With
+        frmLvl.Dispose()
         If tempObj Is Nothing OrElse Not tempObj.Equals(newSet) Then
             Me.SaveOption(newSet)
             Return True
@@ -533,6 +536,7 @@ Public Class ReportAllGys
             allGysSet.oJD = .LevelJD
             newSet = allGysSet
         End With
+        AllGys.Dispose()
         If tempObj Is Nothing OrElse Not tempObj.Equals(newSet) Then
             Me.SaveOption(newSet)
             Return True
@@ -607,7 +611,7 @@ Public Class ReportAllGys
                     For i = 1 To .GetCols(sheetIndex) - 1
                         For j = iHeadBottomLvl - 2 To iHeadBottomLvl
                             strTmp = .GetCellString(i, j, sheetIndex)
-                            If strTmp.IndexOf("RMB") > 0 Then
+                            If strTmp.IndexOf("RMB") >= 0 Then
                                 If Math.Abs(_module.m_PrjProperty.CalcluteUnit - 1) < 0.00001 Then
                                     strTmp = strTmp.Replace("RMB", "元")
                                 Else
@@ -641,7 +645,7 @@ Public Class ReportAllGys
                         For i = 1 To .GetCols(sheetIndex) - 1
                             If (CStr(tbl_info(1) & "") = "[1]" And i = 1) Then
                                 .SetCellString(1, RowCount, sheetIndex, CStr(RowCount - iHeadBottomLvl + 1))
-                            Else
+                            ElseIf Len(tbl_info(i)) > 2 Then
                                 Dim strKey As String = tbl_info(i).Substring(1, tbl_info(i).Length - 2)
                                 If theDataRow(strKey) IsNot DBNull.Value Then
                                     If IsNumeric(theDataRow(strKey)) And Column_Decimals(i) > 0 Then
@@ -666,9 +670,10 @@ Public Class ReportAllGys
                 Return True
             Catch ex As Exception
                 MessageBox.Show("总概算表生成过程中出现了错误！" & vbCr & "请检查资金流部分是计算完毕。", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                Return True
+                Return False
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()
         End Try
