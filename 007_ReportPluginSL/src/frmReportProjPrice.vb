@@ -21,6 +21,7 @@ Public Class frmReportProjPrice
 
     Public Sub loadSet()
         '载入设置
+        Me.CheckBox1.Checked = Me.blnReport
         Me.CheckBox2.Checked = Me.blnDEunit
         ' nupDbl allows 1 to 10; a value outside that throws.
         Me.nupDbl.Value = Me.dblPriceNum
@@ -45,6 +46,7 @@ Public Class frmReportProjPrice
         _frmPriceDiffSet.ShowDialog()
         ' Read again after the dialog closes to pick up its edits.
         Me.strPriceDiffFee = _frmPriceDiffSet.strSetup
+        _frmPriceDiffSet.Dispose()
     End Sub
     Public Property _strPriceDiffFee() As String
         Get
