@@ -111,7 +111,7 @@ Public Class frmSumGljSetup
                 Next
             End With
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
         setDetailColWith()
         System.Windows.Forms.Cursor.Current = Cursors.Default
@@ -125,10 +125,11 @@ Public Class frmSumGljSetup
 
     Private Sub c1Sort_AfterRowColChange(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RangeEventArgs) Handles c1Sort.AfterRowColChange
         With c1Sort
-            If .Row > 0 Then
+            If .Row >= 0 Then
                 lblGlj.Text = "【" & .GetData(.Row, 0) & "】人材机列表："
+            Else
+                lblGlj.Text = ""
             End If
-            lblGlj.Text = ""
         End With
 
         ' Clearing the key fires txtKey_TextChanged when the text was not empty. loadGlj must run
@@ -258,8 +259,19 @@ Public Class frmSumGljSetup
     End Sub
 
     Private Sub txtKey_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtKey.TextChanged
-        ' Only the pick list is reloaded here. The rows in c1Sel are left as they are.
+        ' Only the pick list is reloaded here. The rows in c1Sel are left as they are, and their
+        ' items are dropped from the reloaded pick list.
         loadGlj()
+        Dim b As Int32
+        Dim j As Int32
+        For b = c1Detail.Rows.Count - 1 To 1 Step -1
+            For j = 1 To c1Sel.Rows.Count - 1
+                If Trim(c1Detail.GetData(b, 1) & "") = Trim(c1Sel.GetData(j, 1) & "") Then
+                    c1Detail.RemoveItem(b)
+                    Exit For
+                End If
+            Next
+        Next
     End Sub
 
     Private Sub c1Detail_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles c1Detail.DoubleClick, btnC1Sel.Click
@@ -269,6 +281,7 @@ Public Class frmSumGljSetup
             Dim i As Int32
             Dim b As Int16
             With c1Detail
+                If .Row < 1 Then Exit Sub
                 c1Sel.Rows.Add()
                 For i = 0 To .Cols.Count - 1
                     c1Sel.SetData(c1Sel.Rows.Count - 1, i, .GetData(.Row, i))
