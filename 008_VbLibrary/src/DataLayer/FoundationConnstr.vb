@@ -133,6 +133,7 @@ Public NotInheritable Class FoundationConnstr
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message)
         Finally
             con.Close()
         End Try
@@ -160,19 +161,27 @@ Public NotInheritable Class FoundationConnstr
         '----初始化数据库,返回错误
         Dim r As DbConnetError = DbConnetError.Ok
         Dim ok As Boolean = True
+        Dim isLocalServer As Boolean = False
         If sqlServerName Is Nothing OrElse sqlServerName.Length = 0 OrElse sqlServerName.Equals("本机") OrElse sqlServerName.ToUpper = "(LOCAL)" OrElse sqlServerName.ToUpper = "LOCALHOST" OrElse sqlServerName = "." Then
             sqlServerName = "."
-            m_IsLocal = True
+            isLocalServer = True
         End If
         If sqlServerName.ToUpper.Equals("本机\SQLKIYUN") OrElse sqlServerName.ToUpper = "(LOCAL)\SQLKIYUN" OrElse sqlServerName.ToUpper = "LOCALHOST\SQLKIYUN" OrElse sqlServerName.ToUpper = ".\SQLKIYUN" Then
 
             sqlServerName = ".\SQLKIYUN"
-            m_IsLocal = True
+            isLocalServer = True
         End If
 
         '如果sqlserver服务没有启动,将其启动
         Try
-            Dim sc As New ServiceController("MSSQLSERVER", sqlServerName)
+            Dim svcMachine As String = sqlServerName
+            Dim svcName As String = "MSSQLSERVER"
+            Dim slash As Integer = sqlServerName.IndexOf("\"c)
+            If slash >= 0 Then
+                svcMachine = sqlServerName.Substring(0, slash)
+                svcName = "MSSQL$" & sqlServerName.Substring(slash + 1)
+            End If
+            Dim sc As New ServiceController(svcName, svcMachine)
             If sc.Status <> ServiceControllerStatus.Running Then
                 sc.Start()
                 System.Threading.Thread.Sleep(3000)
@@ -183,7 +192,7 @@ Public NotInheritable Class FoundationConnstr
         If sqlUser Is Nothing OrElse sqlUser.Length = 0 Then
             strCon = String.Format("Server={0}; Database={1}; Integrated Security=SSPI; Pooling=false  ;Connect Timeout=100 ", sqlServerName, dbBaseName)
         Else
-            strCon = String.Format("Server={0}; Database={1}; User Id={2}; Password={3}; Pooling=false  ;Connect Timeout=100 ", sqlServerName, dbBaseName, sqlUser, sqlPW)
+            strCon = String.Format("Server={0}; Database={1}; User Id={2}; Password={3}; Pooling=false  ;Connect Timeout=100 ", sqlServerName, dbBaseName, QuoteConnValue(sqlUser), QuoteConnValue(sqlPW))
         End If
 
         Dim cc As SqlConnection = New SqlConnection(strCon)
@@ -212,8 +221,13 @@ Public NotInheritable Class FoundationConnstr
             m_SqlPassWord = sqlPW
             m_BaseName = sqlServerName
             m_BasicConnstr = strCon
+            m_IsLocal = isLocalServer
         End If
         Return r
+    End Function
+    Private Shared Function QuoteConnValue(ByVal s As String) As String
+        If s Is Nothing Then s = ""
+        Return "'" & s.Trim().Replace("'", "''") & "'"
     End Function
     Public Shared Property IsS As Boolean
 
