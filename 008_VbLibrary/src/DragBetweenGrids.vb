@@ -128,6 +128,7 @@ Public Class DragBetweenGrids
                 Dim m_data As New DataObject(m_Key, Me)
 
                 m_From.DoDragDrop(m_data, DragDropEffects.Copy Or DragDropEffects.Move)
+                ClearDragInfo()
             End If
         End If
     End Sub
