@@ -25,12 +25,14 @@ Public Class FormatBool
         Dim l As Integer = theformat.Length
         If theformat.StartsWith("I") Then 'head only
             If arg Is Nothing Then
-                Return arg.ToString
+                Return String.Format("{0}", arg)
             End If
         Else
             If TypeOf arg Is IFormattable Then
-                ' result is still Nothing here, so the value gets its general format.
-                Return CType(arg, IFormattable).ToString(result, provider)
+                ' The requested format is passed on to the value.
+                Return CType(arg, IFormattable).ToString(theformat, provider)
+            ElseIf arg IsNot Nothing AndAlso Not TypeOf arg Is Boolean Then
+                Return arg.ToString
             End If
         End If
         If CType(arg, Boolean) Then 'True
