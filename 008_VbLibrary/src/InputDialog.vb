@@ -64,7 +64,7 @@ Public Class GetInput
         Else
             ' For example, 2.5 becomes "2.50000000" and then "2.5", and 3 becomes "3.00000000" and
             ' then "3". Digits past eight decimals are rounded off.
-            Dim str As String = defaultValue.ToString("#.00000000")
+            Dim str As String = defaultValue.ToString("0.00000000")
             m_dlg.TextBoxInput.Text = str.TrimEnd("0"c).TrimEnd("."c)
         End If
         Dim v As Double = Double.NaN

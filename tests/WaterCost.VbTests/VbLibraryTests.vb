@@ -159,6 +159,18 @@ Public Class VbLibraryTests
         Assert.Equal("input:", seen(2))
     End Sub
 
+    ' GetInputDouble shows a default of 0 as "0".
+    <Fact>
+    Public Sub InputDialogShowsAZeroDefault()
+        Dim shown As String = Nothing
+        RunUi(Sub() GetInput.GetInputDouble("输入", "系数", 0),
+              Sub(f)
+                  shown = Find(Of TextBox)(f, "TextBoxInput").Text
+                  Find(Of Button)(f, "ButtonCancel").PerformClick()
+              End Sub)
+        Assert.Equal("0", shown)
+    End Sub
+
     ' The About box reads the user id from the dongle; without a key the user id stays blank
     ' while the product name and project version are shown.
     <Fact>
