@@ -511,9 +511,10 @@ Public Class ItemUserDlg
     Private Sub ButtonAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonAdd.Click
         ' The add dialog gets both the data object and this form; passing Me lets it call the
         ' public AddRow.
-        Dim aItemUserDlg As New AddItemUser(m_data, Me)
+        Using aItemUserDlg As New AddItemUser(m_data, Me)
 
-        aItemUserDlg.ShowDialog()
+            aItemUserDlg.ShowDialog()
+        End Using
     End Sub
     Private Sub ButtonDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonDelete.Click
         Dim UserName As String
