@@ -55,7 +55,7 @@ Public Class NewSysUserDlg
 
     Private Sub CheckBoxCheck_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBoxCheck.CheckedChanged
         ' Audit excludes the other two options. Unchecking them re-enters NewItemCheck_Click,
-        ' which does nothing while both are clear.
+        ' which acts only when the box that changed is ticked.
         If (Me.CheckBoxCheck.Checked) Then
             Me.CheckBoxChangePass.Checked = False
             Me.CheckBoxNewItem.Checked = False
@@ -63,7 +63,7 @@ Public Class NewSysUserDlg
     End Sub
 
     Private Sub NewItemCheck_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBoxChangePass.CheckStateChanged, CheckBoxNewItem.CheckedChanged
-        If (Me.CheckBoxChangePass.Checked Or Me.CheckBoxNewItem.Checked) Then
+        If (CType(sender, CheckBox).Checked) Then
             Me.CheckBoxCheck.Checked = False
         End If
     End Sub
