@@ -106,7 +106,30 @@ Public Class OpenSqlDirDialog
 		Dim key As String = "ItemDir"
 		Me.LabelOldDir.Text = DBUtility.GetOption(key)
 		Try
-			TreeViewFile.SelectedNode.Text = Me.LabelOldDir.Text
+			Dim found As TreeNode = Nothing
+			Dim nodes As TreeNodeCollection = TreeViewFile.Nodes
+			Dim matched As Boolean = True
+			For Each part As String In Me.LabelOldDir.Text.Split("\"c)
+				If part.Length > 0 Then
+					If Not found Is Nothing Then
+						found.Expand()
+						nodes = found.Nodes
+					End If
+					Dim child As TreeNode = Nothing
+					For Each n As TreeNode In nodes
+						If String.Compare(n.Text, part, True) = 0 Then
+							child = n
+							Exit For
+						End If
+					Next
+					If child Is Nothing Then
+						matched = False
+						Exit For
+					End If
+					found = child
+				End If
+			Next
+			If matched AndAlso Not found Is Nothing Then TreeViewFile.SelectedNode = found
 		Catch ex As Exception
 
 		End Try
