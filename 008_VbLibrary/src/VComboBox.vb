@@ -105,6 +105,7 @@ Public Class VComboBox
     Public Function ValidateSetData(ByVal row As DataRow) As Boolean Implements IRowControl.ValidateSetData
         ' ToString turns DBNull into an empty box.
         Me.Text = row(m_RowIndex).ToString()
+        Return True
     End Function
 
 #End Region
@@ -136,12 +137,12 @@ Public Class VComboBox
     Public Sub C1EditorInitialize(ByVal value As Object, ByVal editorAttributes As System.Collections.IDictionary) Implements C1.Win.IC1EmbeddedEditor.C1EditorInitialize
         m_OldValue = value
         ' The value's type picks the mode: Int32 switches to map mode, anything else is shown as
-        ' text. value must not be Nothing.
+        ' text. Nothing is shown as an empty box.
         If TypeOf value Is Int32 Then
             Me.SelectedIndex = CType(value, Integer) - 1
             m_WorkInMap = True
         Else
-            Me.Text = value.ToString()
+            Me.Text = Convert.ToString(value)
             m_WorkInMap = False
         End If
         Me.BackColor = CType(editorAttributes("BackColor"), Color)
@@ -166,7 +167,7 @@ Public Class VComboBox
             Me.SelectedIndex = CType(value, Integer) - 1
             m_WorkInMap = True
         Else
-            Me.Text = value.ToString()
+            Me.Text = Convert.ToString(value)
             m_WorkInMap = False
         End If
     End Sub
