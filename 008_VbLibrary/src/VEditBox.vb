@@ -265,9 +265,8 @@ Public Class VEditBox
     ''' <param name="row">value类型可以是字符串</param>
     Public Function ValidateSetData(ByVal row As DataRow) As Boolean Implements IRowControl.ValidateSetData
         If m_DataType = DataTypeEnum.text Then
-            ' DirectCast needs a String field; DBNull or any other type throws
-            ' InvalidCastException.
-            Me.Text = DirectCast(row(m_RowIndex), String)
+            ' The field is shown through ToString; a DBNull field shows as empty text.
+            Me.Text = row(m_RowIndex).ToString()
 
         ElseIf m_DataType = DataTypeEnum.numeric Then
             Dim formatInfo As System.Globalization.NumberFormatInfo = New System.Globalization.NumberFormatInfo
@@ -278,7 +277,7 @@ Public Class VEditBox
         ElseIf m_DataType = DataTypeEnum.int Then
             Me.Text = row(m_RowIndex).ToString()
         End If
-
+        Return True
     End Function
 
 #End Region
@@ -296,20 +295,22 @@ Public Class VEditBox
 
     Public Function C1EditorGetValue() As Object Implements C1.Win.IC1EmbeddedEditor.C1EditorGetValue
         ' Text type returns trimmed text. Int and numeric text must parse under the current
-        ' culture, so an empty box throws FormatException here.
+        ' culture; an empty box gives 0, as in ValidateGetData.
         If m_DataType = DataTypeEnum.text Then
             Return Me.Text.Trim()
         ElseIf m_DataType = DataTypeEnum.int Then
+            If Me.Text.Trim.Length = 0 Then Return 0
             Return Integer.Parse(Me.Text)
         ElseIf m_DataType = DataTypeEnum.numeric Then
+            If Me.Text.Trim.Length = 0 Then Return 0D
             Return Decimal.Parse(Me.Text)
         End If
     End Function
 
     Public Sub C1EditorInitialize(ByVal value As Object, ByVal editorAttributes As System.Collections.IDictionary) Implements C1.Win.IC1EmbeddedEditor.C1EditorInitialize
-        Me.Text = value.ToString()
+        Me.Text = Convert.ToString(value)
         ' Saved so Escape can restore the text shown when editing started.
-        m_OldValue = value.ToString()
+        m_OldValue = Convert.ToString(value)
         Me.BackColor = CType(editorAttributes("BackColor"), Color)
         Me.ForeColor = CType(editorAttributes("ForeColor"), Color)
     End Sub
@@ -330,10 +331,10 @@ Public Class VEditBox
         ' Only a text box with a prefix takes the value here, with the prefix added once; other
         ' types keep their current text.
         If m_DataType = DataTypeEnum.text And m_Prefix <> " "c Then
-            If value.ToString.StartsWith(m_Prefix) Then
-                Me.Text = value.ToString
+            If Convert.ToString(value).StartsWith(m_Prefix) Then
+                Me.Text = Convert.ToString(value)
             Else
-                Me.Text = m_Prefix & value.ToString()
+                Me.Text = m_Prefix & Convert.ToString(value)
             End If
         End If
     End Sub
@@ -343,7 +344,7 @@ Public Class VEditBox
     End Sub
 
     Public Function C1EditorValueIsValid() As Boolean Implements C1.Win.IC1EmbeddedEditor.C1EditorValueIsValid
-        Return Me.Text.StartsWith(m_Prefix)
+        Return m_Prefix = " "c OrElse Me.Text.StartsWith(m_Prefix)
     End Function
 
 #End Region
