@@ -236,7 +236,7 @@ Public Class WinUtility
             Next
             grid.Rows.Count = 1
             Dim index As Integer = 1
-            Dim rowvalues(schemeTable.Columns.Count - 1) As Object
+            Dim rowvalues(reader.FieldCount - 1) As Object
             Dim row As C1.Win.C1FlexGrid.Row
             While reader.Read
                 reader.GetValues(rowvalues)
@@ -249,8 +249,8 @@ Public Class WinUtility
             Next
         Finally
             reader.Close()
+            grid.Redraw = True
         End Try
-        grid.Redraw = True
     End Sub
 
     ''' <summary>
@@ -271,8 +271,8 @@ Public Class WinUtility
             End While
         Finally
             reader.Close()
+            grid.Redraw = True
         End Try
-        grid.Redraw = True
     End Sub
 
     ''' <summary>
@@ -293,7 +293,7 @@ Public Class WinUtility
             grid.Rows.Count = 1
             grid.Tree.Column = treeCol + 1
             Dim index As Integer = 1
-            Dim rowvalues(schemeTable.Columns.Count - 1) As Object
+            Dim rowvalues(reader.FieldCount - 1) As Object
             Dim row As C1.Win.C1FlexGrid.Row
             While reader.Read
                 reader.GetValues(rowvalues)
