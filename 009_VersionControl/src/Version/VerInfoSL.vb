@@ -3337,8 +3337,7 @@ Namespace Version
             Dim tr As SqlTransaction = con.BeginTransaction()
             Try
                 ' curver is matched as exact text against the FoundationVer strings. A value that
-                ' matches no case runs no step, yet it is still overwritten with FoundationVerNew
-                ' after the commit.
+                ' matches no case runs no step and returns before the FVer write, so it is kept.
                 Select Case curver
                     ' An empty FVer means no recorded version. The chain starts at
                     ' UpdateFTo200802, which runs no script, and goes on through UpdateFTo201606.
@@ -3456,11 +3455,15 @@ Namespace Version
                     Case FoundationVerNew
 
                         Return
+                    Case Else
+                        Return
                 End Select
+                tr.Commit()
             Catch ex As Exception
                 tr.Rollback()
+                Throw
             Finally
-                tr.Commit()
+                con.Close()
             End Try
             con.Close()
             ' FVer is written after the transaction ends, on a connection opened from the string.
