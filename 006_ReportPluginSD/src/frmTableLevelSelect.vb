@@ -16,7 +16,9 @@ Partial Public Class frmTableLevelSelect
     End Sub
 
     Public Sub loadSet(ByVal o As Boolean, ByVal _Level As Integer)
-        ' Throws if _Level is outside 0 to 6.
+        ' Throws if _Level is outside 0 to 6. Cancel gives back the values loaded here.
         CmbLevel.SelectedIndex = _Level
+        blnPrintSon = o
+        Level = _Level
     End Sub
 End Class
