@@ -135,7 +135,7 @@ namespace ZalbeRex
 			{
 				connectionstr =
 					string.Format("Server={0}; Database={1}; User Id={2}; Password={3}; Pooling=false  ;Connect Timeout=3000"
-					, FoundationConnstr.SqlServName, dbName, FoundationConnstr.SqlUserName, FoundationConnstr.SqlPassWord);
+					, FoundationConnstr.SqlServName, dbName, FoundationConnstr.QuoteConnValue(FoundationConnstr.SqlUserName), FoundationConnstr.QuoteConnValue(FoundationConnstr.SqlPassWord));
 			}
 
 			// The connection is opened once here and kept for the life of the object. The

@@ -225,7 +225,7 @@ Public NotInheritable Class FoundationConnstr
         End If
         Return r
     End Function
-    Private Shared Function QuoteConnValue(ByVal s As String) As String
+    Public Shared Function QuoteConnValue(ByVal s As String) As String
         If s Is Nothing Then s = ""
         Return "'" & s.Trim().Replace("'", "''") & "'"
     End Function
