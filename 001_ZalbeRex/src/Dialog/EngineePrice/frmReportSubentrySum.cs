@@ -168,10 +168,10 @@ namespace ZalbeRex.Dialog.EngineePrice
 				? ",单价,人工费,材料费,机械使用费,其他直接费,现场经费,间接费,企业利润,利润,税金,小计"
 				: ",单价,人工费,材料费,机械使用费,其他直接费,现场经费,间接费,企业利润,利润,税金";
 			// A setup holding only the two flags is given the default fees; the flags are kept.
-			if (strSetup == null || strSetup == "_False,_UsedFalse")
-				strSetup = defaults + ",_False,_UsedFalse";
-			if (strSetup == "_True,_UsedTrue")
-				strSetup = defaults + ",_True,_UsedTrue";
+			if (strSetup == null)
+				strSetup = "_False,_UsedFalse";
+			if (strSetup.TrimStart(',').StartsWith("_"))
+				strSetup = defaults + "," + strSetup.TrimStart(',');
 			if (intLx == 100)
 			{
 				strSetup = ",其他直接费,现场经费,间接费,企业利润,利润,税金,合计";
