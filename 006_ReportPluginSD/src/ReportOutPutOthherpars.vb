@@ -82,7 +82,7 @@ Public Class ReportOutPutOthherpars
             theyearsumTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, strsqlstring2).Tables(0)
 
             ' An empty ProjTableYearSetup throws here, outside the inner Try, so the outer
-            ' Catch ends the function with False.
+            ' Catch shows it and the function returns False.
             yearsum = theyearsumTable.Rows(0).Item(0)
             Try
                 With cell
@@ -169,6 +169,7 @@ Public Class ReportOutPutOthherpars
                                 .SetCellString(1, theRowForNumber, beginSheetIndex, theRowForNumber - RowIndex + 1)
                                 Continue For
                             End If
+                            If (columnHeadArray(colindex) & "").Length <= 2 Then Continue For
                             ' One character is stripped from each end, so "[YP1]" reads field
                             ' YP1. A heading with no matching column throws, and the report
                             ' returns False.
@@ -205,11 +206,12 @@ Public Class ReportOutPutOthherpars
 
                 theSuccess = True
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 theSuccess = False
             End Try
             Return theSuccess
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Also runs after the outer Catch, which ends the function with False, the Boolean
             ' default.
