@@ -45,6 +45,7 @@ Public Class ReportPriceMaterial01
         .loadData()
         .ShowDialog()
         Dim CurSetup As String = .strSetup
+        .Dispose()
         If strSetup Is Nothing OrElse Not strSetup.Equals(CurSetup) Then
           SaveOption(CurSetup)
           Return True
@@ -163,7 +164,8 @@ Public Class ReportPriceMaterial01
                 d = New Char() {","}
                 Dim st() As String
                 st = tempHead.Split(d)
-                ' A list with a single entry leaves the template's columns unchanged.
+                ' With a single entry, the template's column 5 takes that entry (an empty list
+                ' leaves it as it stands).
                 If st.Length > 1 Then
                     Dim movecount As Integer = 0
                     Dim dec1 As Integer = -1
@@ -234,6 +236,12 @@ Public Class ReportPriceMaterial01
                     .MergeCells(1, 1, .GetCols(index), 1)
                     .MergeCells(1, 2, .GetCols(index), 2)
                     .SetCellString(5 + movecount, curRow - 2, 0, tmp2)
+                ElseIf st(0) <> "" Then
+                    .SetCellString(5, curRow - 1, index, st(0))
+                    If st(0) = "运杂费" Then
+                        st(0) = "driveSortFee"
+                    End If
+                    .SetCellString(5, curRow, index, "[" + st(0) + "]")
                 End If
                 ' The layout is re-read after the column changes so that FormatS and dd cover the
                 ' added columns.
@@ -297,7 +305,7 @@ Public Class ReportPriceMaterial01
                         ' written above.
                         If (CStr(FormatS(1) + "") = "[1]") And i = 1 Then
                             Continue For
-                        Else
+                        ElseIf (FormatS(i) & "").Length > 2 Then
                             ' FormatS holds "[field]", and stripping the brackets gives the
                             ' DataRow column name. A name missing from the query result throws,
                             ' which ends the fill.
@@ -336,13 +344,13 @@ Public Class ReportPriceMaterial01
 
       Return True
       Catch ex As Exception
-        ' Any failure while filling shows this message, and the method still returns True.
         MessageBox.Show("材料单价表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-        Return True
+        Return False
       Finally
       End Try
 
-    Catch
+    Catch ex As Exception
+      MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
     Finally
       ' Releases the lock taken before the query.
       _module.UnLockConnection()
