@@ -94,7 +94,6 @@ Public Class ReportProjTableFixture
 
                 '获得报表对话框函数
                 frmPB = New frmReportPB
-                frmPB.Show()
 
                 singleM = "SELECT sortID, sortcode,sortname ,SortTotal,SortFixtureTotal  FROM ProjTableSort where sortid=2 "
                 SNoteDataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, singleM).Tables(0)
@@ -105,6 +104,7 @@ Public Class ReportProjTableFixture
                     singleM = "exec PR_Report_ProjTableFixture 2,0"
                 End If
                 SConMonoValue = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, singleM).Tables(0)
+                frmPB.Show()
 
                     Try
 
@@ -214,7 +214,7 @@ Public Class ReportProjTableFixture
 
                                             .SetCellString(1, BeginRowNum, curSheet, BeginRowNum - StartRow + 1)
 
-                                        Else
+                                        ElseIf (strFiled(m) & "").Length > 2 Then
                                             ' A field marker such as "[name]" loses its first and
                                             ' last characters and becomes the column name "name".
                                             ' If the result set has no such column, the row lookup
@@ -273,6 +273,8 @@ Public Class ReportProjTableFixture
 
                     Catch ex As Exception
                         bResult = False
+                        frmPB.Close()
+                        MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                     Finally
 
                     End Try
@@ -281,6 +283,7 @@ Public Class ReportProjTableFixture
                 frmPB = Nothing
                 Return bResult
             Catch ex As Exception
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Return False
             End Try
         Finally
@@ -464,6 +467,7 @@ Public Class ReportProjTableFixture
             .ShowDialog()
             optionSet = New option_report.frm_FBGS
             optionSet.NotShowEndCode = frmFb.NotPrintSonCode
+            .Dispose()
             newOptionObj = optionSet
         End With
         ' OrElse keeps Equals from being called on Nothing.
