@@ -397,7 +397,7 @@ Public Class ReportSSLDSFDEPART
                         For rowIndex = 1 To .GetCols(MainTableIndex) - 1
                             If strSetting(1) & "" = "[1]" And rowIndex = 1 Then
                                 .SetCellString(1, ApportionRowCurrentNo, MainTableIndex, ApportionRowCurrentNo - curRowIndex + 1)
-                            Else
+                            ElseIf (strSetting(rowIndex) & "").Length > 2 Then
                                 Dim tempFieldName As String = strSetting(rowIndex).Substring(1, strSetting(rowIndex).Length - 2)
                                 If dr(tempFieldName) IsNot DBNull.Value Then
                                     ' Only positive numbers are written, rounded to colFormat
@@ -425,11 +425,14 @@ Public Class ReportSSLDSFDEPART
                     WriteWorkSheet = True
                 End With
             Catch ex As Exception
-                ' Any failure while filling the sheet reports False instead of throwing.
+                ' Any failure while filling the sheet is shown and reports False instead of
+                ' throwing.
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 WriteWorkSheet = False
             End Try
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             WriteWorkSheet = False
         Finally
             Me._module.UnLockConnection()
