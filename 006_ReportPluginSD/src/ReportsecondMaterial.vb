@@ -60,6 +60,7 @@ Public Class ReportsecondMaterial
         Dim thereport As New option_report.frm_SecondMaterial
 
         thereport.PrintType = frm_set.SecondMaterialType
+        frm_set.Dispose()
         Dim newobj As Object = thereport
 
         If oldobj Is Nothing OrElse Not (oldobj.Equals(newobj)) Then
@@ -219,7 +220,7 @@ Public Class ReportsecondMaterial
                             ' A "[1]" placeholder in column 1 means a running sequence number.
                             If (datafileds(1) & "") = "[1]" And col = 1 Then
                                 .SetCellString(1, dataCurrentRowIndex, sheetIndex, dataCurrentRowIndex - dataRowBeginIndex + 1)
-                            Else
+                            ElseIf (datafileds(col) & "").Length > 2 Then
 
                                 tmpstr = datafileds(col).Substring(1, datafileds(col).Length - 2)
                                 If Not dr.Item(tmpstr) Is DBNull.Value Then
@@ -249,10 +250,10 @@ Public Class ReportsecondMaterial
                 WriteWorkSheet = True
             Catch ex As Exception
                 MessageBox.Show("材料单价表生成过程中出现了错误，请重新生成！", "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
-                ' Returns True even after the error message.
-                WriteWorkSheet = True
+                WriteWorkSheet = False
             End Try
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Unlocked on every path, including failures before the sheet is touched.
             _module.UnLockConnection()
