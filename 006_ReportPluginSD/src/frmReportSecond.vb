@@ -17,14 +17,14 @@ Public Class frmReportSecond
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
-        ' Cancel resets to 1, not to the value given to loadSet.
-        SecondMaterialType = 1
+        ' Cancel keeps the value given to loadSet.
         Me.Close()
     End Sub
 
     Public Sub loadSet(ByVal _SecondMaterialType As Integer)
         ' A value other than 1 or 2 leaves neither button checked.
         RbtnUsed.Checked = _SecondMaterialType = 1
+        SecondMaterialType = _SecondMaterialType
         If _SecondMaterialType = 2 Then
             RbtnhavePrice.Checked = True
         End If

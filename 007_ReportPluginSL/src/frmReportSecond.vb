@@ -27,12 +27,15 @@ Public Class frmReportSecond
     End Sub
 
 #End Region
+    ''' <summary>
+    ''' Cancel keeps SecondMaterialType as loadSet passed it.
+    ''' </summary>
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         '退出
-        Me.SecondMaterialType = 1
         Me.Close()
     End Sub
     Public Sub loadSet(ByVal _SecondMaterialType As Integer)
+        Me.SecondMaterialType = _SecondMaterialType
         Me.RbtnUsed.Checked = (_SecondMaterialType = 1)
         If _SecondMaterialType = 2 Then
             Me.RbtnhavePrice.Checked = True
