@@ -10,9 +10,10 @@ Partial Public Class frmSumEngineer
     Public blnPrintSon As Boolean
     Public Sub loadSet(ByVal isprint As Boolean)
         Me.ckbObtain.Checked = isprint
+        Me.blnPrintSon = isprint
     End Sub
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
-        ' Only OK copies the box; closing otherwise leaves blnPrintSon unchanged.
+        ' Only OK copies the box; closing otherwise leaves blnPrintSon as loadSet set it.
         Me.blnPrintSon = Me.ckbObtain.Checked
         Me.Close()
     End Sub
