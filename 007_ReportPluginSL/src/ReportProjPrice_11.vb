@@ -80,6 +80,7 @@ Public Class ReportProjPrice_11
             optSel.ShowDialog()
 
             arrCols = optSel._selected
+            optSel.Dispose()
 
             Dim frm_pb_local As frmReportPB
             frm_pb_local = New frmReportPB
@@ -271,7 +272,9 @@ Public Class ReportProjPrice_11
                     Next
                 End With
             Catch ex As Exception
-
+                frm_pb_local.Close()
+                MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return False
             Finally
                 Try
                     With cell
@@ -289,19 +292,18 @@ Public Class ReportProjPrice_11
             End Try
 
 
+            frm_pb_local.Close()
+            frm_pb_local = Nothing
             ' Removes the first intRowsPerPage rows of sheet 0 once a page block was generated.
             If intHeadCount > 0 Then
                 cell.DeleteRow(1, intRowsPerPage, 0)
             End If
 
             Dim blnReturn As Boolean = True
-            frm_pb_local.Close()
-            frm_pb_local = Nothing
-            ' The outer Catch swallows errors, so the function returns True only from here and
-            ' False otherwise.
+            ' The function returns True only from here; an error returns False.
             Return blnReturn
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Pairs with LockConnection and runs even on error.
             Me._module.UnLockConnection()
@@ -336,6 +338,7 @@ Public Class ReportProjPrice_11
         opt.report = frm_opt.blnReport
         opt.dblprice = frm_opt.dblPriceNum
         opt.isEndTotal = frm_opt.IsendTotal
+        frm_opt.Dispose()
         Dim Opt2 As Object = opt
 
         ' The fee-base question is asked on every call and saved whatever the dialog returned.
@@ -376,19 +379,18 @@ Public Class ReportProjPrice_11
                         strCellOld = .GetCellString(curField, r1, curSheet) & ""
                         strCellBegin = strCellOld
                         ' Only the first {...} in a cell is replaced.
-                        If InStr(strCellOld, "{") > 0 And InStr(strCellOld, "}") > 0 And InStr(strCellOld, "{") > 0 < InStr(strCellOld, "}") Then
+                        If InStr(strCellOld, "{") > 0 And InStr(strCellOld, "}") > 0 And InStr(strCellOld, "{") < InStr(strCellOld, "}") Then
                             ' InStr is 1-based and Substring 0-based. For "x{DECODE}" the braces
                             ' are at 2 and 9, giving Substring(1, 8) = "{DECODE}".
                             strField = strCellOld.Substring(InStr(strCellOld, "{") - 1, InStr(strCellOld, "}") - InStr(strCellOld, "{") + 1)
-                            ' {deunit} and {DECODE} match in any case, but {DECODEANDNUM} only in
-                            ' upper case. {deunit} takes the dtRow column named between the
-                            ' braces.
+                            ' {deunit}, {DECODE} and {DECODEANDNUM} match in any case. {deunit}
+                            ' takes the dtRow column named between the braces.
                             If strField.ToUpper = "{deunit}".ToUpper Then
                                 strCellOld = Replace(strCellOld, strField, dtRow(strField.Substring(1, strField.Length - 2)))
                             ElseIf strField.ToUpper = "{DECODE}" Then
                                 Dim sqlDecode As String = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B  where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                                 Dim tabDecode As DataTable = SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, sqlDecode).Tables(0)
-                                Dim strDecode, strDeEach As String
+                                Dim strDeEach As String, strDecode As String = ""
                                 For Each rowDe As DataRow In tabDecode.Rows
                                     strDeEach = Trim(rowDe(0))
                                     strDecode = strDecode & "," & strDeEach
@@ -398,10 +400,10 @@ Public Class ReportProjPrice_11
                                     strDecode = Right(strDecode, strDecode.Length - 1)
                                 End If
                                 strCellOld = Replace(strCellOld, strField, strDecode)
-                            ElseIf strField = "{DECODEANDNUM}" Then
+                            ElseIf strField.ToUpper = "{DECODEANDNUM}" Then
                                 Dim sqlDecode As String = "select A.rationcode , B.amount  from ProjRation A, ProjPriceAndRation B  where   a.rationid=B.rationid and  B.priceid=" & CInt(dtRow("priceId"))
                                 Dim tabDecode As DataTable = SqlHelper.ExecuteDataset(item.Connection, CommandType.Text, sqlDecode).Tables(0)
-                                Dim strDecode As String
+                                Dim strDecode As String = ""
                                 For Each rowDe As DataRow In tabDecode.Rows
                                     Dim strDeEach As String = Trim(rowDe(0))
                                     ' Each ration code is joined with its amount, e.g. A1 and 2.5
@@ -444,8 +446,8 @@ Public Class ReportProjPrice_11
         result_Array(0) = -1
         result_Array(1) = -1
 
-        ' An exception, such as a header naming a column DtRow lacks, skips the remaining columns.
-        ' The indexes found so far are still returned.
+        ' A header naming a column DtRow lacks is skipped. An exception skips the remaining
+        ' columns, and the indexes found so far are still returned.
         Try
             With cell
                 For curField = 1 To ColCount
@@ -478,7 +480,7 @@ Public Class ReportProjPrice_11
                             End If
 
                         Else
-                            If Not (DtRow(strField) Is DBNull.Value) Then
+                            If DtRow.Table.Columns.Contains(strField) AndAlso Not (DtRow(strField) Is DBNull.Value) Then
                                 If IsNumeric(DtRow(strField)) And intNumDigital(curField) > 0 Then
                                     ' Only positive numbers are written, rounded to the column's
                                     ' digits; with 2 digits, 3.14159 becomes 3.14. Zero and
