@@ -6,7 +6,7 @@ Public Class frmAllGys
     Public LevelJD As Integer = 1
 
     ''' <summary>
-    ''' The fields change only here, so Cancel keeps the earlier levels.
+    ''' The fields change only here and in loadSet, so Cancel keeps the loaded levels.
     ''' </summary>
     Private Sub btnOK_Click(ByVal sender As System.Object, _
           ByVal e As System.EventArgs) Handles btnOK.Click
@@ -21,6 +21,11 @@ Public Class frmAllGys
     ''' Arguments run DL, F, JJ, JD, LS. Each must be 1 to 8 (JD 1 to 5), or setting Value throws.
     ''' </summary>
     Public Sub loadSet(ByVal _LevelDL As Integer, ByVal _LevelF As Integer, ByVal _LevelJJ As Integer, ByVal _LevelJD As Integer, ByVal _LevelLS As Integer)
+        LevelDL = _LevelDL
+        LevelF = _LevelF
+        LevelJJ = _LevelJJ
+        LevelJD = _LevelJD
+        LevelLS = _LevelLS
         NupDL.Value = _LevelDL
         nupFoundation.Value = _LevelF
         nupJD.Value = _LevelJD
