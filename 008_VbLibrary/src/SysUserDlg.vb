@@ -172,6 +172,7 @@ Public Class SysUserDlg
                 newr.UserData = newdr
             End If
         End If
+        newdlg.Dispose()
 
     End Sub
 

@@ -265,6 +265,7 @@ Namespace DataLayer
                             SetOption("ItemDir", Dir)
                         End If
                     End If
+                    od.Dispose()
                 End If
             End If
             If IsLocal() Then
@@ -277,6 +278,7 @@ Namespace DataLayer
                             SetOption("ItemDir", Dir)
                         End If
                     End If
+                    od.Dispose()
                 End If
             End If
             If Dir.Length = 0 Then
