@@ -43,21 +43,18 @@ Public Class Resource
 
     Default Public ReadOnly Property Item(ByVal key As String, ByVal ParamArray par() As Object) As String
         Get
-            ' A missing key throws ArgumentNullException from String.Format before the Nothing
-            ' check is reached.
-            Dim value As String = String.Format(System.Globalization.CultureInfo.CurrentCulture, m_resourcemanger.GetString(key, System.Globalization.CultureInfo.CurrentCulture), par)
+            Dim value As String = m_resourcemanger.GetString(key, System.Globalization.CultureInfo.CurrentCulture)
             If value Is Nothing Then
                 Return ""
             Else
-                Return value
+                Return String.Format(System.Globalization.CultureInfo.CurrentCulture, value, par)
             End If
         End Get
     End Property
 
     Default Public ReadOnly Property Item(ByVal key As String, ByVal separator As Char) As String()
         Get
-            ' A missing key makes Split throw NullReferenceException.
-            Dim a As String = m_resourcemanger.GetString(key, System.Globalization.CultureInfo.CurrentCulture)
+            Dim a As String = m_resourcemanger.GetString(key, System.Globalization.CultureInfo.CurrentCulture) & ""
             Dim b() As String = CType(a.Split(New Char() {separator}), String())
             If b Is Nothing Then
                 Return New String() {""}
@@ -86,7 +83,8 @@ Public Class Resource
     End Sub
 
     Public Shared Sub ShowMessage(ByVal messageKey As String, ByVal ParamArray par() As Object)
-        MessageBox.Show(String.Format(m_resource.m_resourcemanger.GetString(messageKey), par), _
+        Dim ms As String = m_resource.m_resourcemanger.GetString(messageKey)
+        MessageBox.Show(If(ms Is Nothing, "", String.Format(ms, par)), _
             Resource.Items.Item("KEY_CAPTION_MESSAGE"), MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 

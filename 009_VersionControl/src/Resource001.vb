@@ -43,12 +43,12 @@ Public Class Resource001
     Default Public ReadOnly Property Item(ByVal key As String, ByVal ParamArray par() As Object) As String
         Get
             Dim str As String
-            str = String.Format(System.Globalization.CultureInfo.CurrentCulture, m_resourcemanger.GetString(key, _
-              System.Globalization.CultureInfo.CurrentCulture), par)
+            str = m_resourcemanger.GetString(key, _
+              System.Globalization.CultureInfo.CurrentCulture)
             If str Is Nothing Then
                 Return ""
             Else
-                Return str
+                Return String.Format(System.Globalization.CultureInfo.CurrentCulture, str, par)
             End If
         End Get
     End Property
@@ -89,7 +89,7 @@ Public Class Resource001
 
     Public Shared Sub ShowMessage(ByVal messageKey As String, ByVal ParamArray par() As Object)
         Dim ms As String = m_resource.m_resourcemanger.GetString(messageKey)
-        MessageBox.Show(String.Format(ms, par), Resource.Items("KEY_CAPTION_MESSAGE"), _
+        MessageBox.Show(If(ms Is Nothing, "", String.Format(ms, par)), Resource.Items("KEY_CAPTION_MESSAGE"), _
           MessageBoxButtons.OK, MessageBoxIcon.Information)
     End Sub
 
