@@ -45,20 +45,95 @@ Public Class ReportPluginTests
         Next
     End Sub
 
-    ' The 分部概算 option (不打印末级项目编号): the form shows the saved choice and, confirmed,
-    ' gives it back.
-    <Fact>
-    Public Sub FbGSOptionFormKeepsTheSavedChoice()
-        Dim kept As Boolean = False
+    ' Shows form as a dialog and presses the named buttons on it, in turn; with none, closes it
+    ' as the close box does.
+    Private Shared Sub ShowAndPress(ByVal form As Form, ByVal ParamArray buttons() As String)
         VbLibraryTests.RunUi(Sub()
-                                 Using form As New ReportPluginSD.frmFbGS()
-                                     form.loadSet(True)
-                                     form.ShowDialog()
-                                     kept = form.NotPrintSonCode
+                                 form.ShowDialog()
+                                 form.Dispose()
+                             End Sub,
+                             Sub(f)
+                                 For Each name As String In buttons
+                                     CType(f.Controls.Find(name, True).Single(), Button).PerformClick()
+                                 Next
+                                 If buttons.Length = 0 Then f.Close()
+                             End Sub)
+    End Sub
+
+    ' The 分部概算 option (不打印末级项目编号): the form shows the saved choice and, confirmed or
+    ' cancelled, gives it back.
+    <Theory>
+    <InlineData("btnOK")>
+    <InlineData("Button1")>
+    Public Sub FbGSOptionFormKeepsTheSavedChoice(ByVal button As String)
+        Dim form As New ReportPluginSD.frmFbGS()
+        form.loadSet(True)
+        ShowAndPress(form, button)
+        Assert.True(form.NotPrintSonCode)
+    End Sub
+
+    ' The report options that the reports save after the dialog closes, however it closes:
+    ' cancelled, each gives back what it was loaded with, so nothing else is saved.
+    <Fact>
+    Public Sub OptionFormsGiveBackTheLoadedValuesOnCancel()
+        Dim level As New ReportPluginSD.frmTableLevelSelect()
+        level.loadSet(False, 3)
+        ShowAndPress(level, "btnCancel")
+        Assert.Equal(3, level.Level)
+        Assert.False(level.blnPrintSon)
+
+        Dim secondSd As New ReportPluginSD.frmReportSecond()
+        secondSd.loadSet(2)
+        ShowAndPress(secondSd, "btnCancel")
+        Dim secondSl As New ReportPluginSL.frmReportSecond()
+        secondSl.loadSet(2)
+        ShowAndPress(secondSl, "btnCancel")
+        Assert.Equal(2, secondSd.SecondMaterialType)
+        Assert.Equal(2, secondSl.SecondMaterialType)
+
+        Dim sumEngineer As New ReportPluginSD.frmSumEngineer()
+        sumEngineer.loadSet(True)
+        ShowAndPress(sumEngineer)
+        Assert.True(sumEngineer.blnPrintSon)
+
+        Dim allGys As New ReportPluginSL.frmAllGys()
+        allGys.loadSet(4, 5, 3, 2, 6)
+        ShowAndPress(allGys, "BtnCancel")
+        Assert.Equal({4, 5, 3, 2, 6}, {allGys.LevelDL, allGys.LevelF, allGys.LevelJJ, allGys.LevelJD, allGys.LevelLS})
+    End Sub
+
+    ' The 单价分析表 options of both plug-ins: saving keeps 按报表格式输出 as it was loaded.
+    <Fact>
+    Public Sub ProjPriceOptionFormsSaveTheLoadedReportFormat()
+        Dim sd As New ReportPluginSD.frmReportProjPrice() With {.blnReport = True}
+        sd.loadSet()
+        ShowAndPress(sd, "btnConfig")
+        Dim sl As New ReportPluginSL.frmReportProjPrice() With {.blnReport = True}
+        sl.loadSet()
+        ShowAndPress(sl, "btnConfig")
+        Assert.True(sd.blnReport)
+        Assert.True(sl.blnReport)
+    End Sub
+
+    ' 人材机汇总 setup of the water-conservancy reports: the selected category, the first one too,
+    ' is named above its list.
+    <Fact>
+    Public Sub SumGljSetupNamesTheSelectedCategory()
+        Dim shown As String = Nothing
+        VbLibraryTests.RunUi(Sub()
+                                 Using form As New ReportPluginSL.frmSumGljSetup()
+                                     Dim sort As C1.Win.C1FlexGrid.C1FlexGrid = CType(form.Controls.Find("c1Sort", True).Single(), C1.Win.C1FlexGrid.C1FlexGrid)
+                                     sort.Rows.Count = 2
+                                     sort.SetData(0, 0, "钢材")
+                                     sort.SetData(1, 0, "水泥")
+                                     sort.Row = 1
+                                     sort.Row = 0
+                                     shown = form.Controls.Find("lblGlj", True).Single().Text
                                  End Using
                              End Sub,
-                             Sub(f) CType(f.Controls.Find("btnOK", True).Single(), Button).PerformClick())
-        Assert.True(kept)
+                             Sub(f)
+                             End Sub)
+        Assert.Equal("【钢材】人材机列表：", shown)
     End Sub
 
     ' The 次要材料预算价格汇总表 option of the water-conservancy reports: 单价>0 (2), once saved, is
@@ -75,6 +150,39 @@ Public Class ReportPluginTests
                              End Sub,
                              Sub(f) CType(f.Controls.Find("BtnOK", True).Single(), Button).PerformClick())
         Assert.Equal(2, kept)
+    End Sub
+
+    ' The 单价分析表 header and footer: a cell whose braces stand the wrong way round is left as it
+    ' is, and a placeholder after it is still filled.
+    <Fact>
+    Public Sub ProjPriceHeadFillPassesReversedBraces()
+        Dim table As New DataTable()
+        table.Columns.Add("deunit")
+        table.Rows.Add("100m³")
+        Using cell As New AxCELL50Lib.AxCell()
+            cell.SetCellString(1, 1, 0, "注}见{")
+            cell.SetCellString(2, 1, 0, "单位：{deunit}")
+            ReportPluginSL.ReportProjPrice_1.ReportFillHeadBottonOther(Nothing, cell, 0, table.Rows(0), 1, 1, 1, 1)
+            Assert.Equal("注}见{", cell.GetCellString(1, 1, 0))
+            Assert.Equal("单位：100m³", cell.GetCellString(2, 1, 0))
+        End Using
+    End Sub
+
+    ' 建筑工程单价分析表 detail lines: a template field the line lacks stays blank and the rest of
+    ' the line is written.
+    <Fact>
+    Public Sub FundationPriceLineSkipsAFieldItLacks()
+        Dim table As New DataTable()
+        table.Columns.Add("name")
+        table.Columns.Add("unit")
+        table.Rows.Add("人工", "工时")
+        Using cell As New AxCELL50Lib.AxCell()
+            Dim report As New ReportPluginSD.ReportProjPrice_Fundation(Nothing)
+            report.FillCellData(cell, 0, table.Rows(0), 1, 3, New String() {"", "{name}", "{price}", "{unit}"}, New Integer(3) {}, 0)
+            Assert.Equal("人工", cell.GetCellString(1, 1, 0))
+            Assert.Equal("", cell.GetCellString(2, 1, 0))
+            Assert.Equal("工时", cell.GetCellString(3, 1, 0))
+        End Using
     End Sub
 
     ' An insert page (扉页) as the report page makes it: the page's template opened in the Cell
