@@ -362,11 +362,9 @@ Public Class ReportProjPrice_Fix_PriceDiff02
                 cell.DeleteRow(1, RowPlus, 0)
             End If
 
-            Dim blnResult As Boolean = blnFilled
-
             frm.Close()
             frm = Nothing
-            Return blnResult
+            Return blnFilled
         Catch ex As Exception
             MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally

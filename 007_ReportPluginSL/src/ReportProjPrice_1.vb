@@ -284,11 +284,9 @@ Public Class ReportProjPrice_1
                 cell.DeleteRow(1, lngRows, 0)
             End If
 
-            Dim blnSave As Boolean = blnFilled
-
             ' Reached only without an outer exception; an exception makes the function return
             ' False.
-            Return blnSave
+            Return blnFilled
         Catch ex As Exception
             MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally

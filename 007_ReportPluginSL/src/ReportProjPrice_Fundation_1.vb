@@ -98,7 +98,7 @@ Public Class ReportProjPrice_Fundation_1
             fr.Show()
             Dim reportNum As Integer
             Dim HeadRowHigh As Integer
-            Dim blnFailed As Boolean = False
+            Dim blnFilled As Boolean = True
             Try
 
                 Dim FirstBlankRow As Integer
@@ -251,7 +251,7 @@ Public Class ReportProjPrice_Fundation_1
                 Next
 
             Catch ex As Exception
-                blnFailed = True
+                blnFilled = False
                 fr.Close()
                 MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Finally
@@ -272,8 +272,7 @@ Public Class ReportProjPrice_Fundation_1
             ' reportNum is only ever passed to InsertCopy. While it stays zero, the template block
             ' at the top of sheet 0 is kept; otherwise its first HeadRowHigh rows are deleted.
             If reportNum > 0 Then cell.DeleteRow(1, HeadRowHigh, 0)
-            Dim ret As Boolean = Not blnFailed
-            Return ret
+            Return blnFilled
         Catch ex As Exception
             MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
