@@ -678,7 +678,7 @@ Public Class ReportMainSumGlj001
         ' Replaces the first {...} placeholder in each head and bottom cell with values from dtRow
         ' and price. Errors are swallowed and Nothing is returned.
         Dim strTotalSubboqInfo As String
-        Dim strTotaldsds As String = ""
+        Dim strDecodeNum As String = ""
         Try
             With cell
                 For iRow As Integer = RowHeadBegin To RowBottonEnd
@@ -774,14 +774,14 @@ Public Class ReportMainSumGlj001
                                     End If
                                     ' Each ration is written as code*amount, for example
                                     ' "1234*2.5", and the entries are joined by commas.
-                                    strTotaldsds = strTotaldsds + "," + decode + "*" + CStr(Val(Trim(dr(1) & "")))
+                                    strDecodeNum = strDecodeNum + "," + decode + "*" + CStr(Val(Trim(dr(1) & "")))
 
                                 Next
-                                If strTotaldsds.StartsWith(",") Then
-                                    strTotaldsds = Microsoft.VisualBasic.Right(strTotaldsds, strTotaldsds.Length - 1)
+                                If strDecodeNum.StartsWith(",") Then
+                                    strDecodeNum = Microsoft.VisualBasic.Right(strDecodeNum, strDecodeNum.Length - 1)
                                 End If
 
-                                s = Replace(s, str2, strTotaldsds, , , vbBinaryCompare)
+                                s = Replace(s, str2, strDecodeNum, , , vbBinaryCompare)
                             End If
 
                         End If

@@ -437,21 +437,21 @@ Public Class ReportMainSumGlj002
                 ' share except the 合计 column, so each row's shares add up to 100. For example,
                 ' other shares of 92.5 leave 7.5.
                 If ErrorCodes <> "" Then
-                    Dim Errormoredd As String
-                    Errormoredd = ""
+                    Dim remainderSql As String
+                    remainderSql = ""
                     For haserror As Integer = 0 To UBound(Feeaclass)
                         If ("Class" & haserror.ToString()) <> ErrorCodes Then
-                            Errormoredd = Errormoredd & " Class" & haserror.ToString() & "+"
+                            remainderSql = remainderSql & " Class" & haserror.ToString() & "+"
                         End If
                     Next
                     For haserror As Integer = UBound(Feeaclass) + 1 To UBound(Feeaclass) + 1 + UBound(Feeaiclass)
                         If ("Class" & haserror.ToString()) <> SubFeecodes Then
-                            Errormoredd = Errormoredd & " Class" & haserror.ToString() & "+"
+                            remainderSql = remainderSql & " Class" & haserror.ToString() & "+"
                         End If
                     Next
-                    Errormoredd = "update #T set {0}=100-(" & Errormoredd.Remove(Errormoredd.Length - 1, 1) & ")"
-                    Errormoredd = String.Format(Errormoredd, ErrorCodes)
-                    SqlHelper.ExecuteNonQuery(_module.Connection, CommandType.Text, Errormoredd)
+                    remainderSql = "update #T set {0}=100-(" & remainderSql.Remove(remainderSql.Length - 1, 1) & ")"
+                    remainderSql = String.Format(remainderSql, ErrorCodes)
+                    SqlHelper.ExecuteNonQuery(_module.Connection, CommandType.Text, remainderSql)
                     ' A negative remainder is cleared to 0, and so is exactly 100 on a zero-total
                     ' row, where every other share is 0.
                     SqlHelper.ExecuteNonQuery(_module.Connection, CommandType.Text, String.Format("Update #T set  {0}=0 where {0}<0 or  ({0}=100 and total=0)", ErrorCodes))
@@ -461,23 +461,23 @@ Public Class ReportMainSumGlj002
 
             Else
                 If ErrorCodes <> "" Then
-                    Dim Errormoredd As String
-                    Errormoredd = ""
+                    Dim remainderSql As String
+                    remainderSql = ""
                     For haserror As Integer = 0 To UBound(Feeaclass)
                         If ("Class" & haserror.ToString()) <> ErrorCodes Then
-                            Errormoredd = Errormoredd & " Class" & haserror.ToString() & "+"
+                            remainderSql = remainderSql & " Class" & haserror.ToString() & "+"
                         End If
                     Next
                     For haserror As Integer = UBound(Feeaclass) + 1 To UBound(Feeaclass) + 1 + UBound(Feeaiclass)
                         If ("Class" & haserror.ToString()) <> SubFeecodes Then
-                            Errormoredd = Errormoredd & " Class" & haserror.ToString() & "+"
+                            remainderSql = remainderSql & " Class" & haserror.ToString() & "+"
                         End If
                     Next
                     ' In amount mode the remainder is total minus every other class except 合计. A
                     ' negative result is set to 0.
-                    Errormoredd = "update #T set {0}=total-(" & Errormoredd.Remove(Errormoredd.Length - 1, 1) & ")"
-                    Errormoredd = String.Format(Errormoredd, ErrorCodes)
-                    SqlHelper.ExecuteNonQuery(_module.Connection, CommandType.Text, Errormoredd)
+                    remainderSql = "update #T set {0}=total-(" & remainderSql.Remove(remainderSql.Length - 1, 1) & ")"
+                    remainderSql = String.Format(remainderSql, ErrorCodes)
+                    SqlHelper.ExecuteNonQuery(_module.Connection, CommandType.Text, remainderSql)
                     SqlHelper.ExecuteNonQuery(_module.Connection, CommandType.Text, String.Format("Update #T set  {0}=0 where {0}<0 ", ErrorCodes))
 
                 End If

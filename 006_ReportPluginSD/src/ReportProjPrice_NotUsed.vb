@@ -47,11 +47,11 @@ Public Class ReportProjPrice_NotUsed
                 ' The amount is always 0 and the code empty. Unit is repeated as deunit so the
                 ' header placeholder {deunit} finds a column.
                 SQL = " SELECT pricecode,priceid,feesortID,''as code,name,unit,0 as amount, price,constructplan,unit as deunit from ProjPrice where priceid not in(select priceid from ProjTable)  and pricesort=1 order by pricesort,smallorder"
-                Dim dtABCD As DataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, SQL).Tables(0)
+                Dim dtPrices As DataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, SQL).Tables(0)
 
                 '选择条件
 
-                Dim frmSel As New frmReportPriceSel(dtABCD)
+                Dim frmSel As New frmReportPriceSel(dtPrices)
                 frmSel.ShowDialog()
                 arr = frmSel._selected
                 frmSel.Dispose()
@@ -66,8 +66,8 @@ Public Class ReportProjPrice_NotUsed
                         currSheet = 1 - 1 + beginSheetIndex
                         ReportCommon.ReportGetTableProperty(cell, currSheet, headRows, headCols, bodyCols, bodyRows, strFields, intNumDigitals, True)
 
-                        pb.setPB(dtABCD.Rows.Count, 0)
-                        For Each dtRow As DataRow In dtABCD.Rows
+                        pb.setPB(dtPrices.Rows.Count, 0)
+                        For Each dtRow As DataRow In dtPrices.Rows
                             ' When PBAdd returns True, the remaining prices are skipped and
                             ' the rows already written stay.
                             If pb.PBAdd(1) Then

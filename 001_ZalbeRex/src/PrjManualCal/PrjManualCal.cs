@@ -156,7 +156,7 @@ namespace ZalbeRex.PrjManualCal
         /// </summary>
         public void setnum(ref double A0001, ref double A0002, ref double A0003, ref double A0004, string colname)
         {
-            double Adddouble = 0;
+            double supplement = 0;
 
             string sql = "select orderid ,moneyaddone,moneyaddtwo,moneyaddthree,moneyaddfour from dbo.pricemanulpara ";
             //调价
@@ -166,7 +166,7 @@ namespace ZalbeRex.PrjManualCal
             double moneyaddfour = CommonCSharp.Function.Multi(dtpricemanulpara.Rows[0]["moneyaddfour"], dtpricemanulpara.Rows[1]["moneyaddfour"]);
             double moneyaddone = CommonCSharp.Function.Multi(dtpricemanulpara.Rows[0]["moneyaddone"], dtpricemanulpara.Rows[1]["moneyaddone"]);
             double dbl = (moneyaddone + moneyaddtwo + moneyaddthree + moneyaddfour) / 100;
-            Adddouble = Math.Round(dbl, 2);
+            supplement = Math.Round(dbl, 2);
             // colname is placed into the query as raw SQL, so it can be a column or an expression
             // such as an interpolation formula.
             DataTable dt = getdt(colname);
@@ -174,10 +174,10 @@ namespace ZalbeRex.PrjManualCal
             DataRow[] dr2 = dt.Select("manulCode ='A0002'");
             DataRow[] dr3 = dt.Select("manulCode ='A0003'");
             DataRow[] dr4 = dt.Select("manulCode ='A0004'");
-            A0001 = CommonCSharp.Function.ToDouble(dr1[0][1].ToString(), 0, false) + Adddouble;
-            A0002 = CommonCSharp.Function.ToDouble(dr2[0][1].ToString(), 0, false) + Adddouble;
-            A0003 = CommonCSharp.Function.ToDouble(dr3[0][1].ToString(), 0, false) + Adddouble;
-            A0004 = CommonCSharp.Function.ToDouble(dr4[0][1].ToString(), 0, false) + Adddouble;
+            A0001 = CommonCSharp.Function.ToDouble(dr1[0][1].ToString(), 0, false) + supplement;
+            A0002 = CommonCSharp.Function.ToDouble(dr2[0][1].ToString(), 0, false) + supplement;
+            A0003 = CommonCSharp.Function.ToDouble(dr3[0][1].ToString(), 0, false) + supplement;
+            A0004 = CommonCSharp.Function.ToDouble(dr4[0][1].ToString(), 0, false) + supplement;
 
         }
 
