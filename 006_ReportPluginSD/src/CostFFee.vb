@@ -55,7 +55,7 @@ Public Class ReportFFee
 
                     Dim sql3 As String = "select  memo from PriceMaterialDFS where sort=3 and gljcode='C110020'"
                     Dim tt As DataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sql3).Tables(0)
-                    .SetCellString(1, 2, beginSheetIndex, Convert.ToString(tt.Rows(0)(0)) & "")
+                    .SetCellString(1, 2, beginSheetIndex, Convert.ToString(tt.Rows(0)(0)))
                     .SetCellAlign(1, 2, beginSheetIndex, 33)
 
                     Dim rowBegin As Integer = 4
@@ -449,7 +449,7 @@ Public Class ReportDFee
                     Try
                         Dim sql3 As String = "select  memo from PriceMaterialDFS where sort=0 and gljcode='C110010'"
                         Dim tt As DataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sql3).Tables(0)
-                        .SetCellString(1, 2, sheetIndex, Convert.ToString(tt.Rows(0)(0)) & "")
+                        .SetCellString(1, 2, sheetIndex, Convert.ToString(tt.Rows(0)(0)))
                         Dim sql As String = "select name ,price , memo from dbo.PriceMaterialDFSBaseD where Dbo.FUN_GetIsNodeForDBase(treecode)=1 order by treecode"
                         Dim t As DataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, sql).Tables(0)
                         If t.Rows(0)("price") = Price = 0 Then

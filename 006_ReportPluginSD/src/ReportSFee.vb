@@ -70,7 +70,7 @@ Public Class ReportSFee
 
                     ' Rows(0) needs a C110030 record. Without one, the exception ends the report
                     ' with False.
-                    .SetCellString(1, 2, beginSheetIndex, Convert.ToString(tableInfo.Rows(0).Item(0)) & "")
+                    .SetCellString(1, 2, beginSheetIndex, Convert.ToString(tableInfo.Rows(0).Item(0)))
                     .SetCellAlign(1, 2, beginSheetIndex, 33)
 
                     ' Template rows 4 to 11 form one sub-system block of eight rows. Block i spans
