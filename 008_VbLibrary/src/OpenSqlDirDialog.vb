@@ -108,28 +108,23 @@ Public Class OpenSqlDirDialog
 		Try
 			Dim found As TreeNode = Nothing
 			Dim nodes As TreeNodeCollection = TreeViewFile.Nodes
-			Dim matched As Boolean = True
 			For Each part As String In Me.LabelOldDir.Text.Split("\"c)
 				If part.Length > 0 Then
 					If Not found Is Nothing Then
 						found.Expand()
 						nodes = found.Nodes
 					End If
-					Dim child As TreeNode = Nothing
+					found = Nothing
 					For Each n As TreeNode In nodes
 						If String.Compare(n.Text, part, True) = 0 Then
-							child = n
+							found = n
 							Exit For
 						End If
 					Next
-					If child Is Nothing Then
-						matched = False
-						Exit For
-					End If
-					found = child
+					If found Is Nothing Then Exit For
 				End If
 			Next
-			If matched AndAlso Not found Is Nothing Then TreeViewFile.SelectedNode = found
+			If Not found Is Nothing Then TreeViewFile.SelectedNode = found
 		Catch ex As Exception
 
 		End Try
