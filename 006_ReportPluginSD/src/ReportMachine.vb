@@ -28,7 +28,6 @@ Public Class ReportMachine
     ''' </summary>
     Public Overrides Function WriteWorkSheet(ByVal cell As AxCELL50Lib.AxCell, ByVal beginSheetIndex As Integer, ByVal endSheetIndex As Integer) As Boolean
 
-        Dim JDItem As frmReportPB = Nothing
         Try
             _module.LockConnection()
 
@@ -64,8 +63,7 @@ Public Class ReportMachine
                 SaveOptionAddPar(scope)
             End If
 
-            JDItem = New frmReportPB
-            JDItem.Show()
+            Dim JDItem As New frmReportPB
             Dim strSQL As String
 
             strSQL = "exec PR_Report_PriceMachineSelectAllMachineUsed"
@@ -80,6 +78,7 @@ Public Class ReportMachine
             End If
 
             Dim tbDetail As DataTable = VbLibrary.DataLayer.SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, strSQL).Tables(0)
+            JDItem.Show()
 
             Dim maxRecordRow As Integer
             Dim TotalCol As Integer
@@ -213,10 +212,6 @@ Public Class ReportMachine
             Return writeOk
 
         Catch ex As Exception
-            If JDItem IsNot Nothing Then
-                JDItem.Close()
-                JDItem = Nothing
-            End If
             MessageBox.Show(ex.Message, "报表", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             _module.UnLockConnection()

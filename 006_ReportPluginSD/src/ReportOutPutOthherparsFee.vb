@@ -60,15 +60,10 @@ Public Class ReportOutPutOthherparsFee
             Dim row2 As Integer
             Dim theRowForNumber As Integer
             theInputStatusForm = New frmReportPB
+            theDataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.StoredProcedure, "PR_GET_ALL_FetchFee").Tables(0)
+            strsqlString1 = "select itemname from itemsetup"
+            theitemnameTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, strsqlString1).Tables(0)
             theInputStatusForm.Show()
-            Try
-                theDataTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.StoredProcedure, "PR_GET_ALL_FetchFee").Tables(0)
-                strsqlString1 = "select itemname from itemsetup"
-                theitemnameTable = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, strsqlString1).Tables(0)
-            Catch
-                theInputStatusForm.Close()
-                Throw
-            End Try
 
             Try
                 With cell

@@ -65,21 +65,15 @@ Public Class ReportMachine01
             End If
 
             pv = New frmReportPB
+            estr = "exec PR_Report_PriceMachineSelectAllMachineUsed"
+            detailTotal = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, estr).Tables(0)
+            If boolHasAddDetail Then
+                estr = "exec PR_Report_PriceMachineSelectDistinctDetail 1"
+            Else
+                estr = "exec PR_Report_PriceMachineSelectDistinctDetail 0"
+            End If
+            detailUsed = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, estr).Tables(0)
             pv.Show()
-            Try
-                estr = "exec PR_Report_PriceMachineSelectAllMachineUsed"
-                detailTotal = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, estr).Tables(0)
-                If boolHasAddDetail Then
-                    estr = "exec PR_Report_PriceMachineSelectDistinctDetail 1"
-                Else
-                    estr = "exec PR_Report_PriceMachineSelectDistinctDetail 0"
-                End If
-                detailUsed = SqlHelper.ExecuteDataset(_module.Connection, CommandType.Text, estr).Tables(0)
-            Catch
-                pv.Close()
-                pv = Nothing
-                Throw
-            End Try
 
             Try
                 Dim currentSheetIndex As Short
