@@ -1,6 +1,7 @@
 ''' <summary>
-''' For each sand and gravel price (pricesort 8) a copy of the template block is made and filled
-''' with its header, detail rows and a total row.
+''' For each sand and gravel price (pricesort 8) chosen in the selection dialog, or each one when
+''' none is chosen, a copy of the template block is made and filled with its header, detail rows
+''' and a total row.
 ''' </summary>
 Public Class ReportProjPrice_SSL
     Inherits ZalbeRex.DataAccess.PrjReport.ReportClass.ReportBase
@@ -85,6 +86,8 @@ Public Class ReportProjPrice_SSL
                             Exit For
                         End If
                         CurPriceID = CInt(RowPriceDetail("priceid"))
+                        ' An empty selection means every price is printed.
+                        If List1.Count > 0 AndAlso List1.IndexOf(CurPriceID) < 0 Then Continue For
                         CurFeeSortID = CInt(RowPriceDetail("FeesortId"))
                         Dim Tmptable As New Hashtable
                         Dim ProjPriceAbalyseReport As New ZalbeRex.Dialog.EngineePrice.PriceAbalyseReport
