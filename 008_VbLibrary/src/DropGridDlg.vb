@@ -142,13 +142,13 @@ Public Class DropGridDlg
         ' Close raises Closed, so this flag stops a second report.
         If _finish Then Exit Sub
         ' The row under the mouse is taken. Over the header or outside the rows nothing is
-        ' reported, and the form still closes without calling the handler.
+        ' picked, so the form closes unfinished and Closed reports Nothing.
         Dim row As Integer = _flex.MouseRow
         If row > 0 AndAlso row < _flex.Rows.Count Then
             _flex.Row = row
             _handler.Invoke(CType(_flex.Rows(_flex.Row).DataSource, DataRowView).Row)
+            _finish = True
         End If
-        _finish = True
         Me.Close()
     End Sub
 
@@ -160,7 +160,7 @@ Public Class DropGridDlg
     End Sub
 
     ''' <summary>
-    ''' Only a close that did not go through Accept reports Nothing.
+    ''' Only a close without a pick reports Nothing.
     ''' </summary>
     Private Sub DropGridDlg_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         If _finish Then Exit Sub

@@ -220,7 +220,8 @@ Public Class VbLibraryTests
     End Sub
 
     ' The drop-down list of a grid cell preselects the row of the current key, hides the
-    ' columns whose caption starts with a letter, and reports Nothing once when closed unpicked.
+    ' columns whose caption starts with a letter, and reports Nothing once when closed unpicked,
+    ' also when accepted over the header row.
     <Fact>
     Public Sub DropGridListPreselectsTheKeyAndReportsNothingWhenClosed()
         Dim table As New DataTable()
@@ -249,6 +250,14 @@ Public Class VbLibraryTests
                       dlg.Close()
                       Application.DoEvents()
                       dlg.Dispose()
+                      ' Accepting over the header row picks nothing, so it reports Nothing too.
+                      dlg = New DropGridDlg(Sub(r) reports.Add(r), grid, New Drawing.Rectangle(0, 0, 60, 18), table, 0, 2)
+                      dlg.Show(host)
+                      Application.DoEvents()
+                      Cursor.Position = dlg.PointToScreen(New Drawing.Point(5, 5))
+                      GetType(DropGridDlg).GetMethod("Accept", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(dlg, Nothing)
+                      Application.DoEvents()
+                      dlg.Dispose()
                   End Using
               End Sub,
               Sub(f)
@@ -256,8 +265,9 @@ Public Class VbLibraryTests
         Assert.Equal(2, selectedRow)
         Assert.True(hidden)
         Assert.True(shown)
-        Assert.Equal(1, reports.Count)
+        Assert.Equal(2, reports.Count)
         Assert.Null(reports(0))
+        Assert.Null(reports(1))
     End Sub
 
     ' A typed row editor checks its text and writes the value into the row.
