@@ -49,7 +49,7 @@ Public Class ItemsList
     Public ReadOnly Property IsCheck() As Boolean
         Get
             ' Reads the CheckTalreliaPassWord bit of the current user's ability mask. When it is
-            ' set, CanDo always returns 1 and every surviving database is listed.
+            ' set, CanDo always returns 1 and every surviving database that has a name is listed.
             If (FoundationConnstr.UserAbility And TalreliaDetailAbility.CheckTalreliaPassWord) <> 0 Then
                 Return True
             Else
@@ -224,14 +224,14 @@ Public Class ItemsList
 
                 Dim rowsUserName As DataRow() = tbDetail.Select(String.Format("ItemDbName='{0}'", dbNameList(i)))
                 Dim rowsMaster As DataRow() = tbMaster.Select(String.Format("ItemDbName='{0}'", dbNameList(i)))
-                ' rowItem(0) and rowsMaster(0) below need at least one matching row. If none
-                ' exists, the IndexOutOfRangeException is not a SqlException and leaves this
-                ' method.
+                ' A database with no rowItem row has no name and is skipped below. rowsMaster(0)
+                ' needs at least one matching row. If none exists, the IndexOutOfRangeException
+                ' is not a SqlException and leaves this method.
                 Dim rowItem As DataRow() = tbItemName.Select(String.Format("ItemDbName='{0}'", dbNameList(i)))
 
 
                 '如果是帐号admin 那么超级管理员可以看到旗下所有的帐套而不论存不存在
-                If userName.ToLower = "admin" Then
+                If userName.ToLower = "admin" AndAlso rowItem.Length > 0 Then
                     found = True
                     Dim iIndex As Integer
                     iIndex = m_dbNames.Add(dbNameList(i))
@@ -243,7 +243,7 @@ Public Class ItemsList
 
 
                 If Not found Then
-                    If rowsUserName.Length > 0 Or Me.IsCheck Then
+                    If (rowsUserName.Length > 0 Or Me.IsCheck) AndAlso rowItem.Length > 0 Then
                         Dim index As Integer
                         index = m_dbNames.Add(dbNameList(i))
                         Me.m_FileNames.Add(m_FileNameList(i))
@@ -415,14 +415,15 @@ Public Class ItemsList
 
                     Dim Rationsort_ As Object
                     Rationsort_ = 0
-                    ' A database with no TalreliaMain row counts as rating system 0.
+                    ' A database with no TalreliaMain row counts as rating system 0, but has no
+                    ' name and is not listed.
                     If rowItem.Length <= 0 Then
                         Rationsort_ = 0
                     Else
                         Rationsort_ = rowItem(0)(2)
                     End If
 
-                    If CInt(Rationsort_) = Rationsort AndAlso UserNameDB = userName Then
+                    If CInt(Rationsort_) = Rationsort AndAlso UserNameDB = userName AndAlso rowItem.Length > 0 Then
                         Dim iIndex As Integer
                         iIndex = m_dbNames.Add(dbNameList(i))
                         Me.m_FileNames.Add(m_FileNameList(i))
@@ -431,7 +432,7 @@ Public Class ItemsList
                     End If
 
                 Else
-                    If UserNameDB = userName Then
+                    If UserNameDB = userName AndAlso rowItem.Length > 0 Then
                         Dim index As Integer
                         index = m_dbNames.Add(dbNameList(i))
                         Me.m_FileNames.Add(m_FileNameList(i))
@@ -569,7 +570,8 @@ Public Class ItemsList
         r.Close()
 
         ' The three tables are each read once before the loop, so no query is sent per database.
-        ' Only names beginning GS, SD or SJ are loaded, so other databases find no rows here.
+        ' Only names beginning GS, SD or SJ are loaded, so other databases find no rows here
+        ' and are not listed.
         Dim tbMaster As DataTable = SqlHelper.ExecuteDataset(FoundationConnstr.ConnStr, _
                             CommandType.Text, String.Format("SELECT  UserName,ItemDbName FROM Master..TalreliaDetail WHERE ABILITY =  {0}  and left(ItemDbName,2) in ('GS','SD','SJ')", Integer.MaxValue)).Tables(0)
         Dim tbDetail As DataTable = SqlHelper.ExecuteDataset(FoundationConnstr.ConnStr, _
@@ -590,7 +592,7 @@ Public Class ItemsList
                 Dim rowsUserName As DataRow() = tbDetail.Select(String.Format("ItemDbName='{0}'", dbNameList(i)))
                 Dim rowsMaster As DataRow() = tbMaster.Select(String.Format("ItemDbName='{0}'", dbNameList(i)))
                 Dim rowJingjie As DataRow() = tbJingjies.Select(String.Format("ItemDbName='{0}'", dbNameList(i)))
-                If rowsUserName.Length > 0 Or Me.IsCheck Then
+                If (rowsUserName.Length > 0 Or Me.IsCheck) AndAlso rowJingjie.Length > 0 Then
                     Dim index As Integer
                     index = m_dbNames.Add(dbNameList(i))
                     Me.m_FileNames.Add(m_FileNameList(i))
