@@ -372,7 +372,7 @@ namespace ZalbeRex
             // skipped and always passes.
             if (!m_PrjModule.m_PrjProperty.isShowGysNum)
                 return true;
-            DataTable dt = m_PrjModule.ExecuteDataset(CommandType.StoredProcedure, "Gs_Get_SemiFeeWrong_Fetchfee").Tables[0];
+            DataTable dt = m_PrjModule.ExecuteDataset(CommandType.StoredProcedure, "Gs_Get_GsFeeWrong_Fetchfee").Tables[0];
             return (dt.Rows.Count == 1 && CommonCSharp.Function.ToInt(dt.Rows[0][0], -1) == -1);
         }
         #region 工具按钮响应
