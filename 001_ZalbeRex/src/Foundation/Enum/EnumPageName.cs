@@ -28,7 +28,7 @@ namespace ZalbeRex.Foundation.Enum
         public static readonly string StepGYSTempFee = "施工临时工程_平台";
         public static readonly string StepGYSOtherFee = "独立费用_平台";
         public static readonly string StepGYSEnvProtectEng = "环境保护工程_平台";
-        public static readonly string StepGYSConstructAndMove = "环境保护工程_平台";
+        public static readonly string StepGYSConstructAndMove = "建设征地和移民投资_平台";
         public static readonly string BasePrice = "基础单价_平台";
         public static readonly string AllEngineerPrice = "工程单价_平台";
         public static readonly string FinalGYS = "概算汇总_平台";
