@@ -634,9 +634,8 @@ namespace ZalbeRex.PageControls.StepGYS
 			this.machineFix.ItemForm=ItemForm;
 			this.SteelFix.ItemForm=ItemForm;
 			this.TempFee.ItemForm=ItemForm;
-			// The loop runs once for each tab page in tblStepGys, taking entries of pages in array
-			// order. Adding or removing tabs changes which sheets get recalculated.
-			for(int i=0; i<this.tblStepGys.TabPages.Count; i++)
+			// Every sheet in pages is recalculated in array order, whatever tabs tblStepGys holds.
+			for(int i=0; i<pages.Length; i++)
 				pages[i].CalcluteAll();
 		}
 		#endregion
