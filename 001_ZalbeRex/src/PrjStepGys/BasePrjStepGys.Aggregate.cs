@@ -632,14 +632,14 @@ namespace ZalbeRex.PrjStepGys
                       DataTable MandDTemp=TheModule.ExecuteDataset(CommandType.Text,MandDsql).Tables[0];  //获得结果
                       double MandDValue=CommonCSharp.Function.ToDouble(MandDTemp.Rows[0][0],0,false)/1;                      
                       // Calculation base and amount both hold V38*10000 with a price of 1. The
-                      // total is V38 itself when PriceBase is 1, and V38*10000 otherwise.
+                      // total is V38*10000 (yuan) when PriceBase is 1, and V38 itself otherwise.
                       _grid[_row.Index,colCalBase]=MandDValue*10000;
                       _grid[_row.Index,colAmount]=MandDValue*10000;
                       _grid[_row.Index,colPrice]=1;
                       if(PriceBase==1)
-                        _grid[_row.Index,colTotal]=MandDValue*1;
-                      else
                         _grid[_row.Index,colTotal]=MandDValue*10000;
+                      else
+                        _grid[_row.Index,colTotal]=MandDValue*1;
                       continue;
                   }
 
