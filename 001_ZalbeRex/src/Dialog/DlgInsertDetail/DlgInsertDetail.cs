@@ -228,14 +228,14 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
 
 
                 if (!value.ShowAmount)
-                    m_SelectedGrid.Cols[6].Width = 0;
+                    m_SelectedGrid.Cols[7].Width = 0;
 
                 if (!value.ShowType)
-                    m_SelectedGrid.Cols[7].Width = 0;
+                    m_SelectedGrid.Cols[8].Width = 0;
 
 
                 if (!value.ShowEdrl)
-                    m_SelectedGrid.Cols[8].Width = 0;
+                    m_SelectedGrid.Cols[9].Width = 0;
             }
         }
 
@@ -1372,8 +1372,8 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
             bool isMainRation = false;//是否选择主定额
             double number = 1;//定额主项数量
 
-            // This must run before the loop below adds rows, because it reads the first row
-            // already in selectedTable.
+            // This must run before the rows below are removed or added, because it reads the
+            // first row already in selectedTable.
             isMainRation = isSelectMainRation(ref number);
 
 
@@ -1386,6 +1386,13 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
             DataTable dt = PrjDataAccess.OnRationDoubleClicked(rationSelect.m_GridDetail, ref rationQuantity, ckbNotGGXH.Checked);
             if (dt == null)
                 return;
+            if (IsReplace)
+            {
+                for (int i = this.selectedTable.Rows.Count - 1; i >= 0; i--)
+                {
+                    RemoveSelectedRows(selectedTable.Rows[i]);
+                }
+            }
             foreach (DataRow row in dt.Rows)
             {
                 DataRow _row = selectedTable.NewRow();
@@ -1403,8 +1410,6 @@ namespace ZalbeRex.Dialog.DlgInsertDetail
 
                 _row["treeid"] = row[PrjRationCols.TreeID];
 
-                //判断是否先移除现有物料
-                if (IsReplace) selectedTable.Rows.Clear();
                 selectedTable.Rows.Add(_row);
             }
 
