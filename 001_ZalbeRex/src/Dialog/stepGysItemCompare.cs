@@ -366,7 +366,7 @@ namespace ZalbeRex.Dialog
 				string SqlDtMax = string.Format(" SELECT Max(len(treecode))  as MaxLevel " +
 					" FROM {0}.dbo.ProjTable WHERE SORTID={1}",QuoteDbName(this._CompareDataBaseName[i]),SortID);
 				// If the category has no rows, Max returns NULL, the text is empty and int.Parse
-				// throws. LoadData catches this and leaves the grid as it was.
+				// throws. LoadData catches this, empties the grid and shows the message.
 				int MaxLevel=int.Parse(_PMoudle.ExecuteDataset(CommandType.Text,SqlDtMax).Tables[0].Rows[0][0].ToString());
 				_DtCompareDataBaseName[i]=DataTableAfterUpdateItemName(_CompareDataBaseName[i],MaxLevel,SortID);
 			}
@@ -643,8 +643,7 @@ namespace ZalbeRex.Dialog
 		/// </summary>
 		private void LoadData(int SortID,bool IsFix,bool IsDepend)
 		{
-            // The wait cursor is reset in finally, even when loading fails and the exception is
-            // swallowed.
+            // The wait cursor is reset in finally, even when loading fails.
             Cursor.Current = Cursors.WaitCursor;
 
 			try
@@ -688,8 +687,10 @@ namespace ZalbeRex.Dialog
 					else if (tempstrBackDetail.Equals("[AllFee]")) m_GridItems.Cols[i].Caption=m_GridItems.Cols[i].Name.Replace("AllFee","合计");	
 				}
 			}
-			catch(Exception)
+			catch(Exception ex)
 			{
+				this.m_GridItems.DataSource =null ;
+				MessageBox.Show(ex.Message);
 			}
 			finally
 			{
