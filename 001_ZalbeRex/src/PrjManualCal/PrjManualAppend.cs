@@ -354,14 +354,29 @@ namespace ZalbeRex.PrjManualCal
                 return;
             foreach (DataRow dr in dt.Tables[0].Rows)
             {
+                string oldCode = Convert.ToString(dr[PrjManualCols.GljCode]);
                 // The suffix keeps pasted codes apart from the originals, e.g. "A0043" becomes
-                // "A0043_复制". It falls outside the four-digit automatic numbering. The formula
-                // table is not written here.
+                // "A0043_复制". It falls outside the four-digit automatic numbering.
                 dr[PrjManualCols.GljCode] = dr[PrjManualCols.GljCode] + "_复制";
                 // Pasted rows are always hand-entered and deletable, even when copied from
                 // built-in items.
                 dr[PrjManualCols.AllowDelete]=true;
                 this.UpdateData(true, dr, DataRowState.Added);
+                // Its formula rows from table 1 follow it under the pasted code.
+                foreach (DataRow cal in dt.Tables[1].Rows)
+                {
+                    if (!oldCode.Trim().Equals(Convert.ToString(cal["GLjCode"]).Trim()))
+                        continue;
+                    cal["GLjCode"] = dr[PrjManualCols.GljCode];
+                    TheModule.ExecuteNonQuery(CommandType.Text,
+                        "insert into dbo.PriceManualCAL (TreeCode, GLjCode, UserCode, Name, Unit, Formula, Price, IsPrice, Memo)" +
+                        " values (@TreeCode, @GLjCode, @UserCode, @Name, @Unit, @Formula, @Price, @IsPrice, @Memo)",
+                        new SqlParameter("@TreeCode", cal["TreeCode"]), new SqlParameter("@GLjCode", cal["GLjCode"]),
+                        new SqlParameter("@UserCode", cal["UserCode"]), new SqlParameter("@Name", cal["Name"]),
+                        new SqlParameter("@Unit", cal["Unit"]), new SqlParameter("@Formula", cal["Formula"]),
+                        new SqlParameter("@Price", cal["Price"]), new SqlParameter("@IsPrice", cal["IsPrice"]),
+                        new SqlParameter("@Memo", cal["Memo"]));
+                }
             }
 
         }
