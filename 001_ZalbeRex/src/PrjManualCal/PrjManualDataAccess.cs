@@ -467,11 +467,27 @@ namespace ZalbeRex.PrjManualCal
             }
             foreach (DataRow row in dt.Tables[0].Rows)
             {
+                string oldCode = Convert.ToString(row[PrjManualCols.GljCode]);
                 // Adds the suffix "_复制" so the pasted code does not clash with the code it was
-                // copied from. Only table 0 is inserted here; table 1 is not used in this method.
+                // copied from.
                 row[PrjManualCols.GljCode] = row[PrjManualCols.GljCode] + "_复制";
                 row[PrjManualCols.AllowDelete] = true;
                 this.UpdateData(true, row, DataRowState.Added);
+                // Its formula rows from table 1 follow it under the pasted code.
+                foreach (DataRow cal in dt.Tables[1].Rows)
+                {
+                    if (!oldCode.Trim().Equals(Convert.ToString(cal["GLjCode"]).Trim()))
+                        continue;
+                    cal["GLjCode"] = row[PrjManualCols.GljCode];
+                    TheModule.ExecuteNonQuery(CommandType.Text,
+                        "insert into dbo.PriceManualCAL (TreeCode, GLjCode, UserCode, Name, Unit, Formula, Price, IsPrice, Memo)" +
+                        " values (@TreeCode, @GLjCode, @UserCode, @Name, @Unit, @Formula, @Price, @IsPrice, @Memo)",
+                        new SqlParameter("@TreeCode", cal["TreeCode"]), new SqlParameter("@GLjCode", cal["GLjCode"]),
+                        new SqlParameter("@UserCode", cal["UserCode"]), new SqlParameter("@Name", cal["Name"]),
+                        new SqlParameter("@Unit", cal["Unit"]), new SqlParameter("@Formula", cal["Formula"]),
+                        new SqlParameter("@Price", cal["Price"]), new SqlParameter("@IsPrice", cal["IsPrice"]),
+                        new SqlParameter("@Memo", cal["Memo"]));
+                }
             
             }
         }
