@@ -693,7 +693,6 @@ Public Class FormMain
 
         ' Runs only after the program files have been moved out, and before they are rewritten.
         Dim bSuc As Boolean = UpdateSpecial(ver, waterCostDir)
-        If Not bSuc Then Return False
 
         If bSuc Then
             ' Splitting an empty list gives one empty element rather than none; this skips the
@@ -749,45 +748,45 @@ ENDJMI:
     ''' </summary>
     Private Function UpdateSpecial(ByVal old As String, ByVal dir As String) As Boolean
         ' The checks are cumulative: an install at "2012.07" runs every step from
-        ' ReportRemoveSL201207 onward, in order. Each step overwrites ok, so only the result of
-        ' the last step run is returned.
+        ' ReportRemoveSL201207 onward, in order. A step that fails skips the steps after it and
+        ' False is returned.
         Dim ok As Boolean = True
 
         '升级报表等
-        If old <= "2008.04" Then ok = UpdateReportsSL(old, dir, ReportRemoveSL)
-        If old <= "2008.05" Then ok = UpdateReportsSL(old, dir, ReportRemoveSL200805)
+        If old <= "2008.04" Then ok = ok AndAlso UpdateReportsSL(old, dir, ReportRemoveSL)
+        If old <= "2008.05" Then ok = ok AndAlso UpdateReportsSL(old, dir, ReportRemoveSL200805)
         If old <= "2008.29" Then
-            ok = UpdateReportsSL(old, dir, ReportRemoveSL200806) 'ReportPluginSL.dll 最新的
+            ok = ok AndAlso UpdateReportsSL(old, dir, ReportRemoveSL200806) 'ReportPluginSL.dll 最新的
         End If
         If old <= "2008.41" Then
-            ok = UpdateReportsSL(old, dir, ReportRemoveSL200841) 'ReportPluginSL.dll 最新的
+            ok = ok AndAlso UpdateReportsSL(old, dir, ReportRemoveSL200841) 'ReportPluginSL.dll 最新的
         End If
-        If old <= "2008.45" Then ok = UpdateReportsSL(old, dir, ReportRemoveSL200845) 'ReportPluginSL.dll 最新的
-        If old <= "2012.05" Then ok = UpdateReportsSL(old, dir, ReportRemoveSL201205)
-        If old <= "2012.07" Then ok = UpdateReportsSL(old, dir, ReportRemoveSL201207)
-        If old <= "2012.11" Then ok = UpdateReportsSL(old, dir, ReportRemoveSL201211)
+        If old <= "2008.45" Then ok = ok AndAlso UpdateReportsSL(old, dir, ReportRemoveSL200845) 'ReportPluginSL.dll 最新的
+        If old <= "2012.05" Then ok = ok AndAlso UpdateReportsSL(old, dir, ReportRemoveSL201205)
+        If old <= "2012.07" Then ok = ok AndAlso UpdateReportsSL(old, dir, ReportRemoveSL201207)
+        If old <= "2012.11" Then ok = ok AndAlso UpdateReportsSL(old, dir, ReportRemoveSL201211)
         If old <= "2013.03" Then
-            ok = UpdateReportsSL(old, dir, ReportRemoveSL201303)
+            ok = ok AndAlso UpdateReportsSL(old, dir, ReportRemoveSL201303)
         End If
-        If old <= "2013.06" Then ok = UpdateReportsSL(old, dir, ReportRemoveSL201306)
+        If old <= "2013.06" Then ok = ok AndAlso UpdateReportsSL(old, dir, ReportRemoveSL201306)
 
         If old <= "2014.12" Then
-            ok = UpdateReportsSL(old, dir, ReportRemoveSL201412)
+            ok = ok AndAlso UpdateReportsSL(old, dir, ReportRemoveSL201412)
         End If
 
         If old <= "2015.11" Then
-            ok = UpdateReportsSL(old, dir, ReportRemoveSL201511)
+            ok = ok AndAlso UpdateReportsSL(old, dir, ReportRemoveSL201511)
         End If
 
         If old <= "2016.03" Then
-            ok = UpdateReportsSL(old, dir, ReportRemoveSL201603)
+            ok = ok AndAlso UpdateReportsSL(old, dir, ReportRemoveSL201603)
         End If
 
 
         ' The caller has already refused any installed version above NowVersion, so this last step
-        ' always runs and its result is what UpdateSpecial returns.
+        ' runs unless an earlier step failed.
         If old <= NowVersion Then
-            ok = UpdateReportsSL(old, dir, ReportRemoveSL201606)
+            ok = ok AndAlso UpdateReportsSL(old, dir, ReportRemoveSL201606)
         End If
 
         Return ok

@@ -85,4 +85,24 @@ Public Class UpdaterTests
         End Try
     End Sub
 
+    ' A report that cannot be written (a folder stands in its place), in the last report step or an
+    ' earlier one, fails the upgrade: the error is shown, the program files are moved back and the
+    ' old version stays recorded.
+    <Fact>
+    Public Sub UpgradeWhoseReportCannotBeWrittenRestoresTheProgramAndKeepsTheOldVersion()
+        For Each report As String In {"ReportPluginSL.dll", "概算附表_施工机械台(组)班(时)费计算表(格式1).cll"}
+            Dim dir As String = Path.Combine(Path.GetTempPath(), "wcupdate" & Guid.NewGuid().ToString("N"))
+            Directory.CreateDirectory(Path.Combine(dir, "ReportsSl", report))
+            File.WriteAllText(Path.Combine(dir, "WaterCost.Gys.exe"), "old exe")
+            Try
+                Dim result As Tuple(Of Integer, Object) = Upgrade("2016.03", dir)
+                Assert.Equal("2016.03", result.Item2)
+                Assert.Equal(2, result.Item1)
+                Assert.Equal("old exe", File.ReadAllText(Path.Combine(dir, "WaterCost.Gys.exe")))
+            Finally
+                Directory.Delete(dir, True)
+            End Try
+        Next
+    End Sub
+
 End Class
