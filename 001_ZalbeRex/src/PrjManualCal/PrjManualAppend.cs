@@ -363,20 +363,7 @@ namespace ZalbeRex.PrjManualCal
                 dr[PrjManualCols.AllowDelete]=true;
                 this.UpdateData(true, dr, DataRowState.Added);
                 // Its formula rows from table 1 follow it under the pasted code.
-                foreach (DataRow cal in dt.Tables[1].Rows)
-                {
-                    if (!oldCode.Trim().Equals(Convert.ToString(cal["GLjCode"]).Trim()))
-                        continue;
-                    cal["GLjCode"] = dr[PrjManualCols.GljCode];
-                    TheModule.ExecuteNonQuery(CommandType.Text,
-                        "insert into dbo.PriceManualCAL (TreeCode, GLjCode, UserCode, Name, Unit, Formula, Price, IsPrice, Memo)" +
-                        " values (@TreeCode, @GLjCode, @UserCode, @Name, @Unit, @Formula, @Price, @IsPrice, @Memo)",
-                        new SqlParameter("@TreeCode", cal["TreeCode"]), new SqlParameter("@GLjCode", cal["GLjCode"]),
-                        new SqlParameter("@UserCode", cal["UserCode"]), new SqlParameter("@Name", cal["Name"]),
-                        new SqlParameter("@Unit", cal["Unit"]), new SqlParameter("@Formula", cal["Formula"]),
-                        new SqlParameter("@Price", cal["Price"]), new SqlParameter("@IsPrice", cal["IsPrice"]),
-                        new SqlParameter("@Memo", cal["Memo"]));
-                }
+                PrjManual.PasteFormulaRows(TheModule, dt.Tables[1], oldCode, dr[PrjManualCols.GljCode]);
             }
 
         }

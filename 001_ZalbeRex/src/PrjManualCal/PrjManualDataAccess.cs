@@ -474,21 +474,31 @@ namespace ZalbeRex.PrjManualCal
                 row[PrjManualCols.AllowDelete] = true;
                 this.UpdateData(true, row, DataRowState.Added);
                 // Its formula rows from table 1 follow it under the pasted code.
-                foreach (DataRow cal in dt.Tables[1].Rows)
-                {
-                    if (!oldCode.Trim().Equals(Convert.ToString(cal["GLjCode"]).Trim()))
-                        continue;
-                    cal["GLjCode"] = row[PrjManualCols.GljCode];
-                    TheModule.ExecuteNonQuery(CommandType.Text,
-                        "insert into dbo.PriceManualCAL (TreeCode, GLjCode, UserCode, Name, Unit, Formula, Price, IsPrice, Memo)" +
-                        " values (@TreeCode, @GLjCode, @UserCode, @Name, @Unit, @Formula, @Price, @IsPrice, @Memo)",
-                        new SqlParameter("@TreeCode", cal["TreeCode"]), new SqlParameter("@GLjCode", cal["GLjCode"]),
-                        new SqlParameter("@UserCode", cal["UserCode"]), new SqlParameter("@Name", cal["Name"]),
-                        new SqlParameter("@Unit", cal["Unit"]), new SqlParameter("@Formula", cal["Formula"]),
-                        new SqlParameter("@Price", cal["Price"]), new SqlParameter("@IsPrice", cal["IsPrice"]),
-                        new SqlParameter("@Memo", cal["Memo"]));
-                }
+                PasteFormulaRows(TheModule, dt.Tables[1], oldCode, row[PrjManualCols.GljCode]);
             
+            }
+        }
+
+        /// <summary>
+        /// Writes the copied formula rows (table 1 of a paste) of the item copied as oldCode under
+        /// its pasted code. The copies take the new code, so a second paste of the same copy finds
+        /// them again.
+        /// </summary>
+        internal static void PasteFormulaRows(PrjModule module, DataTable formulaRows, string oldCode, object newCode)
+        {
+            foreach (DataRow cal in formulaRows.Rows)
+            {
+                if (!oldCode.Trim().Equals(Convert.ToString(cal["GLjCode"]).Trim()))
+                    continue;
+                cal["GLjCode"] = newCode;
+                module.ExecuteNonQuery(CommandType.Text,
+                    "insert into dbo.PriceManualCAL (TreeCode, GLjCode, UserCode, Name, Unit, Formula, Price, IsPrice, Memo)" +
+                    " values (@TreeCode, @GLjCode, @UserCode, @Name, @Unit, @Formula, @Price, @IsPrice, @Memo)",
+                    new SqlParameter("@TreeCode", cal["TreeCode"]), new SqlParameter("@GLjCode", cal["GLjCode"]),
+                    new SqlParameter("@UserCode", cal["UserCode"]), new SqlParameter("@Name", cal["Name"]),
+                    new SqlParameter("@Unit", cal["Unit"]), new SqlParameter("@Formula", cal["Formula"]),
+                    new SqlParameter("@Price", cal["Price"]), new SqlParameter("@IsPrice", cal["IsPrice"]),
+                    new SqlParameter("@Memo", cal["Memo"]));
             }
         }
 
