@@ -1050,20 +1050,23 @@ namespace ZalbeRex.PageControls.Report
 		private void COMM_REPORTSAVE_Click(object sender, C1.Win.C1Command.ClickEventArgs e)
 		{
 			this.Cursor=Cursors.WaitCursor;
+			int saved = 0;
 			try
 			{
 				// Saves to the template when template mode is on, and otherwise to the project
-				// data file. The file is then closed, and any exception is ignored.
+				// data file. The file is then closed. A save that fails or throws is reported.
 				if( ckbShowModule.Checked )
-					cell_Report.SaveFile(  m_NowReport.TempletFileFullName , 0 );
+					saved = cell_Report.SaveFile(  m_NowReport.TempletFileFullName , 0 );
 				else
-					cell_Report.SaveFile(  TempDataFile , 0 );
+					saved = cell_Report.SaveFile(  TempDataFile , 0 );
 				cell_Report.closefile();
 			} 
 			catch (System.Exception ex)
 			{
 			}
 			this.Cursor=Cursors.Default;  
+			if (saved != 1)
+				Resource.ShowMessage("REPORT_SAVE_FAILED");
 		}
 
 		private void COMM_REPORTSELECTION_Click(object sender, C1.Win.C1Command.ClickEventArgs e)
