@@ -194,8 +194,10 @@ namespace ZalbeRex.PageControls.Report.cell
 		{
 			if (_current == null || !_opened)
 				return;
-			cellModel.SaveFile(_current.TempletFileFullName, 0);
-			MessageBox.Show("模板已保存。", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information);
+			if (cellModel.SaveFile(_current.TempletFileFullName, 0) != 1)
+				MessageBox.Show("报表模板文件无法保存：" + _current.TempletFileFullName, "提示", MessageBoxButtons.OK, MessageBoxIcon.Warning);
+			else
+				MessageBox.Show("模板已保存。", "提示", MessageBoxButtons.OK, MessageBoxIcon.Information);
 		}
 	}
 }
