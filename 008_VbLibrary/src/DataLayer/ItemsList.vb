@@ -224,10 +224,11 @@ Public Class ItemsList
 
                 Dim rowsUserName As DataRow() = tbDetail.Select(String.Format("ItemDbName='{0}'", dbNameList(i)))
                 Dim rowsMaster As DataRow() = tbMaster.Select(String.Format("ItemDbName='{0}'", dbNameList(i)))
-                ' A database with no rowItem row has no name and is skipped below. rowsMaster(0)
-                ' needs at least one matching row. If none exists, the IndexOutOfRangeException
-                ' is not a SqlException and leaves this method.
+                ' A database with no rowItem row has no name and is skipped below. One with no
+                ' owner row is listed under admin, as ImportFromOther does.
                 Dim rowItem As DataRow() = tbItemName.Select(String.Format("ItemDbName='{0}'", dbNameList(i)))
+                Dim UserNameDB As Object = "admin"
+                If rowsMaster.Length > 0 Then UserNameDB = rowsMaster(0)(0)
 
 
                 '如果是帐号admin 那么超级管理员可以看到旗下所有的帐套而不论存不存在
@@ -237,7 +238,7 @@ Public Class ItemsList
                     iIndex = m_dbNames.Add(dbNameList(i))
                     Me.m_FileNames.Add(m_FileNameList(i))
                     m_itemNames.Add(rowItem(0)(0))
-                    m_SetupUserNames.Add(rowsMaster(0)(0))
+                    m_SetupUserNames.Add(UserNameDB)
                 End If
 
 
@@ -248,7 +249,7 @@ Public Class ItemsList
                         index = m_dbNames.Add(dbNameList(i))
                         Me.m_FileNames.Add(m_FileNameList(i))
                         m_itemNames.Add(rowItem(0)(0))
-                        m_SetupUserNames.Add(rowsMaster(0)(0))
+                        m_SetupUserNames.Add(UserNameDB)
                     End If
                 End If
             Catch ex As SqlClient.SqlException
@@ -515,17 +516,18 @@ Public Class ItemsList
                     ' flag set. With the flag set, every remaining database is listed even when
                     ' the user has no ITEMUSER row.
                     If obj IsNot Nothing AndAlso obj IsNot DBNull.Value Or ((FoundationConnstr.UserAbility And TalreliaDetailAbility.CheckTalreliaPassWord) <> 0) Then
+                        Dim tbSetup As DataTable = SqlHelper.ExecuteDataset(FoundationConnstr.ConnStr, _
+                            CommandType.Text, String.Format("SELECT ITEMNAME,RATIONSORT FROM {0}..ITEMSETUP", _
+                                                            dbNameList(i))).Tables(0)
+                        ' Only the first ITEMSETUP row is read. A database whose ITEMSETUP is empty
+                        ' has no name and is not listed.
+                        If tbSetup.Rows.Count = 0 Then Continue For
                         Dim index As Integer
                         ' StringCollection.Add returns the new position. The arrays are resized on
                         ' every call but the string lists are never cleared, so this index stays
                         ' inside the arrays only when the lists start empty. Load each instance
                         ' once.
                         index = m_dbNames.Add(dbNameList(i))
-                        Dim tbSetup As DataTable = SqlHelper.ExecuteDataset(FoundationConnstr.ConnStr, _
-                            CommandType.Text, String.Format("SELECT ITEMNAME,RATIONSORT FROM {0}..ITEMSETUP", _
-                                                            dbNameList(i))).Tables(0)
-                        ' Only the first ITEMSETUP row is read, and the table must hold at least
-                        ' one row.
                         Dim row As DataRow = tbSetup.Rows(0)
                         m_itemNames.Add(CStr(row("ITEMNAME")))
                         m_RationSort(index) = CInt(row("RATIONSORT"))
