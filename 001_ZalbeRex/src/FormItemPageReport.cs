@@ -57,12 +57,12 @@ namespace ZalbeRex
             this.gbx_Move = new System.Windows.Forms.GroupBox();
             this.checkedListBoxPeopleMoveReport = new System.Windows.Forms.CheckedListBox();
             this.tabControlStyle = new Crownwood.Magic.Controls.TabControl();
-            this.TableStyleLeft_none = new C1.Win.C1Command.C1OutPage();
+            this.TableStyleLeft_none = new Crownwood.Magic.Controls.TabPage();
             this.c1ToolBarStyle = new C1.Win.C1Command.C1ToolBar();
             this.c1CommandLinkStyle = new C1.Win.C1Command.C1CommandLink();
             this.commandHolderStyle = new C1.Win.C1Command.C1CommandHolder();
             this.C1CommandStyle = new C1.Win.C1Command.C1Command();
-            this.TableStyleLeft_Page = new C1.Win.C1Command.C1OutPage();
+            this.TableStyleLeft_Page = new Crownwood.Magic.Controls.TabPage();
             this.c1ToolBarStyles = new C1.Win.C1Command.C1ToolBar();
             this.c1CommandLinkStyles = new C1.Win.C1Command.C1CommandLink();
             this.C1CommandStyles = new C1.Win.C1Command.C1Command();
